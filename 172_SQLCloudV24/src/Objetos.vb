@@ -34,7 +34,7 @@ Public Class resultados
     ''' required by Retrieve and TableQuery to build rows.
     ''' </summary>
     Public Sub New(PartitionKey As String, RowKey As String)
-        storageAccount = CloudStorageAccount.Parse("DefaultEndpointsProtocol=https;AccountName=<account-name>;AccountKey=<account-key>")
+        storageAccount = CloudStorageAccount.Parse(My.Settings.AzureStorageConnectionString)
         tableClient = storageAccount.CreateCloudTableClient()
         Table = tableClient.GetTableReference("resultados")
         Me.PartitionKey = PartitionKey
@@ -42,7 +42,7 @@ Public Class resultados
         Table.CreateIfNotExists()
     End Sub
     Public Sub New()
-        storageAccount = CloudStorageAccount.Parse("DefaultEndpointsProtocol=https;AccountName=<account-name>;AccountKey=<account-key>")
+        storageAccount = CloudStorageAccount.Parse(My.Settings.AzureStorageConnectionString)
         tableClient = storageAccount.CreateCloudTableClient()
         Table = tableClient.GetTableReference("resultados")
     End Sub
@@ -142,7 +142,7 @@ Public Class busquedasUsuario
     Dim tableClient As CloudTableClient
     Dim Table As CloudTable
     Public Sub New(PartitionKey As String, RowKey As String)
-        storageAccount = CloudStorageAccount.Parse("DefaultEndpointsProtocol=https;AccountName=<account-name>;AccountKey=<account-key>")
+        storageAccount = CloudStorageAccount.Parse(My.Settings.AzureStorageConnectionString)
         tableClient = storageAccount.CreateCloudTableClient()
         Table = tableClient.GetTableReference("busquedasusuario")
         Me.PartitionKey = PartitionKey
@@ -150,7 +150,7 @@ Public Class busquedasUsuario
         Table.CreateIfNotExists()
     End Sub
     Public Sub New()
-        storageAccount = CloudStorageAccount.Parse("DefaultEndpointsProtocol=https;AccountName=<account-name>;AccountKey=<account-key>")
+        storageAccount = CloudStorageAccount.Parse(My.Settings.AzureStorageConnectionString)
         tableClient = storageAccount.CreateCloudTableClient()
         Table = tableClient.GetTableReference("busquedasusuario")
     End Sub

@@ -161,7 +161,7 @@ Partial Public Class SQLCloud
         Private tableClient As CloudTableClient
 
         Public Sub New(ByVal RFC As String)
-            storageAccount = CloudStorageAccount.Parse("DefaultEndpointsProtocol=https;AccountName=YOUR_ACCOUNT_NAME;AccountKey=YOUR_ACCOUNT_KEY")
+            storageAccount = CloudStorageAccount.Parse(My.Settings.AzureStorageConnectionString)
             tableClient = storageAccount.CreateCloudTableClient()
             ' Every licence shares one partition and is keyed by RFC, so there is at most one row
             ' per RFC.
@@ -177,7 +177,7 @@ Partial Public Class SQLCloud
         ''' constructor can run the table operations.
         ''' </summary>
         Public Sub New()
-            storageAccount = CloudStorageAccount.Parse("DefaultEndpointsProtocol=https;AccountName=YOUR_ACCOUNT_NAME;AccountKey=YOUR_ACCOUNT_KEY")
+            storageAccount = CloudStorageAccount.Parse(My.Settings.AzureStorageConnectionString)
             tableClient = storageAccount.CreateCloudTableClient()
         End Sub
 
@@ -269,7 +269,7 @@ Partial Public Class SQLCloud
         Public ContinuationTocken As TableContinuationToken
 
         Public Sub New(ByVal Account As String, ByVal code As String, ByVal name As String)
-            storageAccount = CloudStorageAccount.Parse("DefaultEndpointsProtocol=https;AccountName=YOUR_ACCOUNT_NAME;AccountKey=YOUR_ACCOUNT_KEY")
+            storageAccount = CloudStorageAccount.Parse(My.Settings.AzureStorageConnectionString)
             tableClient = storageAccount.CreateCloudTableClient()
             ContinuationTocken = Nothing
             ' Rows are grouped by account, with one row per code. countLicences counts a
@@ -282,7 +282,7 @@ Partial Public Class SQLCloud
         End Sub
 
         Public Sub New()
-            storageAccount = CloudStorageAccount.Parse("DefaultEndpointsProtocol=https;AccountName=YOUR_ACCOUNT_NAME;AccountKey=YOUR_ACCOUNT_KEY")
+            storageAccount = CloudStorageAccount.Parse(My.Settings.AzureStorageConnectionString)
             tableClient = storageAccount.CreateCloudTableClient()
             ContinuationTocken = Nothing
         End Sub

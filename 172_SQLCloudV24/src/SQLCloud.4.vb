@@ -358,7 +358,7 @@ Partial Public Class SQLCloud
         Private storageAccount As CloudStorageAccount
         Private Blob As Blob.CloudBlobContainer
         Public Sub New(ContainerName As String)
-            storageAccount = CloudStorageAccount.Parse("DefaultEndpointsProtocol=https;AccountName=<account-name>;AccountKey=<account-key>")
+            storageAccount = CloudStorageAccount.Parse(My.Settings.AzureStorageConnectionString)
 
             Dim blobClient As CloudBlobClient = storageAccount.CreateCloudBlobClient()
 

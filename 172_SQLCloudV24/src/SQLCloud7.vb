@@ -33,7 +33,7 @@ Partial Public Class SQLCloud
         ''' <summary>
         ''' Every instance parses this connection string and builds its own table client.
         ''' </summary>
-        Dim storageAccount As CloudStorageAccount = CloudStorageAccount.Parse("DefaultEndpointsProtocol=https;AccountName=YOUR_ACCOUNT_NAME;AccountKey=YOUR_ACCOUNT_KEY")
+        Dim storageAccount As CloudStorageAccount = CloudStorageAccount.Parse(My.Settings.AzureStorageConnectionString)
         Public Mensaje As String
         Dim Table As CloudTable
         Dim tableClient As CloudTableClient
@@ -130,7 +130,7 @@ Partial Public Class SQLCloud
         Public Property hora As String = ""
         Public Property importe As String = ""
 
-        Dim storageAccount As CloudStorageAccount = CloudStorageAccount.Parse("DefaultEndpointsProtocol=https;AccountName=YOUR_ACCOUNT_NAME;AccountKey=YOUR_ACCOUNT_KEY")
+        Dim storageAccount As CloudStorageAccount = CloudStorageAccount.Parse(My.Settings.AzureStorageConnectionString)
         Public Mensaje As String
         Dim Table As CloudTable
         Dim tableClient As CloudTableClient
@@ -209,7 +209,7 @@ Partial Public Class SQLCloud
             If Not String.IsNullOrEmpty(strconec) Then
                 storageAccount = CloudStorageAccount.Parse(strconec)
             Else
-                storageAccount = CloudStorageAccount.Parse("DefaultEndpointsProtocol=https;AccountName=YOUR_ACCOUNT_NAME;AccountKey=YOUR_ACCOUNT_KEY")
+                storageAccount = CloudStorageAccount.Parse(My.Settings.AzureStorageConnectionString)
             End If
 
             tableClient = storageAccount.CreateCloudTableClient()

@@ -161,7 +161,7 @@ Public Class UUIDS
         Dim tableClient As CloudTableClient = storageAccount.CreateCloudTableClient()
         Me.Table = tableClient.GetTableReference("UUIDS")
 
-        Dim consulta As TableQuery(Of UUIDS) = New TableQuery(Of UUIDS).Where(filtro)
+        Dim consulta As TableQuery(Of UUIDS) = New TableQuery(Of UUIDS)().Where(filtro)
         Dim registros As Integer = 0
         Dim xml As String = ""
 
@@ -222,7 +222,7 @@ Public Class UUIDS
         Dim tableClient As CloudTableClient = storageAccount.CreateCloudTableClient()
         Me.Table = tableClient.GetTableReference("UUIDS")
 
-        Dim consulta As TableQuery(Of UUIDS) = New TableQuery(Of UUIDS).Where(filtro)
+        Dim consulta As TableQuery(Of UUIDS) = New TableQuery(Of UUIDS)().Where(filtro)
         Dim registros As Integer = 0
         Dim xml As String = ""
         xml += "<UUIDS>" & vbCrLf
@@ -269,7 +269,7 @@ Public Class UUIDS
         Dim tableClient As CloudTableClient = storageAccount.CreateCloudTableClient()
         Me.Table = tableClient.GetTableReference("Cancelaciones")
 
-        Dim consulta As TableQuery(Of UUIDS) = New TableQuery(Of UUIDS).Where(filtro)
+        Dim consulta As TableQuery(Of UUIDS) = New TableQuery(Of UUIDS)().Where(filtro)
         Dim registros As Integer = 0
         Dim xml As String = ""
         xml += "<cancelaciones>" & vbCrLf
