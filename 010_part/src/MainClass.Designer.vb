@@ -143,7 +143,7 @@ Partial Class MainClass
         '
         'PictureBox1
         '
-        Me.PictureBox1.Image = System.Drawing.Image.FromFile(AppPath + "\Interface\Imagenes\correo.png")
+        Me.PictureBox1.Image = System.Drawing.Image.FromFile(AppPath + "\interface\imagenes\correo.png")
         Me.PictureBox1.Location = New System.Drawing.Point(15, 120)
         Me.PictureBox1.Name = "PictureBox1"
         Me.PictureBox1.Size = New System.Drawing.Size(79, 66)

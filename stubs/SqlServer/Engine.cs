@@ -64,19 +64,20 @@ sealed class Session : IDisposable
         Exec("PRAGMA journal_mode=WAL");
         Exec("CREATE TABLE IF NOT EXISTS _tsql_identity (tbl TEXT PRIMARY KEY COLLATE NOCASE, col TEXT, isrowid INT)");
         // The catalog views that the jobs' IF [NOT] EXISTS checks read; object_id is the table's name.
-        const string user = "name NOT LIKE 'sqlite!_%' ESCAPE '!' AND name NOT LIKE '!_tsql!_%' ESCAPE '!'";
+        static string User(string n) => $"{n} NOT LIKE 'sqlite!_%' ESCAPE '!' AND {n} NOT LIKE '!_tsql!_%' ESCAPE '!'";
+        string user = User("name"), muser = User("m.name");
         string dbq = Db.Replace("'", "''");
         foreach (var v in new[] {
             $"sys_tables AS SELECT name COLLATE NOCASE AS name, name COLLATE NOCASE AS object_id, 1 AS schema_id, 'U' AS type, 'USER_TABLE' AS type_desc FROM main.sqlite_master WHERE type = 'table' AND {user}",
             $"sys_objects AS SELECT name COLLATE NOCASE AS name, name COLLATE NOCASE AS object_id, 1 AS schema_id, CASE type WHEN 'table' THEN 'U' ELSE 'V' END AS type FROM main.sqlite_master WHERE type IN ('table','view') AND {user}",
             "sysobjects AS SELECT name, object_id AS id, type AS xtype, type FROM sys_objects",
-            $"sys_columns AS SELECT m.name COLLATE NOCASE AS object_id, p.name COLLATE NOCASE AS name, p.cid + 1 AS column_id FROM main.sqlite_master m JOIN pragma_table_info(m.name) p WHERE m.type IN ('table','view') AND m.{user}",
+            $"sys_columns AS SELECT m.name COLLATE NOCASE AS object_id, p.name COLLATE NOCASE AS name, p.cid + 1 AS column_id FROM main.sqlite_master m JOIN pragma_table_info(m.name) p WHERE m.type IN ('table','view') AND {muser}",
             "syscolumns AS SELECT object_id AS id, name, column_id AS colid FROM sys_columns",
             "sys_indexes AS SELECT tbl_name COLLATE NOCASE AS object_id, name COLLATE NOCASE AS name FROM main.sqlite_master WHERE type = 'index'",
             $"information_schema_tables AS SELECT '{dbq}' AS TABLE_CATALOG, 'dbo' AS TABLE_SCHEMA, name COLLATE NOCASE AS TABLE_NAME, CASE type WHEN 'table' THEN 'BASE TABLE' ELSE 'VIEW' END AS TABLE_TYPE FROM main.sqlite_master WHERE type IN ('table','view') AND {user}",
             $"information_schema_columns AS SELECT '{dbq}' AS TABLE_CATALOG, 'dbo' AS TABLE_SCHEMA, m.name COLLATE NOCASE AS TABLE_NAME, p.name COLLATE NOCASE AS COLUMN_NAME, p.cid + 1 AS ORDINAL_POSITION, "
                 + "lower(CASE WHEN instr(p.type, '(') > 0 THEN substr(p.type, 1, instr(p.type, '(') - 1) ELSE p.type END) AS DATA_TYPE, CASE p.\"notnull\" WHEN 1 THEN 'NO' ELSE 'YES' END AS IS_NULLABLE "
-                + $"FROM main.sqlite_master m JOIN pragma_table_info(m.name) p WHERE m.type = 'table' AND m.{user}" })
+                + $"FROM main.sqlite_master m JOIN pragma_table_info(m.name) p WHERE m.type = 'table' AND {muser}" })
             Exec("CREATE TEMP VIEW " + v);
     }
 
@@ -182,7 +183,9 @@ sealed class Session : IDisposable
                 }
                 break;
             case "SELECT": case "INSERT": case "UPDATE": case "DELETE": case "WITH": break;
-            default: throw SqlError.Unsupported("the statement " + l[0].Text);
+            case "DECLARE": case "EXEC": case "EXECUTE": case "PRINT": case "RETURN": case "TRUNCATE": case "USE": case "WHILE": case "MERGE": case "SAVE":
+                throw SqlError.Unsupported("the statement " + l[0].Text);
+            default: throw SqlError.Syntax(l[0].Text);
         }
         var nodes = TSql.Dml(l, cx);
         var res = Run(TSql.Render(nodes), out int changes);
@@ -408,9 +411,34 @@ static class Fns
         c.CreateFunction<object, object, object, object>("tsql_str", (v, n, st) => N(v) == null ? null : StrConv(v, Convert.ToInt32(n), Convert.ToInt32(N(st) ?? -1L)), true);
         c.CreateFunction<object, object, object>("tsql_datetime", (v, st) => N(v) == null ? null
             : ParseDate(v, Convert.ToInt32(N(st) ?? -1L), out var d) ? Iso(d) : throw new InvalidOperationException("Conversion failed when converting date and/or time from character string."), true);
+        // Text columns compare as SQL_Latin1_General_CP1_CI_AS does: any case, trailing spaces ignored; LIKE likewise.
+        c.CreateCollation("TSQL", (x, y) => string.Compare(x.TrimEnd(' '), y.TrimEnd(' '), StringComparison.OrdinalIgnoreCase));
+        c.CreateFunction<string, string, object>("like", (pat, v) => pat == null || v == null ? null : Like(pat, null).IsMatch(v), true);
+        c.CreateFunction<string, string, string, object>("like", (pat, v, esc) => pat == null || v == null ? null : Like(pat, esc).IsMatch(v), true);
         c.CreateFunction("tsql_newid", () => (object)Guid.NewGuid().ToString().ToUpperInvariant());
         c.CreateFunction<object, object>("tsql_objname", v => N(v) == null ? null : Str(v).Split('.')[^1].Trim('[', ']', '"', ' '), true);
     }
+
+    static readonly System.Collections.Concurrent.ConcurrentDictionary<(string, string), Regex> Likes = new();
+    static Regex Like(string pat, string esc) => Likes.GetOrAdd((pat, esc), k =>
+    {
+        var sb = new StringBuilder("^");
+        for (int i = 0; i < pat.Length; i++)
+        {
+            char ch = pat[i];
+            if (esc != null && esc.Length == 1 && ch == esc[0] && i + 1 < pat.Length) sb.Append(Regex.Escape(pat[++i].ToString()));
+            else if (ch == '%') sb.Append(".*");
+            else if (ch == '_') sb.Append('.');
+            else if (ch == '[' && pat.IndexOf(']', i + 1) is int j && j > i)
+            {
+                string set = pat[(i + 1)..j]; i = j;
+                bool neg = set.StartsWith('^');
+                sb.Append(neg ? "[^" : "[").Append((neg ? set[1..] : set).Replace("\\", "\\\\").Replace("[", "\\[")).Append(']');
+            }
+            else sb.Append(Regex.Escape(ch.ToString()));
+        }
+        return new Regex(sb.Append('$').ToString(), RegexOptions.IgnoreCase | RegexOptions.CultureInvariant | RegexOptions.Singleline);
+    });
 
     static int Len(string s, object n, string fn)
     {

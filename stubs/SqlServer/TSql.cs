@@ -288,7 +288,7 @@ static class TSql
                 string len = args.Count == 0 ? "30" : args[0].Equals("MAX", StringComparison.OrdinalIgnoreCase) ? "-1" : args[0];
                 return Raw($"tsql_str({e}, {len}, {style})");
             case "DATETIME": case "SMALLDATETIME": case "DATETIME2": return Raw($"tsql_datetime({e}, {style})");
-            case "DATE": return Raw($"substr(tsql_datetime({e}, {style}), 1, 10)");
+            case "DATE": return Raw($"(substr(tsql_datetime({e}, {style}), 1, 10) || ' 00:00:00.000')");
             case "UNIQUEIDENTIFIER": return Raw($"upper({e})");
         }
         throw SqlError.Unsupported("CONVERT/CAST to " + type[0].Text);
@@ -375,7 +375,7 @@ static class TSql
 
     public static ColDef Column(List<Node> item, Ctx cx)
     {
-        if (item.Count < 2 || !item[0].IsName || item[1].Kind != K.Word) throw SqlError.Syntax(item.Count > 0 ? item[0].Text : ",");
+        if (item.Count < 2 || !item[0].IsName || !item[1].IsName) throw SqlError.Syntax(item.Count > 0 ? item[0].Text : ",");
         var c = new ColDef { Name = item[0].Text }; int j = 2;
         List<Node> targs = At(item, 2).Kind == K.Group ? item[j++].Kids : null;
         (c.Decl, c.Text) = MapType(item[1].Text, targs);
@@ -408,7 +408,7 @@ static class TSql
                         break;
                     }
                 case "REFERENCES":
-                    while (At(item, j).IsName || At(item, j).IsOp(".")) j++;
+                    ObjName(item, ref j);
                     if (At(item, j).Kind == K.Group) j++;
                     while (At(item, j).Is("ON"))
                     {
@@ -424,14 +424,15 @@ static class TSql
 
     public static string ColSql(ColDef c, bool alter) =>
         Q(c.Name) + " " + c.Decl + (c.NotNull && (!alter || c.Default != null) ? " NOT NULL" : "") + (c.Unique ? " UNIQUE" : "")
-        + (c.Default != null ? " DEFAULT " + c.Default : "") + (c.Text ? " COLLATE NOCASE" : "");
+        + (c.Default != null ? " DEFAULT " + c.Default : "") + (c.Text ? " COLLATE TSQL" : "");
 
     /// Name of the object after position i (skips dbo. and schema prefixes); i moves past it.
     public static string ObjName(List<Node> l, ref int i)
     {
-        string name = null;
-        while (i < l.Count && (l[i].IsName || l[i].IsOp("."))) { if (l[i].IsName) name = l[i].Text; i++; }
-        return name ?? throw SqlError.Syntax(At(l, i).Text ?? "");
+        if (!At(l, i).IsName) throw SqlError.Syntax(At(l, i).Text ?? "");
+        string name = l[i++].Text;
+        while (At(l, i).IsOp(".") && At(l, i + 1).IsName) { name = l[i + 1].Text; i += 2; }
+        return name;
     }
 
     /// CREATE TABLE: the SQLite statements to run, and the identity column if there is one.
@@ -458,7 +459,7 @@ static class TSql
         }
         var sql = new List<string>(); var defs = new List<string>(); string ident = null;
         var id = cols.FirstOrDefault(c => c.Identity);
-        bool rowid = id != null && (id.Decl is "INT" or "BIGINT") && (id.Pk || (pk != null && pk.Count == 1 && pk[0].Equals(id.Name, StringComparison.OrdinalIgnoreCase)));
+        bool rowid = id != null && id.Decl == "INT" && (id.Pk || (pk != null && pk.Count == 1 && pk[0].Equals(id.Name, StringComparison.OrdinalIgnoreCase)));
         foreach (var c in cols)
         {
             if (c == id && rowid) defs.Add(Q(c.Name) + " INTEGER PRIMARY KEY AUTOINCREMENT");
