@@ -242,7 +242,7 @@ CREATE TABLE prods (
     fabricante nvarchar(20) NULL,
     unidad nvarchar(20) NULL,
     impuesto nvarchar(20) NULL,
-    costo decimal(18,4) NULL,
+    costo decimal(18,4) NULL DEFAULT 0,
     costo_u decimal(18,4) NULL,
     paraventa int NULL,
     invent int NULL,

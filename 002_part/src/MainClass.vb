@@ -333,7 +333,12 @@ Public Class MainClass
             GlobalFunctions.ExecSQL("UPDATE ventas SET statusazure = 'Ok.' WHERE venta = " & vd("venta"), ConnectionString)
         Next
 
-        Process.Start(AppPath & "\Bitacoras\")
+        ' Mono's shell execute opens no folder (it throws); there the desktop's opener shows it.
+        If Path.DirectorySeparatorChar = "/"c Then
+            Process.Start("xdg-open", AppPath & "/Bitacoras/")
+        Else
+            Process.Start(AppPath & "\Bitacoras\")
+        End If
     End Sub
 
     ''' <summary>

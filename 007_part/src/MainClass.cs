@@ -191,12 +191,12 @@ public class MainClass : System.Windows.Forms.Form
 				// drawn below it. The Tag carries the same flag so Button_Click can toggle it.
 				if (Conversion.Val(dts.Rows[i]["expand"].ToString()) != 0)
 				{
-					btnBoton.BackgroundImage = Image.FromFile(AppPath + "\\interface\\imagenes\\cerrarelemento.png");
+					btnBoton.BackgroundImage = Image.FromFile(AppPath + "/interface/imagenes/cerrarelemento.png");
 					btnBoton.Tag = "?Expand=" + dts.Rows[i]["expand"].ToString() + "?OrdenBarra=" + dts.Rows[i]["orden"].ToString() + "?OrdenGlobal=" + Conversions.ToString(iOrdenGlobal) + "?Padre=Yo";
 				}
 				else
 				{
-					btnBoton.BackgroundImage = Image.FromFile(AppPath + "\\interface\\imagenes\\abrirelemento.png");
+					btnBoton.BackgroundImage = Image.FromFile(AppPath + "/interface/imagenes/abrirelemento.png");
 					btnBoton.Tag = "?Expand=" + dts.Rows[i]["expand"].ToString() + "?OrdenBarra=" + dts.Rows[i]["orden"].ToString() + "?OrdenGlobal=" + Conversions.ToString(iOrdenGlobal) + "?Padre=Yo";
 				}
 				
@@ -254,7 +254,7 @@ public class MainClass : System.Windows.Forms.Form
 				// not relative to the group check box.
 				btnBoton.Location = new Point(checked(chkBoxBarra.Left + chkBoxBarra.Width + 5), chkBoxBarra.Top);
 				
-				btnBoton.BackgroundImage = Image.FromFile(AppPath + "\\interface\\imagenes\\arriba.png");
+				btnBoton.BackgroundImage = Image.FromFile(AppPath + "/interface/imagenes/arriba.png");
 				
 				btnBoton.BackgroundImageLayout = ImageLayout.Stretch;
 				
@@ -272,7 +272,7 @@ public class MainClass : System.Windows.Forms.Form
 				btnBoton.Visible = true;
 				btnBoton.Location = NewLocation = new Point(checked(chkBoxBarra.Left + chkBoxBarra.Width + 5), chkBoxBarra.Top + 27);
 				
-				btnBoton.BackgroundImage = Image.FromFile(AppPath + "\\interface\\imagenes\\abajo.png");
+				btnBoton.BackgroundImage = Image.FromFile(AppPath + "/interface/imagenes/abajo.png");
 				
 				btnBoton.BackgroundImageLayout = ImageLayout.Stretch;
 				
@@ -395,7 +395,7 @@ public class MainClass : System.Windows.Forms.Form
 							btnBoton.Visible = true;
 							btnBoton.Location = new Point(665, chkBoxBarra.Top);
 							
-							btnBoton.BackgroundImage = Image.FromFile(AppPath + "\\interface\\imagenes\\arriba.png");
+							btnBoton.BackgroundImage = Image.FromFile(AppPath + "/interface/imagenes/arriba.png");
 							
 							btnBoton.BackgroundImageLayout = ImageLayout.Stretch;
 							
@@ -415,7 +415,7 @@ public class MainClass : System.Windows.Forms.Form
 							btnBoton.Visible = true;
 							btnBoton.Location = new Point(665, checked(chkBoxBarra.Top + 27));
 							
-							btnBoton.BackgroundImage = Image.FromFile(AppPath + "\\interface\\imagenes\\abajo.png");
+							btnBoton.BackgroundImage = Image.FromFile(AppPath + "/interface/imagenes/abajo.png");
 							
 							btnBoton.BackgroundImageLayout = ImageLayout.Stretch;
 							
@@ -494,7 +494,7 @@ public class MainClass : System.Windows.Forms.Form
 			if (Conversion.Val(ObtieneValor(Conversions.ToString(((Button) sender).Tag), "Expand")) != 0)
 			{
 				((Button) sender).Tag = Strings.Replace(Conversions.ToString(((Button) sender).Tag), "?Expand=1", "?Expand=0", 1, -1, CompareMethod.Binary);
-				((Button) sender).BackgroundImage = Image.FromFile(AppPath + "\\interface\\imagenes\\abrirelemento.png");
+				((Button) sender).BackgroundImage = Image.FromFile(AppPath + "/interface/imagenes/abrirelemento.png");
 				// Mid from 10 removes the 9-character "btnExpand" prefix, which leaves the barra
 				// name.
 				gf.ExecSQL("UPDATE barras SET expand = 0 WHERE barra = '" + Strings.Mid(((Button) sender).Name, 10) + "' AND usuario = '" + EscapaSQL(txtUsuario.Text.Trim()) + "'", ConnectionString);
@@ -504,7 +504,7 @@ public class MainClass : System.Windows.Forms.Form
 			else
 			{
 				((Button) sender).Tag = Strings.Replace(Conversions.ToString(((Button) sender).Tag), "?Expand=0", "?Expand=1", 1, -1, CompareMethod.Binary);
-				((Button) sender).BackgroundImage = Image.FromFile(AppPath + "\\interface\\imagenes\\cerrarelemento.png");
+				((Button) sender).BackgroundImage = Image.FromFile(AppPath + "/interface/imagenes/cerrarelemento.png");
 				gf.ExecSQL("UPDATE barras SET expand = 1 WHERE barra = '" + Strings.Mid(((Button) sender).Name, 10) + "' AND usuario = '" + EscapaSQL(txtUsuario.Text.Trim()) + "'", ConnectionString);
 				LlenaDatosDeBarraPorCambioDeOrden(txtUsuario.Text.Trim());
 			}
@@ -1192,12 +1192,12 @@ public class MainClass : System.Windows.Forms.Form
 				btnBoton.Location = NewLocation = new Point(Label1.Left, Label1.Top + Label1.Height + 20 + ((btnBoton.Top + btnBoton.Height + 25) * intSaltoEn));
 				if (Conversion.Val(dts.Rows[i]["expand"].ToString()) != 0)
 				{
-					btnBoton.BackgroundImage = Image.FromFile(AppPath + "\\interface\\imagenes\\cerrarelemento.png");
+					btnBoton.BackgroundImage = Image.FromFile(AppPath + "/interface/imagenes/cerrarelemento.png");
 					btnBoton.Tag = "?Expand=" + dts.Rows[i]["expand"].ToString() + "?OrdenBarra=" + dts.Rows[i]["ordenTemporal"].ToString() + "?OrdenGlobal=" + Conversions.ToString(iOrdenGlobal) + "?Padre=Yo";
 				}
 				else
 				{
-					btnBoton.BackgroundImage = Image.FromFile(AppPath + "\\interface\\imagenes\\abrirelemento.png");
+					btnBoton.BackgroundImage = Image.FromFile(AppPath + "/interface/imagenes/abrirelemento.png");
 					btnBoton.Tag = "?Expand=" + dts.Rows[i]["expand"].ToString() + "?OrdenBarra=" + dts.Rows[i]["ordenTemporal"].ToString() + "?OrdenGlobal=" + Conversions.ToString(iOrdenGlobal) + "?Padre=Yo";
 				}
 				
@@ -1249,7 +1249,7 @@ public class MainClass : System.Windows.Forms.Form
 				btnBoton.Visible = true;
 				btnBoton.Location = new Point(checked(chkBoxBarra.Left + chkBoxBarra.Width + 5), chkBoxBarra.Top);
 				
-				btnBoton.BackgroundImage = Image.FromFile(AppPath + "\\interface\\imagenes\\arriba.png");
+				btnBoton.BackgroundImage = Image.FromFile(AppPath + "/interface/imagenes/arriba.png");
 				
 				btnBoton.BackgroundImageLayout = ImageLayout.Stretch;
 				
@@ -1267,7 +1267,7 @@ public class MainClass : System.Windows.Forms.Form
 				btnBoton.Visible = true;
 				btnBoton.Location = NewLocation = new Point(checked(chkBoxBarra.Left + chkBoxBarra.Width + 5), chkBoxBarra.Top + 27);
 				
-				btnBoton.BackgroundImage = Image.FromFile(AppPath + "\\interface\\imagenes\\abajo.png");
+				btnBoton.BackgroundImage = Image.FromFile(AppPath + "/interface/imagenes/abajo.png");
 				
 				btnBoton.BackgroundImageLayout = ImageLayout.Stretch;
 				
@@ -1387,7 +1387,7 @@ public class MainClass : System.Windows.Forms.Form
 							btnBoton.Visible = true;
 							btnBoton.Location = new Point(665, chkBoxBarra.Top);
 							
-							btnBoton.BackgroundImage = Image.FromFile(AppPath + "\\interface\\imagenes\\arriba.png");
+							btnBoton.BackgroundImage = Image.FromFile(AppPath + "/interface/imagenes/arriba.png");
 							
 							btnBoton.BackgroundImageLayout = ImageLayout.Stretch;
 							
@@ -1406,7 +1406,7 @@ public class MainClass : System.Windows.Forms.Form
 							btnBoton.Visible = true;
 							btnBoton.Location = new Point(665, checked(chkBoxBarra.Top + 27));
 							
-							btnBoton.BackgroundImage = Image.FromFile(AppPath + "\\interface\\imagenes\\abajo.png");
+							btnBoton.BackgroundImage = Image.FromFile(AppPath + "/interface/imagenes/abajo.png");
 							
 							btnBoton.BackgroundImageLayout = ImageLayout.Stretch;
 							
@@ -1984,7 +1984,7 @@ public class MainClass : System.Windows.Forms.Form
 		// btnBuscar
 		//
 		btnBuscar.BackColor = Color.Yellow;
-		btnBuscar.BackgroundImage = Image.FromFile(AppPath + "\\interface\\imagenes\\buscar.jpg");
+		btnBuscar.BackgroundImage = Image.FromFile(AppPath + "/interface/imagenes/buscar.jpg");
 		btnBuscar.BackgroundImageLayout = ImageLayout.Stretch;
 		btnBuscar.Location = new Point(356, 6);
 		btnBuscar.Name = "btnBuscar";
@@ -2006,7 +2006,7 @@ public class MainClass : System.Windows.Forms.Form
 		//
 		btnCopiar.BackColor = Color.White;
 		btnCopiar.Font = new Font("Microsoft Sans Serif", 10, FontStyle.Bold, GraphicsUnit.Point, ((byte) (0)));
-		btnCopiar.BackgroundImage = Image.FromFile(AppPath + "\\interface\\imagenes\\salidas.jpg");
+		btnCopiar.BackgroundImage = Image.FromFile(AppPath + "/interface/imagenes/salidas.jpg");
 		btnCopiar.BackgroundImageLayout = ImageLayout.Zoom;
 		btnCopiar.Location = new Point(830, 43);
 		btnCopiar.Name = "btnCopiar";
@@ -2021,7 +2021,7 @@ public class MainClass : System.Windows.Forms.Form
 		//
 		btnAgregarBarra.BackColor = Color.White;
 		btnAgregarBarra.Font = new Font("Microsoft Sans Serif", 10, FontStyle.Bold, GraphicsUnit.Point, ((byte) (0)));
-		btnAgregarBarra.BackgroundImage = Image.FromFile(AppPath + "\\interface\\imagenes\\mano.jpg");
+		btnAgregarBarra.BackgroundImage = Image.FromFile(AppPath + "/interface/imagenes/mano.jpg");
 		btnAgregarBarra.BackgroundImageLayout = ImageLayout.Zoom;
 		btnAgregarBarra.Location = new Point(830, 136);
 		btnAgregarBarra.Name = "btnAgregarBarra";
@@ -2036,7 +2036,7 @@ public class MainClass : System.Windows.Forms.Form
 		//
 		btnAgregarOpcion.BackColor = Color.White;
 		btnAgregarOpcion.Font = new Font("Microsoft Sans Serif", 12, FontStyle.Bold, GraphicsUnit.Point, ((byte) (0)));
-		btnAgregarOpcion.Image = Image.FromFile(AppPath + "\\interface\\imagenes\\agregar.jpg");
+		btnAgregarOpcion.Image = Image.FromFile(AppPath + "/interface/imagenes/agregar.jpg");
 		btnAgregarOpcion.ImageAlign = ContentAlignment.TopCenter;
 		btnAgregarOpcion.Location = new Point(830, 224);
 		btnAgregarOpcion.Name = "btnAgregarOpcion";
@@ -2051,7 +2051,7 @@ public class MainClass : System.Windows.Forms.Form
 		//
 		btnModificarBarra.BackColor = Color.White;
 		btnModificarBarra.Font = new Font("Microsoft Sans Serif", 12, FontStyle.Bold, GraphicsUnit.Point, ((byte) (0)));
-		btnModificarBarra.Image = Image.FromFile(AppPath + "\\interface\\imagenes\\informe.jpg");
+		btnModificarBarra.Image = Image.FromFile(AppPath + "/interface/imagenes/informe.jpg");
 		btnModificarBarra.ImageAlign = ContentAlignment.TopCenter;
 		btnModificarBarra.Location = new Point(830, 224);
 		btnModificarBarra.Name = "btnModificarBarra";
@@ -2067,7 +2067,7 @@ public class MainClass : System.Windows.Forms.Form
 		//
 		btnModificarOpcion.BackColor = Color.White;
 		btnModificarOpcion.Font = new Font("Microsoft Sans Serif", 12, FontStyle.Bold, GraphicsUnit.Point, ((byte) (0)));
-		btnModificarOpcion.Image = Image.FromFile(AppPath + "\\interface\\imagenes\\modificar.jpg");
+		btnModificarOpcion.Image = Image.FromFile(AppPath + "/interface/imagenes/modificar.jpg");
 		btnModificarOpcion.ImageAlign = ContentAlignment.TopCenter;
 		btnModificarOpcion.Location = new Point(830, 312);
 		btnModificarOpcion.Name = "btnModificarOpcion";
@@ -2083,7 +2083,7 @@ public class MainClass : System.Windows.Forms.Form
 		//
 		btnGuardar.BackColor = Color.White;
 		btnGuardar.Font = new Font("Microsoft Sans Serif", 12, FontStyle.Bold, GraphicsUnit.Point, ((byte) (0)));
-		btnGuardar.Image = Image.FromFile(AppPath + "\\interface\\imagenes\\modificar.jpg");
+		btnGuardar.Image = Image.FromFile(AppPath + "/interface/imagenes/modificar.jpg");
 		btnGuardar.ImageAlign = ContentAlignment.TopCenter;
 		btnGuardar.Location = new Point(830, 317);
 		btnGuardar.Name = "btnGuardar";
@@ -2098,7 +2098,7 @@ public class MainClass : System.Windows.Forms.Form
 		//
 		btnAceptar.BackColor = Color.White;
 		btnAceptar.Font = new Font("Microsoft Sans Serif", 12, FontStyle.Bold, GraphicsUnit.Point, ((byte) (0)));
-		btnAceptar.Image = Image.FromFile(AppPath + "\\interface\\imagenes\\aceptar.jpg");
+		btnAceptar.Image = Image.FromFile(AppPath + "/interface/imagenes/aceptar.jpg");
 		btnAceptar.ImageAlign = ContentAlignment.TopCenter;
 		btnAceptar.Location = new Point(830, 405);
 		btnAceptar.Name = "btnAceptar";
@@ -2113,7 +2113,7 @@ public class MainClass : System.Windows.Forms.Form
 		//
 		btnSalir.BackColor = Color.White;
 		btnSalir.Font = new Font("Microsoft Sans Serif", 12, FontStyle.Bold, GraphicsUnit.Point, ((byte) (0)));
-		btnSalir.Image = Image.FromFile(AppPath + "\\interface\\imagenes\\cancelar.jpg");
+		btnSalir.Image = Image.FromFile(AppPath + "/interface/imagenes/cancelar.jpg");
 		btnSalir.ImageAlign = ContentAlignment.TopCenter;
 		btnSalir.Location = new Point(830, 493);
 		btnSalir.Name = "btnSalir";

@@ -842,6 +842,10 @@ public class MainClass : Form
 			foreach (DataGridViewRow rw in dgvFormato.Rows) {
 				Console.WriteLine(r.Text);
 
+				string rz;
+				// The terminals run in parallel and share this one builder, so each row is built
+				// and sent whole before another terminal's row starts.
+				lock (sql) {
 				sql.Reset();
 				sql.CreateInsert("terminaltareas");
 				// Both mensaje and tipo take the row type ("formas" or "formatos"), guid takes the
@@ -852,7 +856,8 @@ public class MainClass : Form
 				sql.AddField("emisor", r.Text);
 				sql.AddField("guid", (dynamic)rw.Cells[0].Value);
 
-				var rz = sql.Exec();
+				rz = sql.Exec();
+				}
 				// Exec reports success only by returning the exact string "Ok.". The first failure
 				// stops the remaining rows for this terminal, while other terminals go on.
 				if (rz != "Ok.") {

@@ -103,7 +103,7 @@ public class MainClass
 					sql.CreateUpdate("terminales", Conversions.ToString("terminal = '" + sqlText(row_terminal["terminal"]) + "'"));
 					// On error the message itself becomes the status and ultimocontacto keeps its
 					// old value; only success refreshes the contact time.
-					if (msg.StartsWith("Error:"))
+					if (msg.StartsWith("Error"))
 						sql.AddField("status", msg);
 					else
 					{
@@ -206,8 +206,7 @@ public class MainClass
 			sQuery = sQuery + "usuhora = p.usuhora, ";
 			sQuery = sQuery + "vista = p.vista, ";
 			sQuery = sQuery + "Orden = p.Orden, ";
-			sQuery = sQuery + "nControl = p.nControl, ";
-			sQuery = sQuery + "imagen = p.imagen ";
+			sQuery = sQuery + "nControl = p.nControl ";
 			sQuery = sQuery + "FROM concxc p INNER JOIN( SELECT distinct t.guid FROM terminaltareas t ";
 			sQuery = sQuery + "WHERE tipo = '" + Conversions.ToString(nVersion) + "' AND mensaje = 'FPago' AND emisor = '" + sqlText(terminal["terminal"]) + "') As t2 ";
 			sQuery = sQuery + "ON p.clave_con = t2.guid  ";

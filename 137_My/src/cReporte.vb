@@ -88,7 +88,7 @@ Public Class cReporte
     ''' "y") give StatsTitles = "'A', 'B'". Values must not contain a single quote or a line break,
     ''' or the emitted script will not parse. Always returns 0.
     ''' </summary>
-    Public Function AddStat(statTitle As String, statValue As String, statDesc As String)
+    Public Function AddStat(statTitle As String, statValue As String, Optional statDesc As String = "")
         If StatsTitles = "" Then
             StatsTitles = StatsTitles + "'" + statTitle + "'"
         Else

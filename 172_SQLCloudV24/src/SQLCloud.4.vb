@@ -49,6 +49,10 @@ Partial Public Class SQLCloud
                 End If
 
                 Dim objSmtp As New System.Net.Mail.SmtpClient(Server)
+                If My.Settings.MailPickupDirectory <> "" Then ' the setting keeps mail in a folder (relative: to the program's) instead of sending it
+                    objSmtp.DeliveryMethod = SmtpDeliveryMethod.SpecifiedPickupDirectory
+                    objSmtp.PickupDirectoryLocation = Directory.CreateDirectory(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, My.Settings.MailPickupDirectory)).FullName
+                End If
                 objSmtp.UseDefaultCredentials = False
                 If userName.Trim.Length > 0 Then
                     Dim useAuth As New System.Net.NetworkCredential(userName, password)

@@ -250,6 +250,7 @@ static class TSql
             case "ISNULL": return Raw("ifnull(" + Args(kids, cx) + ")");
             case "LEN": case "LEFT": case "RIGHT": case "NEWID": return Raw("tsql_" + name.ToLowerInvariant() + "(" + Args(kids, cx) + ")");
             case "GETDATE": return Raw(Now);
+            case "SCHEMA_NAME": return Raw("'dbo'");
             case "SCOPE_IDENTITY": return Raw(cx.Identity());
             case "OBJECT_ID":
                 return Raw("(SELECT name FROM main.sqlite_master WHERE type IN ('table','view') AND name = tsql_objname("

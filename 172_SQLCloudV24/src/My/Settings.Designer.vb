@@ -177,6 +177,46 @@ Namespace My
                 Return CType(Me("AzureStorageConnectionString"),String)
             End Get
         End Property
+        <Global.System.Configuration.ApplicationScopedSettingAttribute(),  _
+         Global.System.Diagnostics.DebuggerNonUserCodeAttribute(),  _
+         Global.System.Configuration.DefaultSettingValueAttribute("")>  _
+        Public ReadOnly Property MailServer() As String
+            Get
+                Return CType(Me("MailServer"),String)
+            End Get
+        End Property
+        <Global.System.Configuration.ApplicationScopedSettingAttribute(),  _
+         Global.System.Diagnostics.DebuggerNonUserCodeAttribute(),  _
+         Global.System.Configuration.DefaultSettingValueAttribute("")>  _
+        Public ReadOnly Property MailFrom() As String
+            Get
+                Return CType(Me("MailFrom"),String)
+            End Get
+        End Property
+        <Global.System.Configuration.ApplicationScopedSettingAttribute(),  _
+         Global.System.Diagnostics.DebuggerNonUserCodeAttribute(),  _
+         Global.System.Configuration.DefaultSettingValueAttribute("")>  _
+        Public ReadOnly Property MailPassword() As String
+            Get
+                Return CType(Me("MailPassword"),String)
+            End Get
+        End Property
+        <Global.System.Configuration.ApplicationScopedSettingAttribute(),  _
+         Global.System.Diagnostics.DebuggerNonUserCodeAttribute(),  _
+         Global.System.Configuration.DefaultSettingValueAttribute("")>  _
+        Public ReadOnly Property MailPickupDirectory() As String
+            Get
+                Return CType(Me("MailPickupDirectory"),String)
+            End Get
+        End Property
+        <Global.System.Configuration.ApplicationScopedSettingAttribute(),  _
+         Global.System.Diagnostics.DebuggerNonUserCodeAttribute(),  _
+         Global.System.Configuration.DefaultSettingValueAttribute("")>  _
+        Public ReadOnly Property WebSocketsServer() As String
+            Get
+                Return CType(Me("WebSocketsServer"),String)
+            End Get
+        End Property
     End Class
 End Namespace
 
