@@ -131,7 +131,10 @@ Public Class CloudTests
         Dim pdf = Path.Combine(Path.GetTempPath, marca & ".pdf")
         IO.File.WriteAllText(pdf, "pdf")
         Assert.Equal("Ok.", sq.enviaCorreo("FenriBex POS", "cliente@example.com", "Cliente", "Estado de cuenta " & marca, "<h4>Hola</h4>", True, pdf, ""))
-        Assert.Contains(Directory.GetFiles(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "mail")), Function(f) IO.File.ReadAllText(f).Contains(marca))
+        Dim eml = Directory.GetFiles(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "mail")).Single(Function(f) IO.File.ReadAllText(f).Contains("Subject: Estado de cuenta " & marca))
+        Assert.Contains("filename=" & marca & ".pdf", IO.File.ReadAllText(eml))
+        IO.File.Delete(eml)
+        IO.File.Delete(pdf)
 
         Dim pos = GetType(SQLCloud).GetNestedType("POS", BindingFlags.NonPublic)
         Assert.Equal("Ok.", pos.GetMethod("SendMessageWA").Invoke(Activator.CreateInstance(pos), {"cuenta", "llave", "trick", "5215550000000", marca, "", ""}))

@@ -316,8 +316,7 @@ Public Class MainClass
 					Return False
 				End If
 				'Ok, creamos el indice
-				If sqlite.SQLExec("IF NOT EXISTS(SELECT * FROM sys.indexes WHERE OBJECT_NAME(OBJECT_ID) =N'cobdetacumulada' AND name = 'cobdetacumulada_rfc_guid_puid_unique')" & _
-				"CREATE UNIQUE INDEX [cobdetacumulada_rfc_guid_puid_unique] ON [cobdetacumulada]([rfc]  ASC,[guid]  ASC,[puid]  ASC)") <> "Ok." Then
+				If sqlite.SQLExec("CREATE UNIQUE INDEX [cobdetacumulada_rfc_guid_puid_unique] ON [cobdetacumulada]([rfc]  ASC,[guid]  ASC,[puid]  ASC)") <> "Ok." Then
 					Return False
 				End If
 			End If

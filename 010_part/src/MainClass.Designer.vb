@@ -53,7 +53,7 @@ Partial Class MainClass
         '
         'mnuEnviar
         '
-        Me.mnuEnviar.Image = System.Drawing.Image.FromFile(AppPath + "\interface\imagenes\aceptar.jpg")
+        Me.mnuEnviar.Image = System.Drawing.Image.FromFile(AppPath + "/interface/imagenes/aceptar.jpg")
         Me.mnuEnviar.ImageTransparentColor = System.Drawing.Color.Magenta
         Me.mnuEnviar.Name = "mnuEnviar"
         Me.mnuEnviar.Size = New System.Drawing.Size(87, 34)
@@ -66,7 +66,7 @@ Partial Class MainClass
         '
         'mnuCancelar
         '
-        Me.mnuCancelar.Image = System.Drawing.Image.FromFile(AppPath + "\interface\imagenes\cancelar.jpg")
+        Me.mnuCancelar.Image = System.Drawing.Image.FromFile(AppPath + "/interface/imagenes/cancelar.jpg")
         Me.mnuCancelar.ImageTransparentColor = System.Drawing.Color.Magenta
         Me.mnuCancelar.Name = "mnuCancelar"
         Me.mnuCancelar.Size = New System.Drawing.Size(106, 34)
@@ -143,7 +143,7 @@ Partial Class MainClass
         '
         'PictureBox1
         '
-        Me.PictureBox1.Image = System.Drawing.Image.FromFile(AppPath + "\interface\imagenes\correo.png")
+        Me.PictureBox1.Image = System.Drawing.Image.FromFile(AppPath + "/interface/imagenes/correo.png")
         Me.PictureBox1.Location = New System.Drawing.Point(15, 120)
         Me.PictureBox1.Name = "PictureBox1"
         Me.PictureBox1.Size = New System.Drawing.Size(79, 66)
@@ -155,7 +155,7 @@ Partial Class MainClass
         '
         Me.btnAceptar.BackColor = System.Drawing.Color.White
         Me.btnAceptar.Font = New System.Drawing.Font("Microsoft Sans Serif", 12.0!, System.Drawing.FontStyle.Bold, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
-        Me.btnAceptar.Image = System.Drawing.Image.FromFile(AppPath + "\interface\imagenes\aceptar.jpg")
+        Me.btnAceptar.Image = System.Drawing.Image.FromFile(AppPath + "/interface/imagenes/aceptar.jpg")
         Me.btnAceptar.Location = New System.Drawing.Point(109, 150)
         Me.btnAceptar.Name = "btnAceptar"
         Me.btnAceptar.Size = New System.Drawing.Size(120, 83)
@@ -167,7 +167,7 @@ Partial Class MainClass
         '
         Me.btnSalir.BackColor = System.Drawing.Color.White
         Me.btnSalir.Font = New System.Drawing.Font("Microsoft Sans Serif", 12.0!, System.Drawing.FontStyle.Bold, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
-        Me.btnSalir.Image = System.Drawing.Image.FromFile(AppPath + "\interface\imagenes\cancelar.jpg")
+        Me.btnSalir.Image = System.Drawing.Image.FromFile(AppPath + "/interface/imagenes/cancelar.jpg")
         Me.btnSalir.Location = New System.Drawing.Point(253, 150)
         Me.btnSalir.Name = "btnSalir"
         Me.btnSalir.Size = New System.Drawing.Size(120, 83)

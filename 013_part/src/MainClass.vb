@@ -219,7 +219,7 @@ Public Class MainClass
         ' Accents are removed first because saved days are written "Miércoles" and "Sábado", while
         ' the checks below look for the plain spelling. Only lowercase vowels are handled, and
         ' boxes are only checked here, never cleared.
-        strDato = QuitaAcentos(strDato)
+        strDato = QuitaAcentos(strDato) & ""
         If strDato.IndexOf("Lunes") >= 0 Then chkLunes.Checked = True
         If strDato.IndexOf("Martes") >= 0 Then chkMartes.Checked = True
         If strDato.IndexOf("Miercoles") >= 0 Then chkMiercoles.Checked = True

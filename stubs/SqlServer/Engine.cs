@@ -13,7 +13,7 @@ sealed class ResultSet { public List<Col> Cols = new(); public List<object[]> Ro
 sealed class Done { public byte Cmd; public long Count; public bool HasCount; }
 sealed class Env { public byte Type; public byte[] New, Old; }
 
-sealed class Session : IDisposable
+sealed partial class Session : IDisposable
 {
     public static string DataDir, SchemaPath;
     public static bool Log;
@@ -33,9 +33,9 @@ sealed class Session : IDisposable
     public Session(string db)
     {
         Db = string.IsNullOrWhiteSpace(db) ? "master" : db;
-        cx = new TSql.Ctx { Identity = () => identity?.ToString(Inv) ?? "NULL" };
+        cx = new TSql.Ctx { Identity = () => identity?.ToString(Inv) ?? "NULL", Linked = LinkedSchema };
         Directory.CreateDirectory(DataDir);
-        string file = Path.Combine(DataDir, Regex.Replace(Db.ToLowerInvariant(), "[^a-z0-9_.-]", "_") + ".sqlite");
+        string file = FileOf(Db);
         lock (CreateLock)
         {
             bool fresh = !File.Exists(file);
@@ -79,6 +79,7 @@ sealed class Session : IDisposable
                 + "lower(CASE WHEN instr(p.type, '(') > 0 THEN substr(p.type, 1, instr(p.type, '(') - 1) ELSE p.type END) AS DATA_TYPE, CASE p.\"notnull\" WHEN 1 THEN 'NO' ELSE 'YES' END AS IS_NULLABLE "
                 + $"FROM main.sqlite_master m JOIN pragma_table_info(m.name) p WHERE m.type = 'table' AND {muser}" })
             Exec("CREATE TEMP VIEW " + v);
+        ConnectLinked();
     }
 
     public void Dispose() { conn?.Dispose(); conn = null; }
@@ -183,10 +184,14 @@ sealed class Session : IDisposable
                 }
                 break;
             case "SELECT": case "INSERT": case "UPDATE": case "DELETE": case "WITH": break;
-            case "DECLARE": case "EXEC": case "EXECUTE": case "PRINT": case "RETURN": case "TRUNCATE": case "USE": case "WHILE": case "MERGE": case "SAVE":
+            case "EXEC": case "EXECUTE":
+                if (LinkedProc(l)) { outs.Add(new Done()); return; }
+                throw SqlError.Unsupported("the statement " + l[0].Text);
+            case "DECLARE": case "PRINT": case "RETURN": case "TRUNCATE": case "USE": case "WHILE": case "MERGE": case "SAVE":
                 throw SqlError.Unsupported("the statement " + l[0].Text);
             default: throw SqlError.Syntax(l[0].Text);
         }
+        if (w == "UPDATE") l = TSql.Update(l);
         var nodes = TSql.Dml(l, cx);
         var res = Run(TSql.Render(nodes), out int changes);
         if (res != null)

@@ -27,7 +27,7 @@ sealed class SqlError : Exception
 
 sealed class Stmt { public string Kind; public List<Node> Nodes; public Stmt Then, Else; public List<Stmt> Body; }
 
-static class TSql
+static partial class TSql
 {
     static readonly Node Nil = new(K.Op, "");
     static Node At(List<Node> l, int i) => i >= 0 && i < l.Count ? l[i] : Nil;
@@ -200,7 +200,7 @@ static class TSql
     }
 
     // ---- expressions and DML ----
-    public sealed class Ctx { public Func<string> Identity; }
+    public sealed class Ctx { public Func<string> Identity; public Func<string, string, string> Linked; }
 
     static readonly HashSet<string> Hints = new(StringComparer.OrdinalIgnoreCase)
     { "NOLOCK", "READUNCOMMITTED", "UPDLOCK", "ROWLOCK", "HOLDLOCK", "READPAST", "TABLOCK", "TABLOCKX", "PAGLOCK", "XLOCK", "NOWAIT" };
@@ -212,6 +212,7 @@ static class TSql
         for (int i = 0; i < src.Count; i++)
         {
             var n = src[i];
+            if (FourPart(src, i, cx, out var linked, out int used)) { a.Add(linked); i += used; continue; }
             if ((n.Is("dbo") || (n.Kind == K.QId && n.Text.Equals("dbo", StringComparison.OrdinalIgnoreCase))) && At(src, i + 1).IsOp(".")) { i++; continue; }
             if ((n.Is("sys") || n.Is("INFORMATION_SCHEMA")) && At(src, i + 1).IsOp(".") && At(src, i + 2).IsName)
             { a.Add(new Node(K.Word, (n.Text + "_" + src[i + 2].Text).ToLowerInvariant())); i += 2; continue; }
