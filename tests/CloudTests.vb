@@ -9,19 +9,6 @@ Imports Microsoft.WindowsAzure.Storage.Table
 Public Class CloudTests
     Private Const Cuenta As String = "CLOUDTEST"
 
-    ''' <summary>The program's settings (SQLCloudV24.My.MySettings) as the tests' .config gives them. Inside xunit's
-    ''' AppDomain Mono's settings provider does not read that file, so they are handed on to My.Settings too.</summary>
-    Private Shared ReadOnly Ajustes As Dictionary(Of String, String) = LeeAjustes()
-
-    Private Shared Function LeeAjustes() As Dictionary(Of String, String)
-        Dim d = XDocument.Load(AppDomain.CurrentDomain.SetupInformation.ConfigurationFile).Descendants("SQLCloudV24.My.MySettings").Elements("setting").ToDictionary(Function(e) e.@name, Function(e) e.<value>.Value)
-        Dim s = CType(GetType(SQLCloud).Assembly.GetType("SQLCloudV24.My.MySettings").GetProperty("Default").GetValue(Nothing), ApplicationSettingsBase)
-        For Each a In d
-            s(a.Key) = a.Value
-        Next
-        Return d
-    End Function
-
     Private Shared Function Tabla(nombre As String) As CloudTable
         Dim t = CloudStorageAccount.Parse(Ajustes("AzureStorageConnectionString")).CreateCloudTableClient().GetTableReference(nombre)
         t.CreateIfNotExists()

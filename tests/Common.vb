@@ -5,6 +5,20 @@ Public Module Common
     Public ReadOnly AppPath As String = Path.GetFullPath(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "..", "..", "out"))
     Public ReadOnly ConnectionString As String = ConfigurationManager.AppSettings("ConnectionString")
 
+    ''' <summary>The program's settings (SQLCloudV24.My.MySettings) as the tests' .config gives them. Inside xunit's
+    ''' AppDomain Mono's settings provider does not read that file, so they are handed on to My.Settings too.</summary>
+    Public ReadOnly Ajustes As Dictionary(Of String, String) = LeeAjustes()
+
+    Private Function LeeAjustes() As Dictionary(Of String, String)
+        Dim d = XDocument.Load(AppDomain.CurrentDomain.SetupInformation.ConfigurationFile).Descendants("SQLCloudV24.My.MySettings").Elements("setting").ToDictionary(Function(e) e.@name, Function(e) e.<value>.Value)
+        Dim s = CType(GetType(SQLCloud).Assembly.GetType("SQLCloudV24.My.MySettings").GetProperty("Default").GetValue(Nothing), ApplicationSettingsBase)
+        For Each a In d
+            s(a.Key) = a.Value
+        Next
+        Return d
+    End Function
+
+
     ''' <summary>Runs SQL with its values as parameters (@p0, @p1, ...) and returns what it reads.</summary>
     Public Function Db(sql As String, ParamArray values As Object()) As DataTable
         Dim t As New DataTable
