@@ -217,7 +217,7 @@ CREATE TABLE visitaDeProveedores (
     proveedor nvarchar(20) NULL,
     fecha nvarchar(8) NULL,
     horaVisita nvarchar(20) NULL,
-    realizoLaVisita int NULL,
+    realizoLaVisita int NULL DEFAULT 0,
     usuario nvarchar(20) NULL,
     usufecha nvarchar(8) NULL,
     usuhora nvarchar(20) NULL

@@ -14,8 +14,16 @@ Public Class Part006Tests
         Db("DELETE FROM DCConfiguracion WHERE Account LIKE 'T006%'")
     End Sub
 
-    ' 123's proxy, which the host finds beside it in AppPath; this process starts elsewhere.
-    Private Shared ReadOnly Proxy As Type = Reflection.Assembly.LoadFrom(Path.Combine(AppPath, "wsDeliverMessage.dll")).GetType("wsDeliverMessage.DeliverMessage")
+    ' 123's proxy, which the host finds beside it in AppPath (this process starts elsewhere), with its address
+    ' handed on from the tests' .config as Common does for SQLCloudV24's settings.
+    Private Shared ReadOnly Proxy As Type = Carga()
+
+    Private Shared Function Carga() As Type
+        Dim a = Reflection.Assembly.LoadFrom(Path.Combine(AppPath, "wsDeliverMessage.dll"))
+        Dim s = CType(a.GetType("wsDeliverMessage.My.MySettings").GetProperty("Default").GetValue(Nothing), Configuration.ApplicationSettingsBase)
+        s("wsDeliverMessage_DeliverMessage") = XDocument.Load(AppDomain.CurrentDomain.SetupInformation.ConfigurationFile).Descendants("wsDeliverMessage.My.MySettings").<setting>.<value>.Value
+        Return a.GetType("wsDeliverMessage.DeliverMessage")
+    End Function
 
     ' One WhatsApp text of the account through 123's proxy: a transaction of the account.
     Private Shared Sub Envia(cuenta As String)

@@ -13,18 +13,11 @@ Public Class Part011Tests
         Db("DELETE FROM secciones WHERE seccion LIKE 'P011%'")
     End Sub
 
-    ' Shows the picker as Main does; pick drives it once it is on screen. The icons are the install's
-    ' AppPath\images\*.png; Mono's GDI+ opens the path as written, so under AppPath + "/" its name
-    ' holds the backslashes.
+    ' Shows the picker as Main does; pick drives it once it is on screen.
     Private Shared Function Run(pick As Action(Of Form)) As Object
-        For Each icono In {"FumarP.png", "noFumarP.png"}
-            Using b As New Drawing.Bitmap(8, 8)
-                b.Save(Path.Combine(AppPath, "\images\" & icono), Drawing.Imaging.ImageFormat.Png)
-            End Using
-        Next
         Dim f As Object = Activator.CreateInstance(Reflection.Assembly.LoadFile(Path.Combine(AppPath, "SourceScript", "RES_SECCIONES.dll")).GetType("MainClass"))
         f.ConnectionString = ConnectionString
-        f.AppPath = AppPath & "/"
+        f.AppPath = AppPath
         AddHandler CType(f, Form).Shown, Sub(s, e) pick(CType(s, Form))
         f.Main()
         Return f

@@ -90,10 +90,10 @@ Public Class MainClass
                 If row("fumar") Then
                     ' A missing image file throws, the remaining rows are skipped, and the error
                     ' is only logged.
-                    Me.Controls("btnSeccion" & i).BackgroundImage = Image.FromFile(AppPath + "\images\FumarP.png")
+                    Me.Controls("btnSeccion" & i).BackgroundImage = Image.FromFile(AppPath + "/images/FumarP.png")
                     Me.Controls("btnSeccion" & i).BackgroundImageLayout = ImageLayout.Zoom
                 Else
-                    Me.Controls("btnSeccion" & i).BackgroundImage = Image.FromFile(AppPath + "\images\noFumarP.png")
+                    Me.Controls("btnSeccion" & i).BackgroundImage = Image.FromFile(AppPath + "/images/noFumarP.png")
                     Me.Controls("btnSeccion" & i).BackgroundImageLayout = ImageLayout.Zoom
                 End If
                 Me.Controls("btnSeccion" & i).Visible = True

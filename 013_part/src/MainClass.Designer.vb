@@ -145,7 +145,7 @@ Partial Class MainClass
         '
         Me.btnSalir.BackColor = System.Drawing.Color.White
         Me.btnSalir.Font = New System.Drawing.Font("Microsoft Sans Serif", 12.0!, System.Drawing.FontStyle.Bold, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
-        Me.btnSalir.Image = System.Drawing.Image.FromFile(AppPath & "\interface\imagenes\cancelar.jpg")
+        Me.btnSalir.Image = System.Drawing.Image.FromFile(AppPath & "/interface/imagenes/cancelar.jpg")
         Me.btnSalir.ImageAlign = System.Drawing.ContentAlignment.TopCenter
         Me.btnSalir.Location = New System.Drawing.Point(437, 333)
         Me.btnSalir.Name = "btnSalir"
@@ -159,7 +159,7 @@ Partial Class MainClass
         '
         Me.btnAceptar.BackColor = System.Drawing.Color.White
         Me.btnAceptar.Font = New System.Drawing.Font("Microsoft Sans Serif", 12.0!, System.Drawing.FontStyle.Bold, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
-        Me.btnAceptar.Image = System.Drawing.Image.FromFile(AppPath & "\interface\imagenes\aceptar.jpg")
+        Me.btnAceptar.Image = System.Drawing.Image.FromFile(AppPath & "/interface/imagenes/aceptar.jpg")
         Me.btnAceptar.ImageAlign = System.Drawing.ContentAlignment.TopCenter
         Me.btnAceptar.Location = New System.Drawing.Point(145, 333)
         Me.btnAceptar.Name = "btnAceptar"

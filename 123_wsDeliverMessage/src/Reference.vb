@@ -39,7 +39,7 @@ Public Class DeliverMessage
         ' The default endpoint decides the credential mode. A local endpoint gets default
         ' credentials but stays unmarked, so a later Url change can undo them. A remote
         ' endpoint is marked as explicit, so the Url setter never touches credentials.
-        Me.Url = If(System.Configuration.ConfigurationManager.AppSettings("wsDeliverMessage_DeliverMessage"), "https://delivermessage.solberix.com/DeliverMessage.asmx")
+        Me.Url = My.MySettings.Default.wsDeliverMessage_DeliverMessage
         If (Me.IsLocalFileSystemWebService(Me.Url) = true) Then
             Me.UseDefaultCredentials = true
             Me.useDefaultCredentialsSetExplicitly = false

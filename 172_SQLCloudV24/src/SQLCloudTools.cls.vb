@@ -390,7 +390,7 @@ Public Class SQLCloudTools
         Catch ex As Exception
         End Try
         Try
-            Me.oExecInstance.SQLCloud = sqlcloud
+            Me.oExecInstance.SQLCloud = If(sqlcloud, New SQLCloud With {.AppPath = AppPath})
         Catch ex As Exception
         End Try
 

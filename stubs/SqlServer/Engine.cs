@@ -416,6 +416,8 @@ static class Fns
         c.CreateFunction<object, object, object, object>("tsql_str", (v, n, st) => N(v) == null ? null : StrConv(v, Convert.ToInt32(n), Convert.ToInt32(N(st) ?? -1L)), true);
         c.CreateFunction<object, object, object>("tsql_datetime", (v, st) => N(v) == null ? null
             : ParseDate(v, Convert.ToInt32(N(st) ?? -1L), out var d) ? Iso(d) : throw new InvalidOperationException("Conversion failed when converting date and/or time from character string."), true);
+        c.CreateFunction<string, object, object, object>("tsql_dateadd", (part, n, v) => N(v) == null || N(n) == null ? null
+            : ParseDate(v, -1, out var d) ? Iso(DateAdd(part, Convert.ToInt32(n), d)) : throw new InvalidOperationException("Conversion failed when converting date and/or time from character string."), true);
         // Text columns compare as SQL_Latin1_General_CP1_CI_AS does: any case, trailing spaces ignored; LIKE likewise.
         c.CreateCollation("TSQL", (x, y) => string.Compare(x.TrimEnd(' '), y.TrimEnd(' '), StringComparison.OrdinalIgnoreCase));
         c.CreateFunction<string, string, object>("like", (pat, v) => pat == null || v == null ? null : Like(pat, null).IsMatch(v), true);
@@ -504,6 +506,18 @@ static class Fns
     static readonly string[] Mdy = { "M/d/yyyy", "M/d/yyyy H:mm:ss", "M/d/yyyy h:mm:ss tt", "M/d/yyyy H:mm", "M-d-yyyy", "M/d/yy" };
 
     /// Reads a date in the forms SQL Server takes (style 103/104/105/3 day first, else month first).
+    static DateTime DateAdd(string part, int n, DateTime d) => part switch
+    {
+        "YEAR" or "YY" or "YYYY" => d.AddYears(n),
+        "MONTH" or "MM" or "M" => d.AddMonths(n),
+        "WEEK" or "WK" or "WW" => d.AddDays(7 * n),
+        "DAY" or "DD" or "D" or "DAYOFYEAR" or "DY" or "Y" or "WEEKDAY" or "DW" => d.AddDays(n),
+        "HOUR" or "HH" => d.AddHours(n),
+        "MINUTE" or "MI" or "N" => d.AddMinutes(n),
+        "SECOND" or "SS" or "S" => d.AddSeconds(n),
+        _ => throw new InvalidOperationException($"'{part}' is not a recognized dateadd option."),
+    };
+
     public static bool ParseDate(object v, int style, out DateTime d)
     {
         d = default;

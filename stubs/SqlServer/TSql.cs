@@ -221,6 +221,8 @@ static partial class TSql
                 var f = Func(n.Up, src[i + 1].Kids, cx);
                 if (f != null) { a.Add(f); i++; continue; }
             }
+            // UNION ALL (SELECT ...): SQLite takes a compound member without parentheses.
+            if (n.Kind == K.Group && (At(src, i - 1).Is("ALL") || At(src, i - 1).Is("UNION")) && n.Kids.Count > 0 && n.Kids[0].Is("SELECT")) { a.AddRange(Dml(n.Kids, cx)); continue; }
             if (n.Kind == K.Group)
             {
                 if (IsHint(n) && a.Count > 0 && a[^1].IsName) continue;
@@ -252,6 +254,12 @@ static partial class TSql
             case "LEN": case "LEFT": case "RIGHT": case "NEWID": return Raw("tsql_" + name.ToLowerInvariant() + "(" + Args(kids, cx) + ")");
             case "GETDATE": return Raw(Now);
             case "SCHEMA_NAME": return Raw("'dbo'");
+            case "DATEADD":
+                {
+                    var parts = Split(kids);
+                    if (parts.Count != 3 || parts[0].Count != 1) throw SqlError.Syntax("DATEADD");
+                    return Raw($"tsql_dateadd('{parts[0][0].Up}', {Args(parts[1], cx)}, {Args(parts[2], cx)})");
+                }
             case "SCOPE_IDENTITY": return Raw(cx.Identity());
             case "OBJECT_ID":
                 return Raw("(SELECT name FROM main.sqlite_master WHERE type IN ('table','view') AND name = tsql_objname("
