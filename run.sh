@@ -9,7 +9,7 @@ cd "$root"
 bash stubs/SqlServer/start.sh >/dev/null
 bash stubs/azurite.sh >/dev/null
 bash stubs/CloudServices/start.sh >/dev/null
-export PATH="$root/stubs/vbnc:$PATH" MONO_IOMAP=all
+export PATH="$root/stubs/vbnc:$PATH" MONO_IOMAP=all LANG=es_MX.UTF-8
 mono db/register/bin/register.exe "$root" >/dev/null
 cd out
 if [ -z "$DISPLAY" ]; then exec xvfb-run -a mono host.exe "$@"; else exec mono host.exe "$@"; fi

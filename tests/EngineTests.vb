@@ -36,6 +36,6 @@ Public Class EngineTests
         Dim tools As New SQLCloudTools
         Assert.Equal("Ok.", tools.RunAssembly(Fields, "T", Now, "", "U1", "E1", AppPath, ConnectionString, True, "?x"))
         Assert.Equal("U1|E1|?x|GlobalFunctions|True", tools.getReturnValue)
-        Assert.Contains("not declared", tools.RunAssembly(Fields.Replace("ReturnValue =", "NoDeclarado ="), "T", Now, "", "U1", "E1", AppPath, ConnectionString, True, ""))
+        Assert.Contains("NoDeclarado", tools.RunAssembly(Fields.Replace("ReturnValue =", "NoDeclarado ="), "T", Now, "", "U1", "E1", AppPath, ConnectionString, True, ""))
     End Sub
 End Class

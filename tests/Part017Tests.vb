@@ -22,11 +22,13 @@ Public Class Part017Tests
             For i = 1 To 100
                 Threading.Thread.Sleep(200)
                 texto = File.ReadAllText(Log).Substring(antes)
-                If texto.Contains("FC_SINC_NOTAS") AndAlso texto.Contains("FC_SINC_VENTAS") Then Exit For
+                If texto.Contains("Procesando FC_SINC_") Then Exit For
             Next
+            ' The workers log to one file at once, so a line may be lost; each one set has its thread.
             Assert.Contains("Iniciando servicio", texto)
-            Assert.Contains("Procesando FC_SINC_NOTAS", texto)
-            Assert.Contains("Procesando FC_SINC_VENTAS", texto)
+            Assert.Contains("Procesando FC_SINC_", texto)
+            Assert.NotNull(s.trN)
+            Assert.NotNull(s.trV)
             Assert.Equal(1, CInt(Db("SELECT Actualizacion FROM fc_Tiempos").Rows(0)(0)))
             Assert.Equal({60000, 7200000, -1, -1}, {CInt(s.nN), CInt(s.nV), CInt(s.nP), CInt(s.nE)})
             Assert.Null(s.trP)

@@ -418,6 +418,8 @@ static class Fns
             : ParseDate(v, Convert.ToInt32(N(st) ?? -1L), out var d) ? Iso(d) : throw new InvalidOperationException("Conversion failed when converting date and/or time from character string."), true);
         c.CreateFunction<string, object, object, object>("tsql_dateadd", (part, n, v) => N(v) == null || N(n) == null ? null
             : ParseDate(v, -1, out var d) ? Iso(DateAdd(part, Convert.ToInt32(n), d)) : throw new InvalidOperationException("Conversion failed when converting date and/or time from character string."), true);
+        c.CreateFunction<string, object, object, object>("tsql_datediff", (part, a, b) => N(a) == null || N(b) == null ? null
+            : ParseDate(a, -1, out var x) && ParseDate(b, -1, out var y) ? DateDiff(part, x, y) : throw new InvalidOperationException("Conversion failed when converting date and/or time from character string."), true);
         // Text columns compare as SQL_Latin1_General_CP1_CI_AS does: any case, trailing spaces ignored; LIKE likewise.
         c.CreateCollation("TSQL", (x, y) => string.Compare(x.TrimEnd(' '), y.TrimEnd(' '), StringComparison.OrdinalIgnoreCase));
         c.CreateFunction<string, string, object>("like", (pat, v) => pat == null || v == null ? null : Like(pat, null).IsMatch(v), true);
@@ -517,6 +519,20 @@ static class Fns
         "SECOND" or "SS" or "S" => d.AddSeconds(n),
         _ => throw new InvalidOperationException($"'{part}' is not a recognized dateadd option."),
     };
+
+    // The number of the part's boundaries crossed from x to y, as SQL Server counts them.
+    static long DateDiff(string part, DateTime x, DateTime y) => part switch
+    {
+        "YEAR" or "YY" or "YYYY" => y.Year - x.Year,
+        "MONTH" or "MM" or "M" => (y.Year - x.Year) * 12L + y.Month - x.Month,
+        "DAY" or "DD" or "D" or "DAYOFYEAR" or "DY" or "Y" => (long)(y.Date - x.Date).TotalDays,
+        "HOUR" or "HH" => (long)(Trunc(y, TimeSpan.TicksPerHour) - Trunc(x, TimeSpan.TicksPerHour)).TotalHours,
+        "MINUTE" or "MI" or "N" => (long)(Trunc(y, TimeSpan.TicksPerMinute) - Trunc(x, TimeSpan.TicksPerMinute)).TotalMinutes,
+        "SECOND" or "SS" or "S" => (long)(Trunc(y, TimeSpan.TicksPerSecond) - Trunc(x, TimeSpan.TicksPerSecond)).TotalSeconds,
+        _ => throw new InvalidOperationException($"'{part}' is not a recognized datediff option."),
+    };
+
+    static DateTime Trunc(DateTime d, long ticks) => new DateTime(d.Ticks - d.Ticks % ticks);
 
     public static bool ParseDate(object v, int style, out DateTime d)
     {

@@ -254,6 +254,12 @@ static partial class TSql
             case "LEN": case "LEFT": case "RIGHT": case "NEWID": return Raw("tsql_" + name.ToLowerInvariant() + "(" + Args(kids, cx) + ")");
             case "GETDATE": return Raw(Now);
             case "SCHEMA_NAME": return Raw("'dbo'");
+            case "DATEDIFF":
+                {
+                    var parts = Split(kids);
+                    if (parts.Count != 3 || parts[0].Count != 1) throw SqlError.Syntax("DATEDIFF");
+                    return Raw($"tsql_datediff('{parts[0][0].Up}', {Args(parts[1], cx)}, {Args(parts[2], cx)})");
+                }
             case "DATEADD":
                 {
                     var parts = Split(kids);
