@@ -1,7 +1,7 @@
-''' <summary>020_part: the receivables ageing web report (WR_COBRANZA_ANTIGUEDADSALDOS), uploaded to the account's blobs.</summary>
+''' <summary>020_part (WR_COBRANZA_ANTIGUEDADSALDOS): the receivables ageing web report, uploaded to the account's blobs.</summary>
 Public Class Part020Tests
     Private Shared Function Script() As Object
-        Dim s As Object = Activator.CreateInstance(Reflection.Assembly.LoadFile(Path.Combine(AppPath, "SourceScript", "020_part.dll")).GetType("MainClass"))
+        Dim s As Object = Activator.CreateInstance(Reflection.Assembly.LoadFile(Path.Combine(AppPath, "SourceScript", "WR_COBRANZA_ANTIGUEDADSALDOS.dll")).GetType("MainClass"))
         s.ConnectionString = ConnectionString
         s.AppPath = AppPath
         Return s
@@ -16,7 +16,7 @@ Public Class Part020Tests
         Try
             ' The host finds cReporte.dll beside it in AppPath; this process starts elsewhere.
             Reflection.Assembly.LoadFrom(Path.Combine(AppPath, "cReporte.dll"))
-            Assert.Equal("", RunScript("020_part"))
+            Assert.Equal("", RunScript("WR_COBRANZA_ANTIGUEDADSALDOS"))
             Assert.Contains("Autorizado: False", File.ReadAllText(log).Substring(antes))
         Finally
             Db("DELETE FROM cfd_datos WHERE usuarioAzure = 'C020USER'")
