@@ -9,6 +9,7 @@ cd "$root"
 bash stubs/SqlServer/start.sh >/dev/null
 bash stubs/azurite.sh >/dev/null
 bash stubs/CloudServices/start.sh >/dev/null
+bash stubs/SignalR/start.sh >/dev/null
 export PATH="$root/stubs/vbnc:$PATH" MONO_IOMAP=all LANG=es_MX.UTF-8
 mono db/register/bin/register.exe "$root" >/dev/null
 cd out

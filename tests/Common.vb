@@ -1,8 +1,9 @@
 Imports System.Configuration
+Imports System.Windows.Forms
 
 ''' <summary>What the tests share: the program's folder (AppPath), its database and a way to reach it.</summary>
 Public Module Common
-    Public ReadOnly AppPath As String = Path.GetFullPath(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "..", "..", "out"))
+    Public ReadOnly AppPath As String = Path.Combine(AppDomain.CurrentDomain.BaseDirectory.Substring(0, AppDomain.CurrentDomain.BaseDirectory.LastIndexOf(Path.DirectorySeparatorChar & "tests" & Path.DirectorySeparatorChar)), "out")
     Public ReadOnly ConnectionString As String = ConfigurationManager.AppSettings("ConnectionString")
 
     ''' <summary>The program's settings (SQLCloudV24.My.MySettings) as the tests' .config gives them. Inside xunit's
@@ -34,5 +35,42 @@ Public Module Common
     ''' <summary>Runs a script by name as the host does.</summary>
     Public Function RunScript(name As String, Optional parameters As String = "") As String
         Return New SQLCloudTools().RunFromDatabase(name, ConnectionString, parameters, "SUP", "CAJA1", AppPath, Nothing, ConnectionString)
+    End Function
+
+    ''' <summary>Runs a script as the host does while a timer stands in for the user: once the script's form
+    ''' (named formName) is up, fill drives it, from the form's own message loop, so that a message window it
+    ''' opens is driven too; any other form (the message window of MENSAJE, a dialog) is closed as a user
+    ''' would, and the text of each message window lands in mensajes.</summary>
+    Public Function RunDriving(script As String, parameters As String, formName As String, fill As Action(Of Form), Optional mensajes As List(Of String) = Nothing) As String
+        Dim hecho As Boolean
+        Using t As New Timer With {.Interval = 100}
+            AddHandler t.Tick, Sub()
+                                   For Each w In Application.OpenForms.Cast(Of Form).ToList
+                                       If w.Name <> formName Then
+                                           If w.Name = "MENSAJE" AndAlso mensajes IsNot Nothing Then mensajes.Add(w.Text & ": " & w.Controls("lblMensaje").Text)
+                                           w.Close()
+                                       ElseIf Not hecho Then
+                                           hecho = True
+                                           w.BeginInvoke(New MethodInvoker(Sub() fill(w)))
+                                       End If
+                                   Next
+                               End Sub
+            t.Start()
+            Return RunScript(script, parameters)
+        End Using
+    End Function
+
+    ''' <summary>Stands in for the user before the message windows of MENSAJE while it is not disposed: each
+    ''' one is read into mensajes ("Titulo: Mensaje") and closed with its Aceptar.</summary>
+    Public Function CierraMensajes(Optional mensajes As List(Of String) = Nothing) As IDisposable
+        Dim t As New Timer With {.Interval = 100}
+        AddHandler t.Tick, Sub()
+                               For Each w In Application.OpenForms.Cast(Of Form).Where(Function(x) x.Name = "MENSAJE").ToList
+                                   If mensajes IsNot Nothing Then mensajes.Add(w.Text & ": " & w.Controls("lblMensaje").Text)
+                                   w.Close()
+                               Next
+                           End Sub
+        t.Start()
+        Return t
     End Function
 End Module

@@ -41,7 +41,9 @@ Public Class Part006Tests
                                              drive(CType(s, Form))
                                              CType(CType(s, Form).Controls("cmdCerrar"), Button).PerformClick()
                                          End Sub
-        f.Main()
+        Using CierraMensajes()
+            f.Main()
+        End Using
     End Sub
 
     Private Shared Sub Guarda(w As Form, cuenta As String, comercio As String, telefono As String)

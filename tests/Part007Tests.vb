@@ -28,7 +28,9 @@ Public Class Part007Tests
         f.SQLBuilder = New SQLiteBuilder
         f.MyParameters = "?Usuario=SUP?Estacion=CAJA1?UsuarioBarra=T007"
         AddHandler CType(f, Form).Shown, Sub(s, e) drive(CType(s, Form))
-        f.Main()
+        Using CierraMensajes()
+            f.Main()
+        End Using
     End Sub
 
     Private Shared Sub Clic(w As Form, boton As String)

@@ -33,7 +33,9 @@ Public Class Part010Tests
                                              drive(CType(s, Form))
                                              CType(CType(s, Form).Controls("btnSalir"), Button).PerformClick()
                                          End Sub
-        f.Main()
+        Using CierraMensajes()
+            f.Main()
+        End Using
     End Sub
 
     Private Shared Function Recientes() As String()

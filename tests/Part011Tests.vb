@@ -19,7 +19,9 @@ Public Class Part011Tests
         f.ConnectionString = ConnectionString
         f.AppPath = AppPath
         AddHandler CType(f, Form).Shown, Sub(s, e) pick(CType(s, Form))
-        f.Main()
+        Using CierraMensajes()
+            f.Main()
+        End Using
         Return f
     End Function
 

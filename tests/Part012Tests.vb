@@ -24,7 +24,9 @@ Public Class Part012Tests
                                              fill(CType(s, Form))
                                              CType(s, Form).Close()
                                          End Sub
-        f.Main()
+        Using CierraMensajes()
+            f.Main()
+        End Using
         Return f
     End Function
 

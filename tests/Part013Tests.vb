@@ -21,12 +21,14 @@ Public Class Part013Tests
         f.AppPath = AppPath
         f.MyParameters = "?Usuario=SUP?Estacion=CAJA1?Proveedor=" & parametros & "?AniosDelRol=1"
         AddHandler CType(f, Form).Shown, Sub(s, e) fill(CType(s, Form))
-        f.Main()
+        Using CierraMensajes()
+            f.Main()
+        End Using
         Return f
     End Function
 
     Private Shared Function Fechas(proveedor As String) As List(Of String)
-        Return Db("SELECT fecha FROM visitaDeProveedores WHERE proveedor = @p0 ORDER BY fecha", proveedor).Rows.Cast(Of DataRow).Select(Function(r) CStr(r(0))).ToList
+        Return Db("SELECT fecha FROM visitaDeProveedores WHERE proveedor = @p0 ORDER BY fecha", proveedor).Rows.Cast(Of DataRow).Select(Function(r) CDate(r(0)).ToString("yyyyMMdd")).ToList
     End Function
 
     ' The dates on the given weekdays from today to the Saturday that ends the 52nd week.

@@ -12,24 +12,9 @@ Public Class Part014Tests
         Db("DELETE FROM r_subclasificacion WHERE subclasificacion LIKE 'P014%'")
     End Sub
 
-    ' Runs the script as the host does; once its form is up, fill drives it. Any other form (a
-    ' message the script shows through MENSAJE) is closed as a user would.
+    ' Runs the script as the host does; once its form is up, fill drives it.
     Private Shared Function Run(fill As Action(Of Form)) As String
-        Dim hecho As Boolean
-        Using t As New Timer With {.Interval = 100}
-            AddHandler t.Tick, Sub()
-                                   For Each w In Application.OpenForms.Cast(Of Form).ToList
-                                       If w.Name <> "ALTASUBCLASIF" Then
-                                           w.Close()
-                                       ElseIf Not hecho Then
-                                           hecho = True
-                                           fill(w)
-                                       End If
-                                   Next
-                               End Sub
-            t.Start()
-            Return RunScript("RES_SUBCLASIFICACION", "?clasificacion=P014 BEBIDAS")
-        End Using
+        Return RunDriving("RES_SUBCLASIFICACION", "?clasificacion=P014 BEBIDAS", "ALTASUBCLASIF", fill)
     End Function
 
     Private Shared Function Aceptar(w As Form, nombre As String) As Boolean

@@ -7,7 +7,9 @@ Public Class Part016Tests
         Dim f As Object = Activator.CreateInstance(Reflection.Assembly.LoadFile(Path.Combine(AppPath, "SourceScript", "NETNUMCUENTA.dll")).GetType("MainClass"))
         f.ConnectionString = ConnectionString
         AddHandler CType(f, Form).Shown, Sub(s, e) fill(CType(s, Form))
-        f.Main()
+        Using CierraMensajes()
+            f.Main()
+        End Using
         Return f
     End Function
 

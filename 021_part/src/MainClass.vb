@@ -166,7 +166,7 @@ Public Class MainClass
             look = i - var
             If look < dtVentasPC.Rows.Count And look >= 0 Then
                 If Not dtVentasPC.Rows.Count = 0 Then
-
+                    Descuento = 0
                     Dim dtDESC As DataTable = sql.SQLTable("SELECT descuento FROM r_cuentasPorComensal WHERE mesa = '" & Mesa & "' AND comensal = " & gf.Val2(dtVentasPC.Rows(i - var)("comensal")))
                     If dtDESC.Rows.Count > 0 Then
                         Descuento = Convert.ToInt32(gf.Val2(dtDESC.Rows(0)("descuento")))

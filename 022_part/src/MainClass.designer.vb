@@ -323,7 +323,7 @@ Partial Public Class MainClass
         'btnAdd
         '
         Me.btnAdd.BackColor = System.Drawing.Color.White
-        Me.btnAdd.Image = System.Drawing.Image.FromFile(AppPath & "\interface\imagenes\abrirelemento.png")
+        Me.btnAdd.Image = System.Drawing.Image.FromFile(AppPath & "/interface/imagenes/abrirelemento.png")
         Me.btnAdd.Location = New System.Drawing.Point(317, 313)
         Me.btnAdd.Name = "btnAdd"
         Me.btnAdd.Size = New System.Drawing.Size(52, 38)
@@ -346,7 +346,7 @@ Partial Public Class MainClass
         '
         Me.btnSalir.BackColor = System.Drawing.Color.White
         Me.btnSalir.Font = New System.Drawing.Font("Microsoft Sans Serif", 8.25!, System.Drawing.FontStyle.Bold, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
-        Me.btnSalir.Image = System.Drawing.Image.FromFile(AppPath & "\interface\imagenes\cancelar.jpg")
+        Me.btnSalir.Image = System.Drawing.Image.FromFile(AppPath & "/interface/imagenes/cancelar.jpg")
         Me.btnSalir.ImageAlign = System.Drawing.ContentAlignment.TopCenter
         Me.btnSalir.Location = New System.Drawing.Point(214, 418)
         Me.btnSalir.Name = "btnSalir"
@@ -360,7 +360,7 @@ Partial Public Class MainClass
         '
         Me.btnAceptar.BackColor = System.Drawing.Color.White
         Me.btnAceptar.Font = New System.Drawing.Font("Microsoft Sans Serif", 8.25!, System.Drawing.FontStyle.Bold, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
-        Me.btnAceptar.Image = System.Drawing.Image.FromFile(AppPath & "\interface\imagenes\aceptar.jpg")
+        Me.btnAceptar.Image = System.Drawing.Image.FromFile(AppPath & "/interface/imagenes/aceptar.jpg")
         Me.btnAceptar.ImageAlign = System.Drawing.ContentAlignment.TopCenter
         Me.btnAceptar.Location = New System.Drawing.Point(61, 418)
         Me.btnAceptar.Name = "btnAceptar"
@@ -373,7 +373,7 @@ Partial Public Class MainClass
         'btnBusqueda
         '
         Me.btnBusqueda.BackColor = System.Drawing.Color.Yellow
-        Me.btnBusqueda.BackgroundImage = System.Drawing.Image.FromFile(AppPath & "\interface\imagenes\buscar.png")
+        Me.btnBusqueda.BackgroundImage = System.Drawing.Image.FromFile(AppPath & "/interface/imagenes/buscar.png")
         Me.btnBusqueda.BackgroundImageLayout = System.Windows.Forms.ImageLayout.Stretch
         Me.btnBusqueda.Location = New System.Drawing.Point(203, 12)
         Me.btnBusqueda.Name = "btnBusqueda"

@@ -37,6 +37,8 @@ Partial Public Class MainClass
         ' txtOperacion starts as "+" and is hidden, so typed components add their rate. Only
         ' ModificaImpuesto can load a "-" from an existing row, and LimpiaControles does not reset
         ' it.
+        sUsuario = ObtieneParametro("Usuario")
+        sEstacion = ObtieneParametro("Estacion")
         bConfirmarCadaOperacion = True
         txtOperacion.Text = "+"
         'Sabotaje inicial

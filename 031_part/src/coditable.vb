@@ -43,6 +43,8 @@ Public Class coditable
     Sub New(cuentaBenefeciario As String, sGuid As String, numeroDeReferencia As String, monto As Decimal)
         Dim connectionString As Object
         connectionString = "DefaultEndpointsProtocol=https;AccountName=STORAGE_ACCOUNT_NAME;AccountKey=STORAGE_ACCOUNT_KEY"
+        ' The setting CoDiStorageConnectionString of the program's .config points the table at another account.
+        If Not String.IsNullOrEmpty(Configuration.ConfigurationManager.AppSettings("CoDiStorageConnectionString")) Then connectionString = Configuration.ConfigurationManager.AppSettings("CoDiStorageConnectionString")
         Me.storageAccount = CloudStorageAccount.Parse(connectionString)
         ' Create the table client
         tableClient = storageAccount.CreateCloudTableClient()

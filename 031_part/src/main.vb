@@ -199,6 +199,8 @@ Public Class MyCODI
         Try
             ' This is process-wide. Every later request sends its body without waiting for a
             ' 100-Continue reply.
+            ' The setting CoDiUrl of the program's .config points the service (the part before /api/) elsewhere.
+            If Not String.IsNullOrEmpty(System.Configuration.ConfigurationManager.AppSettings("CoDiUrl")) Then urlService = System.Configuration.ConfigurationManager.AppSettings("CoDiUrl") & urlService.Substring(urlService.IndexOf("/api/"))
             System.Net.ServicePointManager.Expect100Continue = False
             Dim res As String
 
@@ -246,9 +248,9 @@ Public Class MainClass
 
         End If
         Dim s2 As String
-        ' With AppPath empty, this path is \temp under the current drive root. That folder must
-        ' exist, or Save fails and an "Error: " string is returned.
-        s2 = createQR(AppPath + "\temp\" + sGuid + ".jpg", sRes)
+        ' The image goes to AppPath/Temp, with "/" and that case because the drawing library takes
+        ' the path as it is. That folder must exist, or Save fails and an "Error: " string is returned.
+        s2 = createQR(AppPath + "/Temp/" + sGuid + ".jpg", sRes)
 
         Console.WriteLine(s2)
 

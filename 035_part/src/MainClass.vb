@@ -11,6 +11,8 @@ Public Class MainClass
         Try
             sql.SetConnection(ConnectionString)
             sql_remote.SetConnection("Data Source=TCP:192.168.100.6,53100;Initial catalog=scriptsfenribex;User Id=sa;Password=<password>;Persist Security Info=True;")
+            ' The setting RemoteScriptsConnectionString of the program's .config points at another central server.
+            If Not String.IsNullOrEmpty(System.Configuration.ConfigurationManager.AppSettings("RemoteScriptsConnectionString")) Then sql_remote.SetConnection(System.Configuration.ConfigurationManager.AppSettings("RemoteScriptsConnectionString"))
             Dim tabla = sql_remote.SQLTable("SELECT * FROM formasdelta")
             For Each row As DataRow In tabla.Rows
                 ' Single quotes are doubled because this value is pasted into SQL string literals.

@@ -68,6 +68,13 @@ Partial Public Class MainClass
             Return ""
         End Try
     End Function
+    ''' <summary>
+    ''' The ticket's layout, handed to ReportesCLOUD.LoadReportByString: the program's ticket design
+    ''' mrt\Ticket2.mrt, whose data sources and variables are the ones GeneraTicket fills.
+    ''' </summary>
+    Function reportDesign() As String
+        Return IO.File.ReadAllText(AppPath & "\mrt\Ticket2.mrt")
+    End Function
     Sub LogErrorFile(ByVal sData As String)
         Dim fLogName As String
 

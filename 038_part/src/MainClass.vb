@@ -164,7 +164,7 @@ Partial Public Class MainClass
         InitializeComponent()
         sql.SetConnection(ConnectionString)
         dtpFechaFinal.Value = DateTime.Now
-        dtpFechaInicial.Value = DateTime.Now
+        dtpFechaInicial.Value = dtpFechaFinal.Value
 
         Dim dt As DataTable = sql.SQLTable("SELECT * FROM sucursal ORDER BY sucursal")
         For Each r As DataRow In dt.Rows

@@ -65,13 +65,13 @@ Public Class MainClass
 
     Private Sub Form10_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
         Call sql.SetConnection(ConnectionString)
-        listaPicture = AppPath & "\images\mesasN.png"
-        reservadoPicture = AppPath & "\images\mesaReservada.png"
-        enUsoPicture = AppPath & "\images\mesaEnUso.png"
-        suciaPicture = AppPath & "\images\mesaSuciaN.png"
-        derecha = AppPath & "\images\flechaR.png"
-        izquierda = AppPath & "\images\flechaL.png"
-        seccionN = AppPath & "\images\seccionesN.png"
+        listaPicture = AppPath & "/images/mesasN.png"
+        reservadoPicture = AppPath & "/images/mesaReservada.png"
+        enUsoPicture = AppPath & "/images/mesaEnUso.png"
+        suciaPicture = AppPath & "/images/mesaSuciaN.png"
+        derecha = AppPath & "/images/flechaR.png"
+        izquierda = AppPath & "/images/flechaL.png"
+        seccionN = AppPath & "/images/seccionesN.png"
         Me.BackColor = Color.FromArgb(255, 255, 255)
         Call CargarDatos()
     End Sub

@@ -31,11 +31,8 @@ Public Class MainClass
 
     Private Sub Boton_Click(sender As Object, e As EventArgs)
         Dim btn As Windows.Forms.Button = DirectCast(sender, Windows.Forms.Button)
-        ' clAt returns how many "%" the text holds, here 1, so Mid keeps only the first character:
-        ' "20% de descuento" gives "2".
-        Descuento = Mid(btn.Text, 1, Me.clAt("%", btn.Text))
-        ' That digit times 10 becomes the percent, so "2" gives 20 and "5" gives 50.
-        Descuento = Descuento * 10
+        ' The percent is the number before "%": "20% de descuento" gives 20, "100% de descuento" 100.
+        Descuento = Mid(btn.Text, 1, InStr(btn.Text, "%") - 1)
         Console.WriteLine(Descuento)
         ReturnValue = Me.gf.Val2(Descuento)
         Me.Close()
@@ -52,7 +49,7 @@ Public Class MainClass
                 AddHandler btn.Click, AddressOf Boton_Click
             End If
         Next
-        ' Boton_Click reads the digit before "%" from these texts, so each text must start with
+        ' Boton_Click reads the number before "%" from these texts, so each text must start with
         ' it.
         btnDesc1.Text = "0% (Sin descuento)"
         btnDesc2.Text = "20% de descuento"

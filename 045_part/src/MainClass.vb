@@ -96,6 +96,7 @@ Public Class MainClass
                 ' orders.
                 ids = ""
                 cantidadIDs = 0
+                indice = 0
                 mensaje = ""
                 staxt = ""
                 seleccion = ""

@@ -165,7 +165,7 @@ Partial Class MainClass
         'buttonTeclado
         '
         Me.buttonTeclado.Font = New System.Drawing.Font("Microsoft Sans Serif", 8.0!, System.Drawing.FontStyle.Bold, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
-        Me.buttonTeclado.Image = System.Drawing.Image.FromFile(Me.AppPath + "\interface\imagenes\tecladonumericoc.jpg")
+        Me.buttonTeclado.Image = System.Drawing.Image.FromFile(Me.AppPath + "/interface/imagenes/tecladonumericoc.jpg")
         Me.buttonTeclado.ImageAlign = System.Drawing.ContentAlignment.TopCenter
         Me.buttonTeclado.Location = New System.Drawing.Point(512, 239)
         Me.buttonTeclado.Name = "buttonTeclado"

@@ -42,6 +42,7 @@ Public Class MainClass
             Exit Sub
         End If
 
+        ValidaTabla()
         enviaUsuario(cNull(dt.Rows(0)("areadenegocio")))
         ' This line is also logged when enviaUsuario stopped early, because enviaUsuario logs its
         ' own errors and reports nothing back.
@@ -218,6 +219,7 @@ Public Class MainClass
         End If
         dt = sq.SQLSelectAsDataTable("SELECT name FROM sqlite_master WHERE TYPE='table' AND name='RV_Usuarios'")
         If dt.Rows.Count = 0 Then
+            sSql = ""
             sSql += "CREATE TABLE IF NOT EXISTS RV_Usuarios("
             sSql += "usuario TEXT,"
             sSql += "nombre TEXT,"
@@ -235,6 +237,7 @@ Public Class MainClass
         End If
         dt = sq.SQLSelectAsDataTable("SELECT name FROM sqlite_master WHERE TYPE='table' AND name='RV_image'")
         If dt.Rows.Count = 0 Then
+            sSql = ""
             sSql += "CREATE TABLE IF NOT EXISTS RV_image("
             sSql += "usuario TEXT,"
             sSql += "image TEXT,"

@@ -46,7 +46,7 @@ Partial Class MainClass
         '
         Me.btnCancelar.BackColor = System.Drawing.Color.White
         Me.btnCancelar.Font = New System.Drawing.Font("Microsoft Sans Serif", 8.25!, System.Drawing.FontStyle.Bold, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
-        Me.btnCancelar.Image = System.Drawing.Image.FromFile(Me.AppPath & "\interface\imagenes\cancelar.jpg")
+        Me.btnCancelar.Image = System.Drawing.Image.FromFile(Me.AppPath & "/interface/imagenes/cancelar.jpg")
         Me.btnCancelar.ImageAlign = System.Drawing.ContentAlignment.TopCenter
         Me.btnCancelar.Location = New System.Drawing.Point(439, 334)
         Me.btnCancelar.Name = "btnCancelar"
@@ -60,7 +60,7 @@ Partial Class MainClass
         '
         Me.btnAceptar.BackColor = System.Drawing.Color.White
         Me.btnAceptar.Font = New System.Drawing.Font("Microsoft Sans Serif", 8.25!, System.Drawing.FontStyle.Bold, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
-        Me.btnAceptar.Image = System.Drawing.Image.FromFile(Me.AppPath & "\interface\imagenes\aceptar.jpg")
+        Me.btnAceptar.Image = System.Drawing.Image.FromFile(Me.AppPath & "/interface/imagenes/aceptar.jpg")
         Me.btnAceptar.ImageAlign = System.Drawing.ContentAlignment.TopCenter
         Me.btnAceptar.Location = New System.Drawing.Point(182, 334)
         Me.btnAceptar.Name = "btnAceptar"

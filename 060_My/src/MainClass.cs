@@ -112,7 +112,7 @@ public class MainClass
                         sql.CreateUpdate("terminales", Conversions.ToString(Operators.ConcatenateObject(Operators.ConcatenateObject("terminal = '", SqlQuote(dataRow["terminal"])), "'")));
                         // A terminal that failed keeps its previous ultimocontacto. Only success
                         // refreshes it.
-                        if (text.StartsWith("Error:"))
+                        if (text.StartsWith("Error"))
                         {
                             sql.AddField("status", text);
                         }

@@ -22,8 +22,8 @@ Public Class MainClass
     End Sub
 
     Private Sub frmMantUsuarios_Load(sender As Object, e As EventArgs) Handles MyBase.Load
-        picLogo.Image = Image.FromFile(AppPath & "\imagenes\logodark.jpg")
-        btnOut.Image = Image.FromFile(AppPath & "\imagenes\cancelsmall2.png")
+        picLogo.Image = Image.FromFile(AppPath & "/imagenes/logodark.jpg")
+        btnOut.Image = Image.FromFile(AppPath & "/imagenes/cancelsmall2.png")
         ' The connection and user must be set before Push, because Val2B filters by cUid.
         sql.SetConnection(ConnectionString)
         cUid = cNull(ObtieneParametro("Usuario"))

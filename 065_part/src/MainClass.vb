@@ -81,7 +81,7 @@ Public Class MainClass
                 log(sError)
 
                 'Mover el archivo a la subcarpeta de errores
-                Dim sErrorFile As String = fi.FullName.Replace("xmlpedidos\", "xmlpedidos\conerror\")
+                Dim sErrorFile As String = Path.Combine(fi.DirectoryName, "conerror", fi.Name)
 
                 If Not Directory.Exists(Path.GetDirectoryName(sErrorFile)) Then
                     Directory.CreateDirectory(Path.GetDirectoryName(sErrorFile))
@@ -99,7 +99,7 @@ Public Class MainClass
                 Dim sFechafl As String = fechaArchivo.Replace("-", "")
                 ' On "Ok." fechaArchivo always comes from this file, because ProcessXML sets it
                 ' before any success return. "yyyy-MM-dd" becomes the folder name "yyyyMMdd".
-                Dim sCorrecto As String = fi.FullName.Replace("xmlpedidos\", "xmlpedidos\procesados\" + sFechafl + "\")
+                Dim sCorrecto As String = Path.Combine(fi.DirectoryName, "procesados", sFechafl, fi.Name)
 
                 If Not Directory.Exists(Path.GetDirectoryName(sCorrecto)) Then
                     Directory.CreateDirectory(Path.GetDirectoryName(sCorrecto))

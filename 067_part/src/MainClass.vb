@@ -100,9 +100,10 @@ Public Class MainClass
 
                     sql.Reset()
                     sql.CreateUpdate("terminales", "terminal = '" & cSql(terminal("terminal")) & "'")
-                    ' Only a status text starting with "Error:" is stored as an error. Any other
-                    ' text is recorded as Ok. and also updates ultimocontacto.
-                    If sSQL.StartsWith("Error:") Then
+                    ' A status text starting with "Error" (EnviaEstaciones' own failures and its
+                    ' "Error al enviar la estacion") is stored as an error. Any other text is
+                    ' recorded as Ok. and also updates ultimocontacto.
+                    If sSQL.StartsWith("Error") Then
                         sql.AddField("status", sSQL)
                     Else
                         sql.AddField("status", "Ok.")

@@ -40,7 +40,7 @@ Public Class MainClass
             pbTouch.Location = New System.Drawing.Point(770, 320)
             pbTouch.Size = New System.Drawing.Size(113, 90)
             pbTouch.SizeMode = PictureBoxSizeMode.StretchImage
-            pbTouch.Image = System.Drawing.Image.FromFile(AppPAth & "\imagenes\huellasmall.png")
+            pbTouch.Image = System.Drawing.Image.FromFile(AppPAth & "/imagenes/huellasmall.png")
             pbTouch.Visible = True
             Me.Controls.Add(pbTouch)
 
@@ -53,8 +53,8 @@ Public Class MainClass
         gf.sendMessage(txtMensajes, txtUsuario.Text.Trim.ToUpper, "*FenriBex POS Login", AppPathTemp, Color.AliceBlue)
 
 
-        btnConfirm.Image = System.Drawing.Image.FromFile(AppPAth & "\imagenes\oksmall.png")
-        btnOut.Image = System.Drawing.Image.FromFile(AppPAth & "\imagenes\cancelsmall2.png")
+        btnConfirm.Image = System.Drawing.Image.FromFile(AppPAth & "/imagenes/oksmall.png")
+        btnOut.Image = System.Drawing.Image.FromFile(AppPAth & "/imagenes/cancelsmall2.png")
 
         If String.IsNullOrEmpty(ConnectionString) Then
             ConnectionString = "Data Source=tcp:localhost,53100;Initial Catalog = FenriBex20;Persist Security Info=True;User ID=sa; Password=<password>"

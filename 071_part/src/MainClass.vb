@@ -29,10 +29,10 @@ Public Class MainClass
         gf.sendMessage(txtMensajes, txtUsuario.Text.Trim.ToUpper, "*FenriBex POS Login", AppPathTemp, Color.AliceBlue)
 
 
-        picLogo.Image = System.Drawing.Bitmap.FromFile(AppPAth & "\imagenes\logo_small5.png")
-        btnConfirm.Image = System.Drawing.Bitmap.FromFile(AppPAth & "\imagenes\oksmall.png")
-        btnDefault.Image = System.Drawing.Bitmap.FromFile(AppPAth & "\interface\imagenes\DefaultUser.png")
-        btnOut.Image = System.Drawing.Bitmap.FromFile(AppPAth & "\imagenes\cancelsmall2.png")
+        picLogo.Image = System.Drawing.Bitmap.FromFile(AppPAth & "/imagenes/logo_small5.png")
+        btnConfirm.Image = System.Drawing.Bitmap.FromFile(AppPAth & "/imagenes/oksmall.png")
+        btnDefault.Image = System.Drawing.Bitmap.FromFile(AppPAth & "/interface/imagenes/DefaultUser.png")
+        btnOut.Image = System.Drawing.Bitmap.FromFile(AppPAth & "/imagenes/cancelsmall2.png")
 
 
         If String.IsNullOrEmpty(ConnectionString) Then

@@ -52,7 +52,7 @@ Partial Class MainClass
         'btnBuscar1
         '
         Me.btnBuscar1.BackColor = System.Drawing.Color.Yellow
-        Me.btnBuscar1.BackgroundImage = System.Drawing.Image.FromFile(AppPath & "\interface\imagenes\buscar.jpg")
+        Me.btnBuscar1.BackgroundImage = System.Drawing.Image.FromFile(AppPath & "/interface/imagenes/buscar.jpg")
         Me.btnBuscar1.BackgroundImageLayout = System.Windows.Forms.ImageLayout.Stretch
         Me.btnBuscar1.Location = New System.Drawing.Point(489, 11)
         Me.btnBuscar1.Name = "btnBuscar1"
@@ -91,7 +91,7 @@ Partial Class MainClass
         'btnBuscar2
         '
         Me.btnBuscar2.BackColor = System.Drawing.Color.Yellow
-        Me.btnBuscar2.BackgroundImage = System.Drawing.Image.FromFile(AppPath & "\interface\imagenes\buscar.jpg")
+        Me.btnBuscar2.BackgroundImage = System.Drawing.Image.FromFile(AppPath & "/interface/imagenes/buscar.jpg")
         Me.btnBuscar2.BackgroundImageLayout = System.Windows.Forms.ImageLayout.Stretch
         Me.btnBuscar2.Location = New System.Drawing.Point(489, 52)
         Me.btnBuscar2.Name = "btnBuscar2"
@@ -122,7 +122,7 @@ Partial Class MainClass
         '
         Me.btnSalir.BackColor = System.Drawing.Color.White
         Me.btnSalir.Font = New System.Drawing.Font("Microsoft Sans Serif", 12.0!, System.Drawing.FontStyle.Bold, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
-        Me.btnSalir.Image = System.Drawing.Image.FromFile(AppPath & "\interface\imagenes\cancelar.jpg")
+        Me.btnSalir.Image = System.Drawing.Image.FromFile(AppPath & "/interface/imagenes/cancelar.jpg")
         Me.btnSalir.ImageAlign = System.Drawing.ContentAlignment.TopCenter
         Me.btnSalir.Location = New System.Drawing.Point(557, 227)
         Me.btnSalir.Name = "btnSalir"
@@ -136,7 +136,7 @@ Partial Class MainClass
         '
         Me.btnAceptar.BackColor = System.Drawing.Color.White
         Me.btnAceptar.Font = New System.Drawing.Font("Microsoft Sans Serif", 12.0!, System.Drawing.FontStyle.Bold, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
-        Me.btnAceptar.Image = System.Drawing.Image.FromFile(AppPath & "\interface\imagenes\aceptar.jpg")
+        Me.btnAceptar.Image = System.Drawing.Image.FromFile(AppPath & "/interface/imagenes/aceptar.jpg")
         Me.btnAceptar.ImageAlign = System.Drawing.ContentAlignment.TopCenter
         Me.btnAceptar.Location = New System.Drawing.Point(213, 227)
         Me.btnAceptar.Name = "btnAceptar"
@@ -192,7 +192,7 @@ Partial Class MainClass
         '
         'PictureBox1
         '
-        Me.PictureBox1.Image = System.Drawing.Image.FromFile(AppPath & "\interface\imagenes\proveedores.jpg")
+        Me.PictureBox1.Image = System.Drawing.Image.FromFile(AppPath & "/interface/imagenes/proveedores.jpg")
         Me.PictureBox1.Location = New System.Drawing.Point(47, 99)
         Me.PictureBox1.Name = "PictureBox1"
         Me.PictureBox1.Size = New System.Drawing.Size(129, 98)

@@ -63,7 +63,7 @@ Partial Class MainClass
         'btnBuscar
         '
         Me.btnBuscar.BackColor = System.Drawing.Color.Yellow
-        Me.btnBuscar.BackgroundImage = Global.System.Drawing.Image.FromFile(AppPath & "\interface\imagenes\buscar.jpg")
+        Me.btnBuscar.BackgroundImage = Global.System.Drawing.Image.FromFile(AppPath & "/interface/imagenes/buscar.jpg")
         Me.btnBuscar.BackgroundImageLayout = System.Windows.Forms.ImageLayout.Stretch
         Me.btnBuscar.Location = New System.Drawing.Point(268, 11)
         Me.btnBuscar.Name = "btnBuscar"
@@ -75,7 +75,7 @@ Partial Class MainClass
         '
         Me.btnSemanal.BackColor = System.Drawing.Color.White
         Me.btnSemanal.Font = New System.Drawing.Font("Microsoft Sans Serif", 12.0!, System.Drawing.FontStyle.Bold, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
-        Me.btnSemanal.Image = Global.System.Drawing.Image.FromFile(AppPath & "\interface\imagenes\semanal.jpg")
+        Me.btnSemanal.Image = Global.System.Drawing.Image.FromFile(AppPath & "/interface/imagenes/semanal.jpg")
         Me.btnSemanal.ImageAlign = System.Drawing.ContentAlignment.TopCenter
         Me.btnSemanal.Location = New System.Drawing.Point(16, 150)
         Me.btnSemanal.Name = "btnSemanal"
@@ -99,7 +99,7 @@ Partial Class MainClass
         '
         Me.btnOtro.BackColor = System.Drawing.Color.White
         Me.btnOtro.Font = New System.Drawing.Font("Microsoft Sans Serif", 12.0!, System.Drawing.FontStyle.Bold, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
-        Me.btnOtro.Image = Global.System.Drawing.Image.FromFile(AppPath & "\interface\imagenes\quincenal.jpg")
+        Me.btnOtro.Image = Global.System.Drawing.Image.FromFile(AppPath & "/interface/imagenes/quincenal.jpg")
         Me.btnOtro.ImageAlign = System.Drawing.ContentAlignment.TopCenter
         Me.btnOtro.Location = New System.Drawing.Point(166, 150)
         Me.btnOtro.Name = "btnOtro"
@@ -124,7 +124,7 @@ Partial Class MainClass
         '
         Me.btnInforme.BackColor = System.Drawing.Color.White
         Me.btnInforme.Font = New System.Drawing.Font("Microsoft Sans Serif", 12.0!, System.Drawing.FontStyle.Bold, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
-        Me.btnInforme.Image = Global.System.Drawing.Image.FromFile(AppPath & "\interface\imagenes\informe.jpg")
+        Me.btnInforme.Image = Global.System.Drawing.Image.FromFile(AppPath & "/interface/imagenes/informe.jpg")
         Me.btnInforme.ImageAlign = System.Drawing.ContentAlignment.TopCenter
         Me.btnInforme.Location = New System.Drawing.Point(316, 150)
         Me.btnInforme.Name = "btnInforme"
@@ -138,7 +138,7 @@ Partial Class MainClass
         '
         Me.btnSalir.BackColor = System.Drawing.Color.White
         Me.btnSalir.Font = New System.Drawing.Font("Microsoft Sans Serif", 12.0!, System.Drawing.FontStyle.Bold, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
-        Me.btnSalir.Image = Global.System.Drawing.Image.FromFile(AppPath & "\interface\imagenes\cancelar.jpg")
+        Me.btnSalir.Image = Global.System.Drawing.Image.FromFile(AppPath & "/interface/imagenes/cancelar.jpg")
         Me.btnSalir.ImageAlign = System.Drawing.ContentAlignment.TopCenter
         Me.btnSalir.Location = New System.Drawing.Point(479, 150)
         Me.btnSalir.Name = "btnSalir"

@@ -174,7 +174,7 @@ Public Class MainClass
 
         Catch ex As Exception
             logFile("Error al enviar por los métodos clientes: " & ex.ToString())
-            Return "Error al enviar por los métodos clientes: " & ex.ToString()
+            Return "Error: al enviar por los métodos clientes: " & ex.ToString()
         End Try
 
     End Function

@@ -36,24 +36,24 @@ Partial Public Class MainClass
             Next
             llenaCuenta()
 
-            btnArriba.Image = Image.FromFile(AppPath & "\images\iconsRestaurant\btnup2.png")
+            btnArriba.Image = Image.FromFile(AppPath & "/images/iconsRestaurant/btnup2.png")
             btnArriba.Text = ""
-            btnAbajo.Image = Image.FromFile(AppPath & "\images\iconsRestaurant\btndown2.png")
+            btnAbajo.Image = Image.FromFile(AppPath & "/images/iconsRestaurant/btndown2.png")
             btnAbajo.Text = ""
 
-            btnClasificacionUp.Image = Image.FromFile(AppPath & "\images\iconsRestaurant\btnup2.png")
+            btnClasificacionUp.Image = Image.FromFile(AppPath & "/images/iconsRestaurant/btnup2.png")
             btnClasificacionUp.Text = ""
-            btnClasificacionDown.Image = Image.FromFile(AppPath & "\images\iconsRestaurant\btndown2.png")
+            btnClasificacionDown.Image = Image.FromFile(AppPath & "/images/iconsRestaurant/btndown2.png")
             btnClasificacionDown.Text = ""
 
-            btnSubIzquierda.Image = Image.FromFile(AppPath & "\images\iconsRestaurant\btnleft.png")
+            btnSubIzquierda.Image = Image.FromFile(AppPath & "/images/iconsRestaurant/btnleft.png")
             btnSubIzquierda.Text = ""
-            btnSubDerecha.Image = Image.FromFile(AppPath & "\images\iconsRestaurant\btnright.png")
+            btnSubDerecha.Image = Image.FromFile(AppPath & "/images/iconsRestaurant/btnright.png")
             btnSubDerecha.Text = ""
 
-            btnGridUp.Image = Image.FromFile(AppPath & "\images\iconsRestaurant\btnleft.png")
+            btnGridUp.Image = Image.FromFile(AppPath & "/images/iconsRestaurant/btnleft.png")
             btnGridUp.Text = ""
-            btnGridDown.Image = Image.FromFile(AppPath & "\images\iconsRestaurant\btnright.png")
+            btnGridDown.Image = Image.FromFile(AppPath & "/images/iconsRestaurant/btnright.png")
             btnGridDown.Text = ""
 
             dtClasificacion = Nothing

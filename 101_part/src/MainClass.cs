@@ -97,9 +97,9 @@ using System.ComponentModel;
                 /*STARTSQLCLOUD PARA INICIAR SQL CLOUD*/
                 SQLCloudNew.StartSQLCloud(dtCFD.Rows[0]["usuarioAzure"].ToString().Trim(),dtCFD.Rows[0]["passwordazure"].ToString());
                 // Any error text left by StartSQLCloud stops the load before the query runs.
-                if (!String.IsNullOrEmpty(Conversions.ToString(SQLCloudNew.errorMensaje)))
+                if (!String.IsNullOrEmpty(Conversions.ToString(SQLCloudNew.errorMensaje())))
                 {
-                    Interaction.MsgBox("Error: " + SQLCloudNew.errorMensaje, MsgBoxStyle.OkOnly);
+                    Interaction.MsgBox("Error: " + SQLCloudNew.errorMensaje(), MsgBoxStyle.OkOnly);
                     return;
                 }
 
@@ -389,7 +389,7 @@ using System.ComponentModel;
             _with2.Text = "";
             _with2.UseVisualStyleBackColor = true;
             // Image.FromFile throws if the file is missing under AppPath.
-            _with2.Image = Image.FromFile(AppPath + "\\Interface\\Imagenes\\oksmall.jpg");
+            _with2.Image = Image.FromFile(AppPath + "/interface/imagenes/oksmall.jpg");
             Controls.Add(btnAceptar);
 
             btnCancelar = new System.Windows.Forms.Button();
@@ -400,7 +400,7 @@ using System.ComponentModel;
             _with3.TabIndex = 8;
             _with3.Text = "";
             _with3.UseVisualStyleBackColor = true;
-            _with3.Image = Image.FromFile(AppPath + "\\Interface\\Imagenes\\salir.jpg");
+            _with3.Image = Image.FromFile(AppPath + "/interface/imagenes/salir.jpg");
             Controls.Add(btnCancelar);
 
 

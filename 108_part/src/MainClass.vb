@@ -64,7 +64,7 @@ Public Class MainClass
                 Me.Controls("btnClasificacion" & ctrCla).Visible = False
             Next
 
-            For str = 1 To 6
+            For str As Integer = 1 To 6
                 Me.Controls("btnSubClasif" & str).Visible = False
             Next
 
@@ -97,21 +97,21 @@ Public Class MainClass
             ' Image.FromFile throws when an icon file is missing. The catch then skips the
             ' remaining setup, including the category query and llenaBotones, so the lists stay
             ' empty.
-            btnArriba.Image = Image.FromFile(AppPath & "\images\iconsRestaurant\btnup2.png")
+            btnArriba.Image = Image.FromFile(AppPath & "/images/iconsRestaurant/btnup2.png")
             btnArriba.Text = ""
-            btnAbajo.Image = Image.FromFile(AppPath & "\images\iconsRestaurant\btndown2.png")
+            btnAbajo.Image = Image.FromFile(AppPath & "/images/iconsRestaurant/btndown2.png")
             btnAbajo.Text = ""
 
-            btnProductoArriba.Image = Image.FromFile(AppPath & "\images\iconsRestaurant\btnup2.png")
+            btnProductoArriba.Image = Image.FromFile(AppPath & "/images/iconsRestaurant/btnup2.png")
             btnProductoArriba.Text = ""
 
-            btnProductoAbajo.Image = Image.FromFile(AppPath & "\images\iconsRestaurant\btndown2.png")
+            btnProductoAbajo.Image = Image.FromFile(AppPath & "/images/iconsRestaurant/btndown2.png")
             btnProductoAbajo.Text = ""
 
 
-            btnLeft.Image = Image.FromFile(AppPath & "\images\iconsRestaurant\btnleft.png")
+            btnLeft.Image = Image.FromFile(AppPath & "/images/iconsRestaurant/btnleft.png")
             btnLeft.Text = ""
-            btnRigth.Image = Image.FromFile(AppPath & "\images\iconsRestaurant\btnright.png")
+            btnRigth.Image = Image.FromFile(AppPath & "/images/iconsRestaurant/btnright.png")
             btnRigth.Text = ""
 
             btnEliminar.BackColor = Color.FromArgb(205, 97, 85)

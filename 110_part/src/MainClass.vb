@@ -68,17 +68,17 @@ Partial Public Class MainClass
 
     Private Sub Form10_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         sql.SetConnection(ConnectionString)
-        listaPicture = AppPath + "\images\mesasN.png"
-        reservadoPicture = AppPath + "\images\mesaReservada.png"
-        enUsoPicture = AppPath + "\images\mesaEnUso.png"
-        suciaPicture = AppPath + "\images\mesaSuciaN.png"
+        listaPicture = AppPath + "/images/mesasN.png"
+        reservadoPicture = AppPath + "/images/mesaReservada.png"
+        enUsoPicture = AppPath + "/images/mesaEnUso.png"
+        suciaPicture = AppPath + "/images/mesaSuciaN.png"
 
 
-        derecha = AppPath + "\images\flechaR.png"
-        izquierda = AppPath + "\images\flechaL.png"
+        derecha = AppPath + "/images/flechaR.png"
+        izquierda = AppPath + "/images/flechaL.png"
 
-        seccionN = AppPath + "\images\seccionesN.png"
-        calendarN = AppPath + "\images\calendarP.png"
+        seccionN = AppPath + "/images/seccionesN.png"
+        calendarN = AppPath + "/images/calendarP.png"
 
         Call CargarDatos()
     End Sub
@@ -169,7 +169,7 @@ Partial Public Class MainClass
             Me.txtBox.BackColor = Color.FromArgb(209, 204, 192)
         End If
         fecha = Format(Now, "yyyyMMdd")
-        hora = Format(Now, "H:mm")
+        hora = Format(Now, "HH:mm")
         ' Each call first resets to now. Timer ticks pass no date, so a date picked through the
         ' calendar shows only until the next tick.
         If selectedFecha <> "" And selectedhora <> "" Then
@@ -177,8 +177,8 @@ Partial Public Class MainClass
             Dim fecha As Date = CType(selectedFecha, Date)
             Dim hora As DateTime = CType(selectedhora, Date)
 
-            Me.fecha = fecha
-            Me.hora = hora
+            Me.fecha = Format(fecha, "yyyyMMdd")
+            Me.hora = Format(hora, "HH:mm")
 
         End If
         For i As Integer = 0 To 6
@@ -432,7 +432,7 @@ Partial Public Class MainClass
     End Function
 
     ''' <summary>
-    ''' Upper bound of the window. Minutes read from the fifth character on are compared with 30. A
+    ''' Upper bound of the window. Minutes read from the fourth character on are compared with 30. A
     ''' value of 30 moves to the next hour's :00, wrapping 23 to 00, and anything else gives :30 of
     ''' the same hour.
     ''' </summary>
@@ -445,7 +445,7 @@ Partial Public Class MainClass
 
 
             numHora = Convert.ToInt32(gf.Val2(Mid(cHora, 1, 2)))
-            minutos = Convert.ToInt32(gf.Val2(Mid(cHora, 5)))
+            minutos = Convert.ToInt32(gf.Val2(Mid(cHora, 4)))
 
             If minutos = 30 Then
                 minutos = 0

@@ -1292,22 +1292,22 @@ public class MainClass : Form
 
         // The icon files are loaded from AppPath. Image.FromFile throws if a file is missing,
         // which stops the rest of the load and leaves the lists empty.
-        btnArriba.Image = Image.FromFile(AppPath + @"\images\iconsRestaurant\btnup2.png");
+        btnArriba.Image = Image.FromFile(AppPath + "/images/iconsRestaurant/btnup2.png");
         btnArriba.Text = "";
         btnArriba.BackColor = Color.FromArgb(229, 152, 102);
-        btnAbajo.Image = Image.FromFile(AppPath + @"\images\iconsRestaurant\btndown2.png");
+        btnAbajo.Image = Image.FromFile(AppPath + "/images/iconsRestaurant/btndown2.png");
         btnAbajo.Text = "";
         btnAbajo.BackColor = Color.FromArgb(229, 152, 102);
-        btnArribaProd.Image = Image.FromFile(AppPath + @"\images\iconsRestaurant\btnup2.png");
+        btnArribaProd.Image = Image.FromFile(AppPath + "/images/iconsRestaurant/btnup2.png");
         btnArribaProd.Text = "";
         btnArribaProd.BackColor = Color.FromArgb(229, 152, 102);
-        btnAbajoProd.Image = Image.FromFile(AppPath + @"\images\iconsRestaurant\btndown2.png");
+        btnAbajoProd.Image = Image.FromFile(AppPath + "/images/iconsRestaurant/btndown2.png");
         btnAbajoProd.Text = "";
         btnAbajoProd.BackColor = Color.FromArgb(229, 152, 102);
-        btnLeftSub.Image = Image.FromFile(AppPath + @"\images\iconsRestaurant\btnleft.png");
+        btnLeftSub.Image = Image.FromFile(AppPath + "/images/iconsRestaurant/btnleft.png");
         btnLeftSub.Text = "";
         btnLeftSub.BackColor = Color.FromArgb(229, 152, 102);
-        btnRigthSub.Image = Image.FromFile(AppPath + @"\images\iconsRestaurant\btnright.png");
+        btnRigthSub.Image = Image.FromFile(AppPath + "/images/iconsRestaurant/btnright.png");
         btnRigthSub.Text = "";
         btnRigthSub.BackColor = Color.FromArgb(229, 152, 102);
 

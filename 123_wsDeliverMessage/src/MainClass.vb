@@ -1,6 +1,8 @@
 Imports System.IO
 Imports SQLCloudV24
 
+' The engine creates the global MainClass; the project's root namespace holds the proxy.
+Namespace Global
 Public Class MainClass
     Public scriptsConnectionString As String = ""
     Public ConnectionString As String = ""
@@ -165,3 +167,4 @@ Public Class MainClass
         Return rc
     End Function
 End Class
+End Namespace

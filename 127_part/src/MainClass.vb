@@ -245,7 +245,7 @@ Public Class MainClass
         Dim sql As New SQLCloudTools
         ' One log file per day is written under the temp folder of AppPath, named with the date as
         ' yyyyMMdd.
-        Dim filePath = String.Format("{0}\SalvaVentasLog{1:yyyyMMdd}.txt", AppPath & "\temp", Now)
+        Dim filePath = String.Format("{0}\SalvaVentasLog{1:yyyyMMdd}.txt", AppPath & "\Temp", Now)
         ' A failed write to the log is ignored, but the message still goes to the console.
         Try
             System.IO.File.AppendAllText(filePath, Now.ToString & " --- " & sData)

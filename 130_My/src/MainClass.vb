@@ -217,7 +217,7 @@ Partial Public Class MainClass
         Me.btnAceptar.BackColor = Color.White
         ' Image.FromFile throws if a file under AppPath is missing. Main's catch then skips
         ' ShowDialog, so the dialog never appears.
-        Me.btnAceptar.Image = ResizeImage(Image.FromFile(AppPath & "\Interface\Imagenes\oksmall.jpg"))
+        Me.btnAceptar.Image = ResizeImage(Image.FromFile(AppPath & "/interface/imagenes/oksmall.jpg"))
         Me.Controls.Add(Me.btnAceptar)
 
         Me.btnCancelar = New System.Windows.Forms.Button
@@ -228,7 +228,7 @@ Partial Public Class MainClass
         Me.btnCancelar.Text = "&Cancelar"
         Me.btnCancelar.TextAlign = System.Drawing.ContentAlignment.BottomCenter
         Me.btnCancelar.UseVisualStyleBackColor = True
-        Me.btnCancelar.Image = ResizeImage(Image.FromFile(AppPath & "\Interface\Imagenes\salir.jpg"))
+        Me.btnCancelar.Image = ResizeImage(Image.FromFile(AppPath & "/interface/imagenes/salir.jpg"))
         Me.btnCancelar.BackColor = Color.White
         Me.Controls.Add(Me.btnCancelar)
 
@@ -240,7 +240,7 @@ Partial Public Class MainClass
         Me.cmdExistencia.Text = "&Exitencia"
         Me.cmdExistencia.TextAlign = System.Drawing.ContentAlignment.BottomCenter
         Me.cmdExistencia.UseVisualStyleBackColor = True
-        Me.cmdExistencia.Image = ResizeImage(Image.FromFile(AppPath & "\Interface\Imagenes\buscar.jpg"))
+        Me.cmdExistencia.Image = ResizeImage(Image.FromFile(AppPath & "/interface/imagenes/buscar.jpg"))
         Me.cmdExistencia.BackColor = Color.White
         Me.Controls.Add(Me.cmdExistencia)
 

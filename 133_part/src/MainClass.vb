@@ -51,12 +51,12 @@ Public Class MainClass
         Me.StartPosition = FormStartPosition.CenterScreen
 
         'Imagenes para botons 
-        Me.picLogo.Image = Image.FromFile(AppPAth & "\imagenes\logo_small5.jpg")
-        Me.btnConfirm.Image = Image.FromFile(AppPAth & "\imagenes\oksmall.png")
-        Me.btnOut.Image = Image.FromFile(AppPAth & "\imagenes\cancelsmall2.png")
-        Me.btnAdd.Image = Image.FromFile(AppPAth & "\imagenes\insert2small2.png")
-        Me.btnDelete.Image = Image.FromFile(AppPAth & "\imagenes\deletesmall.png")
-        Me.btnTest.Image = Image.FromFile(AppPAth & "\imagenes\testsmall.png")
+        Me.picLogo.Image = Image.FromFile(AppPAth & "/imagenes/logo_small5.jpg")
+        Me.btnConfirm.Image = Image.FromFile(AppPAth & "/imagenes/oksmall.png")
+        Me.btnOut.Image = Image.FromFile(AppPAth & "/imagenes/cancelsmall2.png")
+        Me.btnAdd.Image = Image.FromFile(AppPAth & "/imagenes/insert2small2.png")
+        Me.btnDelete.Image = Image.FromFile(AppPAth & "/imagenes/deletesmall.png")
+        Me.btnTest.Image = Image.FromFile(AppPAth & "/imagenes/testsmall.png")
 
         sqlite.SetConnection("Data Source=" & AppPAth & "\configuracion\config.db" & ";Version=3;" & "New=True;")
         ' Runs on every start so older config files gain the scripts column before

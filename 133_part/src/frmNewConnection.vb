@@ -17,9 +17,9 @@ Public Class frmNewConnection
         Me.MaximizeBox = False
         Me.MinimizeBox = False
         Me.StartPosition = FormStartPosition.CenterScreen
-        btnConfirm.Image = Image.FromFile(mainclass.AppPAth & "\imagenes\oksmall.png")
-        btnOut.Image = Image.FromFile(mainclass.AppPAth & "\imagenes\cancelsmall2.png")
-        btnProbar.Image = Image.FromFile(mainclass.AppPAth & "\imagenes\testsmall.png")
+        btnConfirm.Image = Image.FromFile(mainclass.AppPAth & "/imagenes/oksmall.png")
+        btnOut.Image = Image.FromFile(mainclass.AppPAth & "/imagenes/cancelsmall2.png")
+        btnProbar.Image = Image.FromFile(mainclass.AppPAth & "/imagenes/testsmall.png")
     End Sub
 
 

@@ -331,7 +331,7 @@ Public Class MainClass
                 sql.Exec()
             End If
 
-            Dim dtProd As DataTable = sql.SQLTable("SELECT prods.articulo, impuestos.valor FROM prods, impuestos WHERE prods.impuesto = impuestos.impuesto AND prods.articulo = '" + nId.ToString(fmt) + "'")
+            Dim dtProd As DataTable = sql.SQLTable("SELECT prods.articulo, impuestos.valor FROM prods, impuestos WHERE prods.impuesto = impuestos.impuesto AND prods.articulo = 'P" + nId.ToString(fmt) + "'")
             Dim dtImpuesto As DataTable
             If dtProd.Rows.Count = 0 Then
                 dtImpuesto = sql.SQLTable("SELECT valor FROM impuestos WHERE impuesto = 'IVA'")

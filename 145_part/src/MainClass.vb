@@ -65,7 +65,7 @@ Public Class MainClass
         Reporte.limpiaDatos()
         ' Expects the sale to exist, because Rows(0) throws when ds has no rows.
         dummy = Reporte.ReportQuery("encabezado", "SELECT * FROM ventas INNER JOIN clients ON clients.cliente = ventas.cliente WHERE venta = " & ds.Rows(0).Item("venta").ToString.Trim, ConnectionString)
-        dummy = Reporte.ReportQuery("clientes", "SELECT * FROM ventas INNER JOIN clients ON clients.calle = ventas.cliente WHERE venta = " & ds.Rows(0).Item("venta").ToString.Trim, ConnectionString)
+        dummy = Reporte.ReportQuery("clientes", "SELECT * FROM ventas INNER JOIN clients ON clients.cliente = ventas.cliente WHERE venta = " & ds.Rows(0).Item("venta").ToString.Trim, ConnectionString)
         dummy = Reporte.ReportQuery("partidas", "SELECT partvta.* FROM partvta INNER JOIN ventas ON ventas.venta = partvta.venta WHERE ventas.venta = " & ds.Rows(0).Item("venta").ToString.Trim, ConnectionString)
         dummy = Reporte.ReportQuery("lotes", "SELECT * FROM lotes WHERE articulo = '" & Replace(sArticulo, "'", "''") & "' AND entrada = 0 AND documento = 'REMISION'", ConnectionString)
         dummy = Reporte.ReportQuery("DatosEmpresa", "SELECT direccion1, telefonos, cp, web, email FROM econfig", ConnectionString)

@@ -212,7 +212,7 @@ Public Class cobdet
         If dt.Rows.Count = 0 Then
             Return insert(ABONO, CLIENTE, COBRADOR, COBRANZA, CONTAB, Cargo_ab, FECHA, IMPORTE, MONEDA, NO_REFEREN, OBSERV, TIPO_DOC, TIP_CAM, USUARIO, USUFECHA, USUHORA, VENTA, concepto, folio, id, puid, serie, serieDocumento, statusazure, uuid, verificadoazure)
         Else
-            Return update(ABONO, CLIENTE, COBRADOR, COBRANZA, CONTAB, Cargo_ab, FECHA, IMPORTE, MONEDA, NO_REFEREN, OBSERV, TIPO_DOC, TIP_CAM, USUARIO, USUFECHA, USUHORA, VENTA, concepto, folio, CInt(dt.Rows(0)("id")), CStr(dt.Rows(0)("id")), serie, serieDocumento, statusazure, CStr(dt.Rows(0)("id")), verificadoazure)
+            Return update(ABONO, CLIENTE, COBRADOR, COBRANZA, CONTAB, Cargo_ab, FECHA, IMPORTE, MONEDA, NO_REFEREN, OBSERV, TIPO_DOC, TIP_CAM, USUARIO, USUFECHA, USUHORA, VENTA, concepto, folio, CInt(dt.Rows(0)("id")), puid, serie, serieDocumento, statusazure, uuid, verificadoazure)
         End If
 
     End Function

@@ -91,6 +91,7 @@ Partial Public Class MainClass
     Public Sub Main()
         InitializeComponent()
         Try
+            sql.SetConnection(ConnectionString)
             sql.Execute("CREATE TABLE azuretable (tablename NVARCHAR(50), fecha NVARCHAR(50) )")
             sql.Execute("CREATE INDEX azuretable_tablename_fecha ON azuretable (tablename, fecha)")
             sql.Execute("ALTER TABLE sucursal ADD latitud FLOAT")
@@ -389,7 +390,7 @@ Partial Public Class MainClass
     End Sub
     Public prCant2 As Decimal = 1
     Private originalValue As Object
-    Public uid As String = "", Estacion As String = ""
+    Public uid As String = ""
     Public sql As New SQLServerTools
     Private Sub frmTraspasos_Load(sender As Object, e As EventArgs) Handles MyBase.Load
 

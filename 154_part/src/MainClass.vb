@@ -354,7 +354,7 @@ Public Class MainClass
             Dim dtCode As DataTable
             Dim sc As SQLCloudV24.SQLCloudTools = New SQLCloudV24.SQLCloudTools
             'SQL Server:
-            dtCode = gf.SQLTable("SELECT codigo, usufecha, referencias FROM formatosdelta WHERE formato = '" & Replace(Procedimiento, "'", "''") & "'", scriptsConnectionString)
+            dtCode = gf.SQLTable("SELECT codigo, usufecha, referencias FROM formatosdelta WHERE formato = '" & Strings.Replace(Procedimiento, "'", "''") & "'", scriptsConnectionString)
             ' Returns "" when no script has that name. Exceptions come back as text starting with
             ' "Error: " rather than being thrown.
             If dtCode Is Nothing Or dtCode.Rows.Count = 0 Then
@@ -364,9 +364,9 @@ Public Class MainClass
                 If Referencias <> "" Then
                     ' "{app}" in the stored references becomes AppPath. The result is joined to
                     ' the caller's references with ";".
-                    Referencias &= ";" & Replace(dtCode.Rows(0)("referencias").ToString, "{app}", AppPath)
+                    Referencias &= ";" & Strings.Replace(dtCode.Rows(0)("referencias").ToString, "{app}", AppPath)
                 Else
-                    Referencias = "" & Replace(dtCode.Rows(0)("referencias").ToString, "{app}", AppPath)
+                    Referencias = "" & Strings.Replace(dtCode.Rows(0)("referencias").ToString, "{app}", AppPath)
                 End If
                 Console.WriteLine(sc.RunAssembly(dtCode.Rows(0)("codigo").ToString, Procedimiento, CDate(dtCode.Rows(0)("usufecha").ToString), Referencias, Uid, Estacion, AppPath, ConnectionString, CompileOnMemory, MyParameters, Nothing, "", scriptsConnectionString))
                 Return sc.getReturnValue

@@ -33,7 +33,7 @@ Partial Class MainClass
         Me.btnAceptar.TabIndex = 7
         Me.btnAceptar.Text = ""
         Me.btnAceptar.UseVisualStyleBackColor = True
-        Me.btnAceptar.Image = Image.FromFile(AppPath + "\Interface\Imagenes\oksmall.jpg")
+        Me.btnAceptar.Image = Image.FromFile(AppPath + "/interface/imagenes/oksmall.jpg")
         Me.Controls.Add(Me.btnAceptar)
 
         ' btnCancelar
@@ -45,7 +45,7 @@ Partial Class MainClass
         Me.btnCancelar.TabIndex = 8
         Me.btnCancelar.Text = ""
         Me.btnCancelar.UseVisualStyleBackColor = True
-        Me.btnCancelar.Image = Image.FromFile(AppPath + "\Interface\Imagenes\salir.jpg")
+        Me.btnCancelar.Image = Image.FromFile(AppPath + "/interface/imagenes/salir.jpg")
         Me.Controls.Add(Me.btnCancelar)
 
         'frmLogin

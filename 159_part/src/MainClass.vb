@@ -88,17 +88,17 @@ Public Class MainClass
         End If
       Next
       
-      btnArriba.Image = System.Drawing.Image.FromFile(AppPath & "\images\iconsRestaurant\btnup2.png")
+      btnArriba.Image = System.Drawing.Image.FromFile(AppPath & "/images/iconsRestaurant/btnup2.png")
       btnArriba.Text = ""
-      btnAbajo.Image = System.Drawing.Image.FromFile(AppPath & "\images\iconsRestaurant\btndown2.png")
+      btnAbajo.Image = System.Drawing.Image.FromFile(AppPath & "/images/iconsRestaurant/btndown2.png")
       btnAbajo.Text = ""
-      btnProductoArriba.Image = System.Drawing.Image.FromFile(AppPath & "\images\iconsRestaurant\btnup2.png")
+      btnProductoArriba.Image = System.Drawing.Image.FromFile(AppPath & "/images/iconsRestaurant/btnup2.png")
       btnProductoArriba.Text = ""
-      btnProductoAbajo.Image = System.Drawing.Image.FromFile(AppPath & "\images\iconsRestaurant\btndown2.png")
+      btnProductoAbajo.Image = System.Drawing.Image.FromFile(AppPath & "/images/iconsRestaurant/btndown2.png")
       btnProductoAbajo.Text = ""
-      btnLeft.Image = System.Drawing.Image.FromFile(AppPath & "\images\iconsRestaurant\btnleft.png")
+      btnLeft.Image = System.Drawing.Image.FromFile(AppPath & "/images/iconsRestaurant/btnleft.png")
       btnLeft.Text = ""
-      btnRigth.Image = System.Drawing.Image.FromFile(AppPath & "\images\iconsRestaurant\btnright.png")
+      btnRigth.Image = System.Drawing.Image.FromFile(AppPath & "/images/iconsRestaurant/btnright.png")
       btnRigth.Text = ""
       
       btnCancelar.BackColor = Color.FromArgb(205,97,85)

@@ -35,7 +35,7 @@ Partial Class MainClass
         Me.ptbImagen.Name = "ptbImagen"
         Me.ptbImagen.Size = New System.Drawing.Size(78, 78)
         Me.ptbImagen.SizeMode = System.Windows.Forms.PictureBoxSizeMode.StretchImage
-        Me.ptbImagen.Image = System.Drawing.Image.FromFile(AppPath & "\interface\imagenes\Question.png")
+        Me.ptbImagen.Image = System.Drawing.Image.FromFile(AppPath & "/interface/imagenes/Question.png")
         Me.ptbImagen.TabIndex = 1
         Me.ptbImagen.TabStop = False
         '

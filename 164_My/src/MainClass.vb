@@ -30,11 +30,11 @@ Public Class MainClass
         xml.LoadXml(contenido)
         Console.WriteLine(xml.ChildNodes.Count)
         ' Only children of the top-level nodes are checked for "mensaje", with case and spaces
-        ' ignored.
+        ' ignored. The message's kind is the text before its first comma; its data follow.
         For Each contenedor As XmlNode In xml.ChildNodes
             For Each mensaje As XmlNode In contenedor.ChildNodes
                 If mensaje.Name.Trim.ToLower = "mensaje" Then
-                    Dim mensajecorto = mensaje.Attributes("mensajecorto").InnerText.Trim.ToLower
+                    Dim mensajecorto = mensaje.Attributes("mensajecorto").InnerText.Split(",")(0).Trim.ToLower
                     If mensajecorto = "factura" Then
                         procesaFactura(mensaje.Attributes("RFC").InnerText, mensaje.Attributes("guidMensaje").InnerText, mensaje.Attributes("Emisor").InnerText, mensaje.Attributes("Receptor").InnerText, mensaje.Attributes("mensajecorto").InnerText)
                     ElseIf mensajecorto = "ventaenlanube" Then
@@ -80,10 +80,10 @@ Public Class MainClass
     End Function
 
     Public Function procesaVenta(cuenta As String, guidMensaje As String, Emisor As String, Receptor As String, mensajecorto As String) As String
-        Dim m As String = mensajecorto
+        Dim m As String = mensajecorto.Substring(mensajecorto.IndexOf(",") + 1)
         Dim result
         Dim registros
-        ' Here the whole message text is used as the sale guid.
+        ' The sale guid is the text after the kind, as in "ventaenlanube,G1".
         registros = sql.SQLTable("SELECT * FROM ventas WHERE guid = '" + m.Replace("'", "''") + "'", ConnectionString)
         If registros.Rows.Count = 0 Then Return "Error: venta no localizado"
         sql.Reset()

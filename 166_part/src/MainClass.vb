@@ -267,7 +267,7 @@ Partial Public Class MainClass
                     imprimePorComensal()
                     EjecutaNetScript("RES_SELECCTARESTAURANT", "", Uid, Estacion, True, "?Mesa=" & Mesa & "?txtPropina1=" & txtPropina1.Text & "?txtPropina2=" & txtPropina2.Text & "?txtMesero=" & txtMesero.Text, Nothing)
                 Else
-                    Dim selectedDesc As Double = 0.0
+                    Dim selectedDesc As String = ""
                     selectedDesc = EjecutaNetScript("RES_SELECTDESC", "", Uid, Estacion, True, "", Nothing)
                     selected = gf.Val2(selectedDesc)
                     imprimeCuenta(0)

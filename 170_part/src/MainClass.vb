@@ -517,7 +517,7 @@ Public Class MainClass
 
     ''' <summary>
     ''' Returns the next number for sDato from table consec, or 1 when sDato has no row yet. The new
-    ''' value is written back through sql_terminal.
+    ''' value is written back to consec where it was read.
     ''' </summary>
     Public Function TraeSiguiente(sDato As String) As Integer
         Dim nConsec As Integer = 0
@@ -530,11 +530,11 @@ Public Class MainClass
 
                 ' With consec = 7 stored, this returns 8 and stores 8.
                 nConsec = dt.Rows(0)("consec") + 1
-                sql_terminal.SQLExec("UPDATE consec SET consec = " & nConsec & " WHERE dato = '" & sDato & "'")
+                sql.SQLExec("UPDATE consec SET consec = " & nConsec & " WHERE dato = '" & sDato & "'")
                 Return nConsec
 
             Else
-                sql_terminal.SQLExec("INSERT INTO consec (consec, dato) VALUES (1, '" & sDato & "')")
+                sql.SQLExec("INSERT INTO consec (consec, dato) VALUES (1, '" & sDato & "')")
                 Return 1
             End If
         Catch ex As Exception

@@ -273,6 +273,14 @@ Public Class SQLCloudTools
             references = references.Trim.ToLower.Replace("sqlcloudv20.dll", "sqlcloudv24.dll")
         End If
         Me.References = references
+        ' A script kept in C# (formatosdelta.csharp = 1) is compiled as C#, as RunFromDatabase does.
+        If Not String.IsNullOrEmpty(scriptsConnection) Then
+            Using cn As New Data.SqlClient.SqlConnection(scriptsConnection), cmd As New Data.SqlClient.SqlCommand("SELECT csharp FROM formatosdelta WHERE formato = @formato", cn)
+                cmd.Parameters.AddWithValue("@formato", AssemblyName)
+                cn.Open()
+                If cmd.ExecuteScalar() & "" = "1" Then setLenguage("CSharp")
+            End Using
+        End If
         sError = CompileScript(Codigo, AssemblyName, references, Uid, Estacion, AppPath, ConnectionString, CompileOnMemory, fileSource)
         If sError <> "Ok." Then
             Return sError
@@ -704,6 +712,8 @@ Public Class SQLCloudTools
         End If
 
         csc.GenerateInMemory = True
+        ' Mono's C# compiler warns (CS1702) on each reference to Mono's own VB runtime: not a fault of the script.
+        If Lenguage = "CSharp" Then csc.CompilerOptions = "-nowarn:1702"
         csc.TempFiles = New TempFileCollection(System.Environment.GetEnvironmentVariable("TEMP"), keepFiles)
         csc.IncludeDebugInformation = keepFiles
         csc.TempFiles.KeepFiles = keepFiles
@@ -1032,4 +1042,12 @@ Public Class SQLCloudTools
         Return Convert.FromBase64String(base64)
     End Function
 
+End Class
+
+' The engine under the name that scripts of the earlier version create it by through COM
+' (CreateObject("SQLCloudV20.SQLCloudToolsV20")); their references to sqlcloudv20.dll are already
+' pointed at this library by RunAssembly.
+<Runtime.InteropServices.ProgId("SQLCloudV20.SQLCloudToolsV20")>
+Public Class SQLCloudToolsV20
+    Inherits SQLCloudTools
 End Class

@@ -1,8 +1,9 @@
 ''' <summary>
 ''' Registers each script part of the build in formatosdelta, as the point-of-sale program keeps
 ''' its scripts: formato, codigo (the part's files as one unit that the engine compiles),
-''' referencias, csharp, and a date older than the built DLL in out/SourceScript, so the engine runs
-''' that DLL, in the scripts' database that the host's .config names. Usage: register REPO_ROOT
+''' referencias, csharp, tipo ('Programa .NET', as the program lists its .NET scripts) and a date
+''' older than the built DLL in out/SourceScript, so the engine runs that DLL, in the scripts'
+''' database that the host's .config names. Usage: register REPO_ROOT
 ''' </summary>
 Module Register
     ' The imports that an SDK-style VB project gives every file.
@@ -21,10 +22,15 @@ Module Register
                 If Not File.Exists(dll) Then Continue For
                 Dim csharp As Boolean = proj.EndsWith(".csproj")
                 Dim removed = x...<Compile>.Select(Function(e) e.@Remove).Where(Function(r) r IsNot Nothing).Select(Function(r) Path.GetFullPath(Path.Combine(Path.GetDirectoryName(proj), r))).ToList
-                Dim files = Directory.GetFiles(Path.GetDirectoryName(proj), If(csharp, "*.cs", "*.vb"), SearchOption.AllDirectories).Where(Function(f) Not Regex.IsMatch(f, "[\\/](obj|bin)[\\/]") AndAlso Not removed.Contains(f)).OrderBy(Function(f) f).ToList
+                Dim files As IEnumerable(Of String) = Directory.GetFiles(Path.GetDirectoryName(proj), If(csharp, "*.cs", "*.vb"), SearchOption.AllDirectories).Where(Function(f) Not Regex.IsMatch(f, "[\\/](obj|bin)[\\/]") AndAlso Not removed.Contains(f))
+                ' Files that the project takes from another folder (<Compile Include="..\X\*.vb" />) are its code too.
+                files = files.Concat(x...<Compile>.Select(Function(e) e.@Include).Where(Function(i) i IsNot Nothing).Select(Function(i) Path.Combine(Path.GetDirectoryName(proj), i.Replace("\"c, "/"c))).SelectMany(Function(i) Directory.GetFiles(Path.GetDirectoryName(i), Path.GetFileName(i)))).OrderBy(Function(f) f).ToList
                 Dim projectImports = If(csharp, New String() {}, SdkImports.Concat(x...<Import>.Select(Function(e) e.@Include)))
-                Dim refs = Reflection.Assembly.ReflectionOnlyLoadFrom(dll).GetReferencedAssemblies.Where(Function(a) File.Exists(Path.Combine(out, a.Name & ".dll"))).Select(Function(a) "{app}\" & a.Name & ".dll")
-                Using cmd As New SqlCommand("DELETE FROM formatosdelta WHERE formato = @formato; INSERT INTO formatosdelta (formato, codigo, referencias, csharp, usufecha, usuhora, descrip) VALUES (@formato, @codigo, @referencias, @csharp, @usufecha, '00:00:00', @formato)", cn)
+                Dim used = Reflection.Assembly.ReflectionOnlyLoadFrom(dll).GetReferencedAssemblies
+                Dim refs = used.Where(Function(a) File.Exists(Path.Combine(out, a.Name & ".dll"))).Select(Function(a) "{app}\" & a.Name & ".dll")
+                ' The C# compiler adds no framework library but System on its own: a C# script names the ones it uses.
+                If csharp Then refs = refs.Concat(used.Where(Function(a) a.Name <> "mscorlib" AndAlso Not File.Exists(Path.Combine(out, a.Name & ".dll"))).Select(Function(a) a.Name & ".dll"))
+                Using cmd As New SqlCommand("DELETE FROM formatosdelta WHERE formato = @formato; INSERT INTO formatosdelta (formato, codigo, referencias, csharp, usufecha, usuhora, descrip, tipo) VALUES (@formato, @codigo, @referencias, @csharp, @usufecha, '00:00:00', @formato, 'Programa .NET')", cn)
                     cmd.Parameters.AddWithValue("@formato", formato)
                     cmd.Parameters.AddWithValue("@codigo", OneUnit(files, projectImports, csharp))
                     cmd.Parameters.AddWithValue("@referencias", String.Join(";", refs))
@@ -46,7 +52,8 @@ Module Register
             Dim lines = File.ReadAllLines(f)
             Dim n As Integer = 0
             While n < lines.Length AndAlso (lines(n).Trim = "" OrElse lines(n).TrimStart.StartsWith(If(csharp, "//", "'")) OrElse Regex.IsMatch(lines(n), pattern, RegexOptions.IgnoreCase))
-                If lines(n).Trim <> "" AndAlso Not lines(n).TrimStart.StartsWith(If(csharp, "//", "'")) AndAlso Not head.Any(Function(h) String.Equals(h, lines(n).Trim, StringComparison.OrdinalIgnoreCase)) Then head.Add(lines(n).Trim)
+                Dim linea As String = Regex.Replace(lines(n), If(csharp, "//.*$", "'.*$"), "").Trim
+                If linea <> "" AndAlso Not head.Any(Function(h) String.Equals(h, linea, StringComparison.OrdinalIgnoreCase)) Then head.Add(linea)
                 n += 1
             End While
             body.AppendLine(String.Join(vbLf, lines.Skip(n)))

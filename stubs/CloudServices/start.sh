@@ -13,7 +13,8 @@ if [ ! -f "$dll" ] || [ -n "$(find "$here" -maxdepth 1 \( -name '*.cs' -o -name 
   dotnet build "$here/CloudServices.csproj" -nologo -v q >/dev/null
 fi
 mkdir -p "$data"
-nohup dotnet "$dll" --port "$port" --data "$data" >"$data/cloudservices.log" 2>&1 &
+# Descriptors 3-9 closed: started under `flock ...` the server would otherwise hold that lock while it runs.
+nohup dotnet "$dll" --port "$port" --data "$data" >"$data/cloudservices.log" 2>&1 3>&- 4>&- 5>&- 6>&- 7>&- 8>&- 9>&- &
 for i in $(seq 1 60); do
   if listening; then echo "CloudServices: listening on http://127.0.0.1:$port/"; exit 0; fi
   sleep 0.5

@@ -18,6 +18,7 @@ sealed partial class Session : IDisposable
     public static string DataDir, SchemaPath;
     public static bool Log;
     static readonly object CreateLock = new();
+    static readonly Dictionary<string, DateTime> SchemaSeen = new();
     static long tranIds;
     static readonly CultureInfo Inv = CultureInfo.InvariantCulture;
     const StringComparison OIC = StringComparison.OrdinalIgnoreCase;
@@ -40,16 +41,34 @@ sealed partial class Session : IDisposable
         {
             bool fresh = !File.Exists(file);
             Connect(file);
-            if (!fresh) return;
+            // Each batch of the schema runs once per database: a database made before a part added
+            // its tables gets the batches it has not seen. A batch that fails is logged and passed.
+            var stamp = File.GetLastWriteTimeUtc(SchemaPath);
+            if (SchemaSeen.TryGetValue(file, out var seenAt) && seenAt == stamp) return;
+            Exec("CREATE TABLE IF NOT EXISTS _tsql_schema (batch TEXT PRIMARY KEY)");
             try
             {
                 foreach (var part in Regex.Split(File.ReadAllText(SchemaPath), @"^\s*GO\s*;?\s*$", RegexOptions.Multiline | RegexOptions.IgnoreCase))
-                    RunBatch(part, null, new List<object>());
+                {
+                    string key = part.Trim();
+                    if (key.Length == 0) continue;
+                    using (var seen = conn.CreateCommand())
+                    {
+                        seen.CommandText = "SELECT 1 FROM _tsql_schema WHERE batch = $b"; seen.Parameters.AddWithValue("$b", key);
+                        if (seen.ExecuteScalar() != null) continue;
+                    }
+                    try { RunBatch(part, null, new List<object>()); }
+                    catch (Exception e) { Console.WriteLine($"schema batch failed in {Db}: {e.Message}\n{key}"); }
+                    using var add = conn.CreateCommand();
+                    add.CommandText = "INSERT INTO _tsql_schema VALUES ($b)"; add.Parameters.AddWithValue("$b", key);
+                    add.ExecuteNonQuery();
+                }
+                SchemaSeen[file] = stamp;
             }
             catch
             {
                 Dispose();
-                foreach (var f in new[] { file, file + "-wal", file + "-shm" }) File.Delete(f);
+                if (fresh) foreach (var f in new[] { file, file + "-wal", file + "-shm" }) File.Delete(f);
                 throw;
             }
         }
@@ -184,6 +203,7 @@ sealed partial class Session : IDisposable
                 }
                 break;
             case "SELECT": case "INSERT": case "UPDATE": case "DELETE": case "WITH": break;
+            case "BACKUP": Backup(l); outs.Add(new Done()); return;
             case "EXEC": case "EXECUTE":
                 if (LinkedProc(l)) { outs.Add(new Done()); return; }
                 throw SqlError.Unsupported("the statement " + l[0].Text);
@@ -192,6 +212,7 @@ sealed partial class Session : IDisposable
             default: throw SqlError.Syntax(l[0].Text);
         }
         if (w == "UPDATE") l = TSql.Update(l);
+        if (w == "INSERT") l = InsertColumns(l);
         var nodes = TSql.Dml(l, cx);
         var res = Run(TSql.Render(nodes), out int changes);
         if (res != null)
@@ -203,6 +224,35 @@ sealed partial class Session : IDisposable
         byte cmd = w switch { "INSERT" => 0xC3, "DELETE" => 0xC4, "UPDATE" => 0xC5, _ => 0 };
         if (w == "INSERT" && changes > 0) TrackIdentity(l);
         outs.Add(new Done { Cmd = cmd, Count = cmd != 0 ? changes : 0, HasCount = cmd != 0 && !noCount });
+    }
+
+    /// BACKUP DATABASE [db] TO DISK = N'file' WITH ...: a copy of the session's database at that path of this machine
+    /// (the server's), the other options aside.
+    void Backup(List<Node> l)
+    {
+        int i = 2; string db = TSql.ObjName(l, ref i);
+        if (l.Count < 2 || !l[1].Is("DATABASE") || !db.Equals(Db, StringComparison.OrdinalIgnoreCase)) throw SqlError.Unsupported("BACKUP of another database than the connection's");
+        int d = l.FindIndex(x => x.Is("DISK"));
+        var file = d < 0 ? null : l.Skip(d).FirstOrDefault(x => x.Kind == K.Str)?.Text;
+        if (string.IsNullOrEmpty(file)) throw SqlError.Syntax("BACKUP");
+        file = file.Replace('\\', '/');
+        if (File.Exists(file)) File.Delete(file);
+        Run($"VACUUM INTO '{file.Replace("'", "''")}'", out _);
+    }
+
+    /// INSERT without a column list into a table with an identity column: as in SQL Server, the values fill
+    /// the other columns in order.
+    List<Node> InsertColumns(List<Node> l)
+    {
+        int i = l.Count > 1 && l[1].Is("INTO") ? 2 : 1;
+        string t = TSql.ObjName(l, ref i);
+        if (i >= l.Count || l[i].Kind == K.Group || t.Contains('.')) return l;
+        var id = Run($"SELECT col FROM _tsql_identity WHERE tbl = '{t.Replace("'", "''")}'", out _).Data.FirstOrDefault()?[0] as string;
+        if (id == null) return l;
+        var cols = Run($"SELECT name FROM pragma_table_info('{t.Replace("'", "''")}')", out _).Data.Select(r => (string)r[0]).Where(c => !c.Equals(id, StringComparison.OrdinalIgnoreCase));
+        var r = new List<Node>(l);
+        r.Insert(i, TSql.Parse("(" + string.Join(", ", cols.Select(c => "[" + c.Replace("]", "]]") + "]")) + ")")[0]);
+        return r;
     }
 
     void TrackIdentity(List<Node> l)
@@ -383,7 +433,7 @@ sealed partial class Session : IDisposable
         {
             switch (col.T)
             {
-                case 'i': return v is long ? v : v is double d ? (long)Math.Truncate(d) : long.Parse(((string)v).Trim(), Inv);
+                case 'i': return v is long ? v : v is double d ? (long)Math.Truncate(d) : ((string)v).Trim() == "" ? 0L : long.Parse(((string)v).Trim(), Inv); // '' is 0 in SQL Server
                 case 'b': return v is long l ? l != 0 : v is double d2 ? d2 != 0 : ((string)v).Trim() is "1" or "true" or "True";
                 case 'd': return Math.Round(v is string s ? decimal.Parse(s.Trim(), NumberStyles.Float, Inv) : Convert.ToDecimal(v, Inv), col.Scale, MidpointRounding.AwayFromZero);
                 case 'f': return v is string s2 ? double.Parse(s2.Trim(), NumberStyles.Float, Inv) : Convert.ToDouble(v, Inv);
@@ -420,6 +470,8 @@ static class Fns
             : ParseDate(v, -1, out var d) ? Iso(DateAdd(part, Convert.ToInt32(n), d)) : throw new InvalidOperationException("Conversion failed when converting date and/or time from character string."), true);
         c.CreateFunction<string, object, object, object>("tsql_datediff", (part, a, b) => N(a) == null || N(b) == null ? null
             : ParseDate(a, -1, out var x) && ParseDate(b, -1, out var y) ? DateDiff(part, x, y) : throw new InvalidOperationException("Conversion failed when converting date and/or time from character string."), true);
+        c.CreateFunction<string, object, object>("tsql_datename", (part, v) => N(v) == null ? null
+            : ParseDate(v, -1, out var d) ? DateName(part, d) : throw new InvalidOperationException("Conversion failed when converting date and/or time from character string."), true);
         // Text columns compare as SQL_Latin1_General_CP1_CI_AS does: any case, trailing spaces ignored; LIKE likewise.
         c.CreateCollation("TSQL", (x, y) => string.Compare(x.TrimEnd(' '), y.TrimEnd(' '), StringComparison.OrdinalIgnoreCase));
         c.CreateFunction<string, string, object>("like", (pat, v) => pat == null || v == null ? null : Like(pat, null).IsMatch(v), true);
@@ -532,6 +584,16 @@ static class Fns
         _ => throw new InvalidOperationException($"'{part}' is not a recognized datediff option."),
     };
 
+    // The part's name or number as text, in the login's default language (us_english).
+    static string DateName(string part, DateTime d) => part switch
+    {
+        "MONTH" or "MM" or "M" => d.ToString("MMMM", Inv),
+        "WEEKDAY" or "DW" => d.ToString("dddd", Inv),
+        "YEAR" or "YY" or "YYYY" => d.Year.ToString(Inv),
+        "DAY" or "DD" or "D" => d.Day.ToString(Inv),
+        _ => throw new InvalidOperationException($"'{part}' is not a recognized datename option."),
+    };
+
     static DateTime Trunc(DateTime d, long ticks) => new DateTime(d.Ticks - d.Ticks % ticks);
 
     public static bool ParseDate(object v, int style, out DateTime d)
@@ -545,6 +607,7 @@ static class Fns
             case double x: d = new DateTime(1900, 1, 1).AddDays(x); return true;
             case string s:
                 s = s.Trim();
+                if (s.Length == 0) { d = new DateTime(1900, 1, 1); return true; } // '' is 1900-01-01 in SQL Server
                 var fmts = IsoFormats.Concat(style is 103 or 104 or 105 or 3 ? Dmy : Mdy).ToArray();
                 return DateTime.TryParseExact(s, fmts, Inv, DateTimeStyles.AllowWhiteSpaces, out d) || DateTime.TryParse(s, Inv, DateTimeStyles.AllowWhiteSpaces, out d);
         }

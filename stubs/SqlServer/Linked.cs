@@ -121,8 +121,29 @@ static partial class TSql
             if (eq > 0 && !set.Add(item[eq - 1].Text))
                 throw new SqlError($"The column name '{item[eq - 1].Text}' is specified more than once in the SET clause or column list of an INSERT. A column cannot be assigned more than one value in the same clause.", 264);
         }
+        // SET t.c = ...: SQLite takes the column alone.
+        for (int j = te + 1; j + 3 < (from < 0 ? where : from); j++)
+            if ((l[j - 1].Is("SET") || l[j - 1].IsOp(",")) && l[j].IsName && l[j + 1].IsOp(".") && l[j + 2].IsName && l[j + 3].IsOp("="))
+            { l.RemoveRange(j, 2); if (from > 0) from -= 2; where -= 2; }
         if (from < 0 || from > where) return l;
         string target = Key(l, 1, te);
+        // UPDATE t SET ... FROM t [INNER] JOIN u ON c ... [WHERE w]: SQLite is given UPDATE t SET ... FROM u ... WHERE (c) [AND (w)].
+        int fe = NameEnd(l, from + 1), fj = At(l, fe).Is("INNER") ? fe + 1 : fe;
+        if (fe > from + 1 && Key(l, from + 1, fe) == target && At(l, fj).Is("JOIN"))
+        {
+            int on = l.FindIndex(fj, n => n.Is("ON"));
+            if (on < 0 || on > where) return l;
+            int ce = on + 1;
+            while (ce < where && !(l[ce].Is("JOIN") || l[ce].Is("INNER") || l[ce].Is("CROSS") || l[ce].Is("FULL")
+                   || ((l[ce].Is("LEFT") || l[ce].Is("RIGHT")) && At(l, ce + 1).Kind != K.Group))) ce++;
+            var r = new List<Node>(l.GetRange(0, from + 1));
+            r.AddRange(l.GetRange(fj + 1, on - fj - 1));
+            r.AddRange(l.GetRange(ce, where - ce));
+            r.Add(new Node(K.Word, "WHERE"));
+            r.Add(new Node(K.Group, null, l.GetRange(on + 1, ce - on - 1)));
+            if (where < l.Count) { r.Add(new Node(K.Word, "AND")); r.Add(new Node(K.Group, null, l.GetRange(where + 1, l.Count - where - 1))); }
+            return r;
+        }
         for (int j = from + 1; j < where; j++)
         {
             if (!l[j].Is("JOIN")) continue;

@@ -221,8 +221,16 @@ static partial class TSql
                 var f = Func(n.Up, src[i + 1].Kids, cx);
                 if (f != null) { a.Add(f); i++; continue; }
             }
-            // UNION ALL (SELECT ...): SQLite takes a compound member without parentheses.
-            if (n.Kind == K.Group && (At(src, i - 1).Is("ALL") || At(src, i - 1).Is("UNION")) && n.Kids.Count > 0 && n.Kids[0].Is("SELECT")) { a.AddRange(Dml(n.Kids, cx)); continue; }
+            // UNION ALL (SELECT ...) and INSERT INTO t (columns) (SELECT ...): SQLite takes the SELECT without parentheses.
+            if (n.Kind == K.Group && (At(src, i - 1).Is("ALL") || At(src, i - 1).Is("UNION") || (At(src, i - 1).Kind == K.Group && At(src, 0).Is("INSERT"))) && n.Kids.Count > 0 && n.Kids[0].Is("SELECT")) { a.AddRange(Dml(n.Kids, cx)); continue; }
+            // (SELECT e FROM ... FOR XML PATH('')): the values of e joined into one text.
+            if (n.Kind == K.Group && n.Kids.Count > 5 && n.Kids[0].Is("SELECT") && n.Kids[^4].Is("FOR") && n.Kids[^3].Is("XML") && n.Kids[^2].Is("PATH"))
+            {
+                var k = n.Kids.GetRange(0, n.Kids.Count - 4);
+                k.InsertRange(k.FindIndex(x => x.Is("FROM")), new[] { new Node(K.Word, "AS"), new Node(K.Word, "tsql_xml") });
+                a.Add(new Node(K.Group, null, new List<Node> { Raw("SELECT group_concat(tsql_xml, '') FROM"), new Node(K.Group, null, Dml(k, cx)) }));
+                continue;
+            }
             if (n.Kind == K.Group)
             {
                 if (IsHint(n) && a.Count > 0 && a[^1].IsName) continue;
@@ -230,6 +238,8 @@ static partial class TSql
             }
             if (n.Is("WITH") && IsHint(At(src, i + 1))) { i++; continue; }
             if (n.Kind == K.Var && n.Text.Equals("@@IDENTITY", StringComparison.OrdinalIgnoreCase)) { a.Add(Raw(cx.Identity())); continue; }
+            // DELETE table WHERE ...: FROM is optional in T-SQL.
+            if (n.Is("DELETE") && a.Count == 0 && At(src, i + 1).IsName && !At(src, i + 1).Is("FROM")) { a.Add(n); a.Add(new Node(K.Word, "FROM")); continue; }
             if (n.Is("TOP") && a.Count > 0 && (a[^1].Is("SELECT") || a[^1].Is("DISTINCT")))
             {
                 var c = At(src, ++i);
@@ -238,9 +248,28 @@ static partial class TSql
                 continue;
             }
             if (n.Is("TOP")) throw SqlError.Unsupported("TOP outside SELECT");
+            // ORDER BY ... OFFSET n ROWS [FETCH NEXT m ROWS ONLY]: SQLite's LIMIT m OFFSET n.
+            if (n.Is("OFFSET") && (At(src, i + 2).Is("ROWS") || At(src, i + 2).Is("ROW")))
+            {
+                Func<Node, string> count = c => c.Kind == K.Group ? Render(Dml(c.Kids, cx)) : c.Kind is K.Num or K.Var ? c.Text : throw SqlError.Syntax("OFFSET");
+                string skip = count(At(src, i + 1)), take = "-1"; i += 2;
+                if (At(src, i + 1).Is("FETCH") && (At(src, i + 4).Is("ROWS") || At(src, i + 4).Is("ROW")) && At(src, i + 5).Is("ONLY")) { take = count(At(src, i + 3)); i += 5; }
+                a.Add(new Node(K.Word, "LIMIT")); a.Add(Raw(take)); a.Add(new Node(K.Word, "OFFSET")); a.Add(Raw(skip));
+                continue;
+            }
             a.Add(n);
         }
         if (limit != null) { a.Add(new Node(K.Word, "LIMIT")); a.Add(Raw(limit)); }
+        // A select item t.col answers to its column name (ORDER BY col), as in SQL Server; SQLite needs the alias for that.
+        for (int s = a.Count - 1; s >= 0; s--)
+        {
+            if (!a[s].Is("SELECT")) continue;
+            int end = a.FindIndex(s + 1, x => x.Is("FROM") || x.Is("INTO") || x.Is("SELECT") || x.Is("UNION"));
+            for (int j = (end < 0 ? a.Count : end) - 1; j >= s + 3; j--)
+                if (a[j].IsName && a[j - 1].IsOp(".") && a[j - 2].IsName && (a[j - 3].IsOp(",") || a[j - 3].Is("SELECT") || a[j - 3].Is("DISTINCT"))
+                    && (j + 1 == (end < 0 ? a.Count : end) || a[j + 1].IsOp(",")))
+                    a.InsertRange(j + 1, new[] { new Node(K.Word, "AS"), a[j] });
+        }
         return Plus(a);
     }
 
@@ -260,11 +289,26 @@ static partial class TSql
                     if (parts.Count != 3 || parts[0].Count != 1) throw SqlError.Syntax("DATEDIFF");
                     return Raw($"tsql_datediff('{parts[0][0].Up}', {Args(parts[1], cx)}, {Args(parts[2], cx)})");
                 }
+            case "DATENAME":
+                {
+                    var parts = Split(kids);
+                    if (parts.Count != 2 || parts[0].Count != 1) throw SqlError.Syntax("DATENAME");
+                    return Raw($"tsql_datename('{parts[0][0].Up}', {Args(parts[1], cx)})");
+                }
             case "DATEADD":
                 {
                     var parts = Split(kids);
                     if (parts.Count != 3 || parts[0].Count != 1) throw SqlError.Syntax("DATEADD");
                     return Raw($"tsql_dateadd('{parts[0][0].Up}', {Args(parts[1], cx)}, {Args(parts[2], cx)})");
+                }
+            case "YEAR": case "MONTH": case "DAY":
+                return Raw($"CAST(strftime('{(name == "YEAR" ? "%Y" : name == "MONTH" ? "%m" : "%d")}', tsql_datetime({Args(kids, cx)}, -1)) AS INTEGER)");
+            case "STUFF":
+                {
+                    var p = Split(kids);
+                    if (p.Count != 4) throw SqlError.Syntax("STUFF");
+                    string t = Args(p[0], cx), at = Args(p[1], cx);
+                    return Raw($"(substr({t}, 1, ({at}) - 1) || {Args(p[3], cx)} || substr({t}, ({at}) + ({Args(p[2], cx)})))");
                 }
             case "SCOPE_IDENTITY": return Raw(cx.Identity());
             case "OBJECT_ID":
@@ -505,10 +549,36 @@ static partial class TSql
         {
             var h = At(item, 0);
             if (h.Is("FOREIGN") || h.Is("CHECK")) continue;
+            if (h.Is("CONSTRAINT") && At(item, 2).Is("DEFAULT") && item.FindIndex(x => x.Is("FOR")) > 3)
+            {
+                // A default given to a column there is (ADD CONSTRAINT name DEFAULT value FOR column): new rows that leave it NULL get it, by a trigger.
+                int f = item.FindIndex(x => x.Is("FOR")); string col = At(item, f + 1).Text;
+                r.Add($"CREATE TRIGGER {Q("_tsql_default_" + table + "_" + col)} AFTER INSERT ON {Q(table)} FOR EACH ROW WHEN NEW.{Q(col)} IS NULL BEGIN "
+                    + $"UPDATE {Q(table)} SET {Q(col)} = ({Render(Dml(item.GetRange(3, f - 3), cx))}) WHERE rowid = NEW.rowid; END");
+                continue;
+            }
             if (h.Is("CONSTRAINT") || h.Is("PRIMARY") || h.Is("UNIQUE") || h.Is("DEFAULT")) throw SqlError.Unsupported("ALTER TABLE ... ADD " + h.Text + " (write it in the CREATE TABLE)");
             var c = Column(item, cx);
-            if (c.Identity) throw SqlError.Unsupported("ALTER TABLE ... ADD an IDENTITY column");
+            if (c.Identity)
+            {
+                // An added identity numbers the rows there are, then new rows as CREATE TABLE does (trigger).
+                c.NotNull = false;
+                r.Add($"ALTER TABLE {Q(table)} ADD COLUMN {ColSql(c, true)}");
+                r.Add($"UPDATE {Q(table)} SET {Q(c.Name)} = rowid + {c.Seed - 1}");
+                r.Add($"INSERT OR REPLACE INTO _tsql_identity (tbl, col, isrowid) VALUES ('{table.Replace("'", "''")}', '{c.Name.Replace("'", "''")}', 0)");
+                r.Add($"CREATE TRIGGER {Q("_tsql_ident_" + table)} AFTER INSERT ON {Q(table)} FOR EACH ROW WHEN NEW.{Q(c.Name)} IS NULL BEGIN "
+                    + $"UPDATE {Q(table)} SET {Q(c.Name)} = (SELECT ifnull(max({Q(c.Name)}), {c.Seed - 1}) + 1 FROM {Q(table)}) WHERE rowid = NEW.rowid; END");
+                continue;
+            }
+            // SQLite adds a column with a constant default only: a function's default (NEWID()) is given to new rows by a trigger.
+            string fn = c.Default != null && System.Text.RegularExpressions.Regex.IsMatch(c.Default, @"\w\s*\(") ? c.Default : null;
+            if (fn != null) c.Default = null;
             r.Add($"ALTER TABLE {Q(table)} ADD COLUMN {ColSql(c, true)}");
+            if (fn != null)
+                r.Add($"CREATE TRIGGER {Q("_tsql_default_" + table + "_" + c.Name)} AFTER INSERT ON {Q(table)} FOR EACH ROW WHEN NEW.{Q(c.Name)} IS NULL BEGIN "
+                    + $"UPDATE {Q(table)} SET {Q(c.Name)} = {fn} WHERE rowid = NEW.rowid; END");
+            // A NOT NULL column so added gives its default to the rows there are, as SQL Server does.
+            if (fn != null && c.NotNull) r.Add($"UPDATE {Q(table)} SET {Q(c.Name)} = {fn}");
         }
         return r;
     }

@@ -18,7 +18,9 @@ if [ ! -f "$dll" ] || [ -n "$(find "$here" -maxdepth 1 \( -name '*.cs' -o -name 
     || { cat "$here/bin/build.log"; echo "SQL Server stand-in: build failed" >&2; exit 1; }
 fi
 
-nohup dotnet "$dll" --port "$port" >>"$here/bin/server.log" 2>&1 &
+# The server keeps no descriptor of its starter beyond 0-2: started under `flock /tmp/standin.lock ...`
+# it would otherwise hold that lock for as long as it runs.
+nohup dotnet "$dll" --port "$port" >>"$here/bin/server.log" 2>&1 3>&- 4>&- 5>&- 6>&- 7>&- 8>&- 9>&- &
 for _ in $(seq 1 120); do
   if listening; then echo "SQL Server stand-in listening on 127.0.0.1:$port (log: $here/bin/server.log)"; exit 0; fi
   sleep 0.5

@@ -1,0 +1,30 @@
+''' <summary>058_part (WR_COBRANZA_COBRANZAXVEND): the receivables per salesperson web report, uploaded to the account's blobs.</summary>
+Public Class Part058Tests
+    <Fact>
+    Public Sub Main_stops_at_the_licence_check()
+        Directory.CreateDirectory(Path.Combine(AppPath, "Temp"))
+        Dim log = Path.Combine(AppPath, "Temp", "WR_CobranzaVendedor" & Now.ToString("yyyyMMdd") & ".txt")
+        Dim antes As Integer = If(File.Exists(log), File.ReadAllText(log).Length, 0)
+        Db("INSERT INTO cfd_datos (usuarioAzure, passwordazure, areadenegocio) VALUES ('C058USER', 'pw058', 'A58')")
+        Try
+            Reflection.Assembly.LoadFrom(Path.Combine(AppPath, "cReporte.dll"))
+            Assert.Equal("", RunScript("WR_COBRANZA_COBRANZAXVEND"))
+            Assert.Contains("Autorizado: False", File.ReadAllText(log).Substring(antes))
+        Finally
+            Db("DELETE FROM cfd_datos WHERE usuarioAzure = 'C058USER'")
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub enviaHTML_uploads_the_report_to_the_accounts_blobs_behind_the_check()
+        Dim sq As New SQLCloud With {.cuentaCydaRo = "PART058"}
+        GetType(SQLCloud).GetField("AccessGranted", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).SetValue(sq, True)
+        Dim s As Object = Activator.CreateInstance(Reflection.Assembly.LoadFile(Path.Combine(AppPath, "SourceScript", "WR_COBRANZA_COBRANZAXVEND.dll")).GetType("MainClass"))
+        s.AppPath = AppPath
+        s.sq = sq
+        s.enviaHTML("WR_COBRANZA_COBRANZAXVENDA58.html", "<h1>Cobranza</h1>")
+        Dim b = Microsoft.WindowsAzure.Storage.CloudStorageAccount.Parse("UseDevelopmentStorage=true").CreateCloudBlobClient().GetContainerReference("webreports-part058").GetBlockBlobReference("WR_COBRANZA_COBRANZAXVENDA58.html")
+        Assert.Equal("<h1>Cobranza</h1>", b.DownloadText(Text.Encoding.UTF8))
+        Assert.Equal("Cobranza por vendedor", Uri.UnescapeDataString(b.Metadata("descripcion")))
+    End Sub
+End Class

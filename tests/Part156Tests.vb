@@ -1,0 +1,31 @@
+''' <summary>156_part (WR_FLUJO_VENTASXCONC): the web report of today's sales by payment type, uploaded to the account's blobs.</summary>
+Public Class Part156Tests
+    <Fact>
+    Public Sub Main_stops_at_the_licence_check()
+        Directory.CreateDirectory(Path.Combine(AppPath, "Temp"))
+        Dim log = Path.Combine(AppPath, "Temp", "WR_flujo" & Now.ToString("yyyyMMdd") & ".txt")
+        Dim antes As Integer = If(File.Exists(log), File.ReadAllText(log).Length, 0)
+        Db("INSERT INTO cfd_datos (usuarioAzure, passwordazure, areadenegocio) VALUES ('C156USER', 'pw156', 'A156')")
+        Try
+            ' The host finds cReporte.dll beside it in AppPath; this process starts elsewhere.
+            Reflection.Assembly.LoadFrom(Path.Combine(AppPath, "cReporte.dll"))
+            Assert.Equal("", RunScript("WR_FLUJO_VENTASXCONC"))
+            Assert.Contains("Autorizado: False", File.ReadAllText(log).Substring(antes))
+        Finally
+            Db("DELETE FROM cfd_datos WHERE usuarioAzure = 'C156USER'")
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub enviaHTML_uploads_the_report_to_the_accounts_blobs_behind_the_check()
+        Dim sq As New SQLCloud With {.cuentaCydaRo = "PART156"}
+        GetType(SQLCloud).GetField("AccessGranted", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).SetValue(sq, True)
+        Dim s As Object = Activator.CreateInstance(Reflection.Assembly.LoadFile(Path.Combine(AppPath, "SourceScript", "WR_FLUJO_VENTASXCONC.dll")).GetType("MainClass"))
+        s.AppPath = AppPath
+        s.sq = sq
+        s.enviaHTML("WR_FLUJO_VENTASXCONCA156.html", "<h1>Ventas</h1>")
+        Dim b = Microsoft.WindowsAzure.Storage.CloudStorageAccount.Parse("UseDevelopmentStorage=true").CreateCloudBlobClient().GetContainerReference("webreports-part156").GetBlockBlobReference("WR_FLUJO_VENTASXCONCA156.html")
+        Assert.Equal("<h1>Ventas</h1>", b.DownloadText(Text.Encoding.UTF8))
+        Assert.Equal("Ventas por concepto de pago", Uri.UnescapeDataString(b.Metadata("descripcion")))
+    End Sub
+End Class
