@@ -94,7 +94,7 @@ CREATE TABLE terminales (
     user_id nvarchar(50) NULL,
     password nvarchar(50) NULL,
     status nvarchar(max) NULL,
-    ultimocontacto datetime NULL
+    ultimocontacto nvarchar(20) NULL
 )
 GO
 
@@ -1635,4 +1635,135 @@ GO
 ALTER TABLE configuracionmenuayuda ADD id int IDENTITY(1,1) NOT NULL
 GO
 ALTER TABLE configuracionmenuayuda ADD tipo nvarchar(30) NULL, proceso nvarchar(30) NULL, orden int NULL, grupo nvarchar(30) NULL, esgrupo smallint NULL, modal smallint NULL, imagen nvarchar(max) NULL, usuario nvarchar(30) NULL, usufecha datetime NULL, usuhora nvarchar(10) NULL
+GO
+
+-- 100_part: terminals to sync
+ALTER TABLE terminales ADD sincConexion int NULL
+GO
+
+-- 134_part (PERMISOSPORGRUPO): the user groups (roles).
+CREATE TABLE grupos (
+    grupo nvarchar(50) NULL
+)
+GO
+
+-- 135_part (respaldoaut): a backup date is found by its number.
+ALTER TABLE fechasDeRespaldo ADD id int IDENTITY(1,1)
+GO
+
+-- 091_part: the touch screen menus: buttons of each business unit, left menu and right pages
+CREATE TABLE touchscreen (
+    unidaddenegocio nvarchar(20) NULL,
+    boton nvarchar(50) NULL,
+    izquierdaderecha nvarchar(20) NULL,
+    orden int NULL,
+    descripcion nvarchar(100) NULL,
+    accion nvarchar(30) NULL,
+    imagen nvarchar(100) NULL,
+    botonpadre nvarchar(50) NULL,
+    parametro nvarchar(50) NULL,
+    opciones nvarchar(50) NULL
+)
+GO
+
+-- 091_part: the option groups of a touch button
+CREATE TABLE touchopciones (
+    id int IDENTITY(1,1) NOT NULL,
+    unidaddenegocio nvarchar(20) NULL,
+    boton nvarchar(50) NULL,
+    cantidad decimal(18,4) NULL
+)
+GO
+
+-- 091_part: the options of a group
+CREATE TABLE touchopcionesdetalle (
+    id int IDENTITY(1,1) NOT NULL,
+    id_opcion int NULL,
+    boton nvarchar(50) NULL,
+    Observaciones nvarchar(100) NULL,
+    Cantidad decimal(18,4) NULL,
+    precio decimal(18,4) NULL,
+    forzoso int NULL,
+    cantidadbase decimal(18,4) NULL,
+    parametro nvarchar(50) NULL
+)
+GO
+
+-- 091_part: what the touch screen sale keeps
+ALTER TABLE ventas ADD archivoFE nvarchar(255) NULL, comprobanteXML nvarchar(max) NULL, concepto nvarchar(50) NULL, foliocaducidad nvarchar(50) NULL, importeLetra nvarchar(255) NULL, noAprobacion nvarchar(50) NULL, pago decimal(18,4) NULL, paraconcentrador int NULL, pedimentos nvarchar(max) NULL, pregunta1 nvarchar(100) NULL, pregunta2 nvarchar(100) NULL, pregunta3 nvarchar(100) NULL, pregunta4 nvarchar(100) NULL, pregunta5 nvarchar(100) NULL
+GO
+
+-- 091_part: what the touch screen keeps of a sale line
+ALTER TABLE partvta ADD guid nvarchar(50) NULL, iepslitro decimal(18,4) NULL
+GO
+
+-- 115_solberix: the cloud keys and the device of a sale, and the service charge of a sale line
+ALTER TABLE ventas ADD cuenta nvarchar(50) NULL, iddispositivo nvarchar(50) NULL, iddispositivoname nvarchar(100) NULL, partitionkey nvarchar(100) NULL, rowkey nvarchar(100) NULL
+GO
+ALTER TABLE partvta ADD importeservicio decimal(18,4) NULL
+GO
+
+-- 116_part: the cash cuts (X/Z) of each terminal, gathered centrally
+CREATE TABLE corteszx (
+    guid nvarchar(50) NULL,
+    identificador nvarchar(50) NULL,
+    corte nvarchar(10) NULL,
+    cadenasalida nvarchar(max) NULL,
+    totalventas decimal(18,4) NULL,
+    estacion nvarchar(50) NULL,
+    usufecha datetime NULL,
+    usuhora nvarchar(20) NULL,
+    totalingresos decimal(18,4) NULL,
+    totalegresos decimal(18,4) NULL,
+    totalcaja decimal(18,4) NULL,
+    impuesto decimal(18,4) NULL,
+    redondeo decimal(18,4) NULL,
+    ventascredito decimal(18,4) NULL,
+    valesemitidos decimal(18,4) NULL,
+    valescambio decimal(18,4) NULL,
+    ingresoscobranza decimal(18,4) NULL,
+    totalventasUnidades decimal(18,4) NULL,
+    clientesatendidos int NULL,
+    cajero nvarchar(50) NULL,
+    ventasgrabadas decimal(18,4) NULL,
+    ventasImpuesto10 decimal(18,4) NULL,
+    impuesto10 decimal(18,4) NULL,
+    ventasImpuesto15 decimal(18,4) NULL,
+    impuesto15 decimal(18,4) NULL,
+    numero int NULL,
+    importeCajero decimal(18,4) NULL,
+    numerocorte int NULL,
+    numerocorte_terminal nvarchar(20) NULL,
+    terminal nvarchar(50) NULL,
+    exportado int NULL
+)
+GO
+
+-- 138_My: whether a form was synchronised, sent to the terminals with it.
+ALTER TABLE formasdelta ADD sincronizado1 int NULL
+GO
+
+-- 117_part: the estimated and the actual purchase of a supplier's visit
+ALTER TABLE visitaDeProveedores ADD montoEstimado decimal(18,2) NULL, montoCompra decimal(18,2) NULL
+GO
+
+-- 139_part (TICKETTOUCH): the delivery data of an online order, and the sale a lot went out with.
+CREATE TABLE datos_entrega (
+    orden int NULL,
+    cliente nvarchar(20) NULL,
+    Nombre nvarchar(100) NULL,
+    compania nvarchar(100) NULL,
+    direccion nvarchar(255) NULL,
+    ciudad nvarchar(100) NULL,
+    estado nvarchar(50) NULL,
+    CP nvarchar(10) NULL
+)
+GO
+ALTER TABLE lotes ADD numerooperacion int NULL
+GO
+
+-- 120_part: a table's booking: its number, the grace minutes and who booked
+ALTER TABLE reservaciones ADD id int IDENTITY(1,1), tolerancia int NULL, reservado nvarchar(100) NULL
+GO
+ALTER TABLE reservaciones ADD Hora nvarchar(30) NULL
 GO

@@ -32,6 +32,12 @@ Public Module Common
         Return t
     End Function
 
+    ''' <summary>The forms open now. Mono lists a form in Application.OpenForms on each activation and takes it off
+    ''' once when it is disposed, so a form that another test ended may still be listed: disposed forms are left out.</summary>
+    Public Function FormasAbiertas() As IEnumerable(Of Form)
+        Return Application.OpenForms.Cast(Of Form).Where(Function(w) Not w.IsDisposed).Distinct
+    End Function
+
     ''' <summary>Runs a script by name as the host does.</summary>
     Public Function RunScript(name As String, Optional parameters As String = "") As String
         Return New SQLCloudTools().RunFromDatabase(name, ConnectionString, parameters, "SUP", "CAJA1", AppPath, Nothing, ConnectionString)
@@ -45,7 +51,7 @@ Public Module Common
         Dim hecho As Boolean
         Using t As New Timer With {.Interval = 100}
             AddHandler t.Tick, Sub()
-                                   For Each w In Application.OpenForms.Cast(Of Form).ToList
+                                   For Each w In FormasAbiertas().ToList
                                        If w.Name <> formName Then
                                            If w.Name = "MENSAJE" AndAlso mensajes IsNot Nothing Then mensajes.Add(w.Text & ": " & w.Controls("lblMensaje").Text)
                                            w.Close()
@@ -65,12 +71,34 @@ Public Module Common
     Public Function CierraMensajes(Optional mensajes As List(Of String) = Nothing) As IDisposable
         Dim t As New Timer With {.Interval = 100}
         AddHandler t.Tick, Sub()
-                               For Each w In Application.OpenForms.Cast(Of Form).Where(Function(x) x.Name = "MENSAJE").ToList
+                               For Each w In FormasAbiertas().Where(Function(x) x.Name = "MENSAJE").ToList
                                    If mensajes IsNot Nothing Then mensajes.Add(w.Text & ": " & w.Controls("lblMensaje").Text)
                                    w.Close()
                                Next
                            End Sub
         t.Start()
         Return t
+    End Function
+
+    ''' <summary>Runs act with the desktop's opener, xdg-open, standing in as a script that notes what it is asked
+    ''' to open; returns that ("" when nothing was opened within five seconds).</summary>
+    Public Function Abierto(act As Action) As String
+        Dim escritorio = Path.Combine(Path.GetTempPath, "escritorio"), nota = Path.Combine(Path.GetTempPath, "escritorio", "abierto")
+        Directory.CreateDirectory(escritorio)
+        File.Delete(nota)
+        File.WriteAllText(Path.Combine(escritorio, "xdg-open"), "#!/bin/sh" & vbLf & "echo ""$1"" > '" & nota & "'" & vbLf)
+        Process.Start("chmod", "+x " & Path.Combine(escritorio, "xdg-open")).WaitForExit()
+        Dim ruta = Environment.GetEnvironmentVariable("PATH")
+        Environment.SetEnvironmentVariable("PATH", escritorio & ":" & ruta)
+        Try
+            act()
+            For i = 1 To 50
+                If File.Exists(nota) Then Return File.ReadAllText(nota).Trim
+                Threading.Thread.Sleep(100)
+            Next
+            Return ""
+        Finally
+            Environment.SetEnvironmentVariable("PATH", ruta)
+        End Try
     End Function
 End Module

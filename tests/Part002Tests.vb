@@ -27,7 +27,7 @@ Public Class Part002Tests
         Dim avisos As New List(Of String)
         Using t As New Timer With {.Interval = 100}
             AddHandler t.Tick, Sub()
-                                   For Each m In Application.OpenForms.Cast(Of Form).Where(Function(x) x.GetType.Name = "MessageBoxForm").ToList
+                                   For Each m In FormasAbiertas().Where(Function(x) x.GetType.Name = "MessageBoxForm").ToList
                                        avisos.Add(CStr(m.GetType.GetField("msgbox_text", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(m)))
                                        m.Close()
                                    Next
@@ -37,8 +37,11 @@ Public Class Part002Tests
                                                  act(CType(s, Form))
                                                  CType(s, Form).Close()
                                              End Sub
-            f.Main()
-            CType(f, Form).Dispose()
+            Try
+                f.Main()
+            Finally
+                CType(f, Form).Dispose()
+            End Try
         End Using
         Return avisos
     End Function
@@ -102,24 +105,7 @@ Public Class Part002Tests
     <Fact>
     Public Sub Descargar_informacion_zips_each_pending_sale_into_Bitacoras_and_marks_it()
         Dim antes = Directory.GetFiles(Path.Combine(AppPath, "Bitacoras"))
-        ' The desktop's opener, xdg-open, is a script here that notes the folder it is asked to show.
-        Dim escritorio = Path.Combine(Path.GetTempPath, "p002escritorio"), abierto = Path.Combine(Path.GetTempPath, "p002escritorio", "abierto")
-        Directory.CreateDirectory(escritorio)
-        File.Delete(abierto)
-        File.WriteAllText(Path.Combine(escritorio, "xdg-open"), "#!/bin/sh" & vbLf & "echo ""$1"" > '" & abierto & "'" & vbLf)
-        Process.Start("chmod", "+x " & Path.Combine(escritorio, "xdg-open")).WaitForExit()
-        Dim ruta = Environment.GetEnvironmentVariable("PATH")
-        Environment.SetEnvironmentVariable("PATH", escritorio & ":" & ruta)
-        Try
-            Run(Sub(w) Clic(w, "Descargar información"))
-            For i = 1 To 50
-                If File.Exists(abierto) Then Exit For
-                Threading.Thread.Sleep(100)
-            Next
-        Finally
-            Environment.SetEnvironmentVariable("PATH", ruta)
-        End Try
-        Assert.Equal(AppPath & "/Bitacoras/", File.ReadAllText(abierto).Trim)
+        Assert.Equal(AppPath & "/Bitacoras/", Abierto(Sub() Run(Sub(w) Clic(w, "Descargar información"))))
         Assert.Equal("Ok.", Db("SELECT statusazure FROM ventas WHERE venta = 90202").Rows(0)(0))
         Dim zip = Directory.GetFiles(Path.Combine(AppPath, "Bitacoras")).Except(antes).Single()
         Dim xml As New MemoryStream

@@ -42,7 +42,7 @@ Public Class Part012Tests
     Private Shared Sub Aceptar(w As Form, worker As Threading.Thread)
         Dim limite = Now.AddSeconds(60)
         While worker.IsAlive AndAlso Now < limite
-            For Each m In Application.OpenForms.Cast(Of Form).Where(Function(x) x IsNot w).ToList
+            For Each m In FormasAbiertas().Where(Function(x) x IsNot w).ToList
                 m.BeginInvoke(New Action(AddressOf m.Close))
             Next
             Application.DoEvents()

@@ -19,7 +19,7 @@ Public Class Part019Tests
         Dim vista As String() = Nothing
         Using t As New Timer With {.Interval = 200}
             AddHandler t.Tick, Sub()
-                                   Dim f = Application.OpenForms.Cast(Of Form).FirstOrDefault(Function(x) x.Name = "ReportViewer")
+                                   Dim f = FormasAbiertas().FirstOrDefault(Function(x) x.Name = "ReportViewer")
                                    If f Is Nothing Then Return
                                    t.Stop()
                                    vista = {f.Text, f.Controls("txtReporte").Text}

@@ -42,7 +42,7 @@ Public Class Part021Tests
         Dim cerrada As Boolean = True
         Using t As New Timer With {.Interval = 100}
             AddHandler t.Tick, Sub()
-                                   For Each w In Application.OpenForms.Cast(Of Form).Where(Function(x) x.Name <> "SELECTVENTARESYAURANT").ToList
+                                   For Each w In FormasAbiertas().Where(Function(x) x.Name <> "SELECTVENTARESYAURANT").ToList
                                        w.Close()
                                    Next
                                End Sub

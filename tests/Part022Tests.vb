@@ -25,7 +25,7 @@ Public Class Part022Tests
         Dim cerrada As Boolean
         Using t As New Timer With {.Interval = 100}
             AddHandler t.Tick, Sub()
-                                   For Each w In Application.OpenForms.Cast(Of Form).Where(Function(x) x.Name <> "frmDetalleImpuestos").ToList
+                                   For Each w In FormasAbiertas().Where(Function(x) x.Name <> "frmDetalleImpuestos").ToList
                                        w.Close()
                                    Next
                                End Sub

@@ -41,7 +41,7 @@ Public Class Part025Tests
         f.MyParameters = parametros
         Using t As New Timer With {.Interval = 100}
             AddHandler t.Tick, Sub()
-                                   For Each w In Application.OpenForms.Cast(Of Form).Where(Function(x) x.Name <> "frmCobroV24").ToList
+                                   For Each w In FormasAbiertas().Where(Function(x) x.Name <> "frmCobroV24").ToList
                                        w.Close()
                                    Next
                                End Sub

@@ -10,7 +10,7 @@ Public Class Part037Tests
         Dim mensajes As New List(Of String)
         Using t As New Timer With {.Interval = 100}
             AddHandler t.Tick, Sub()
-                                   For Each w In Application.OpenForms.Cast(Of Form).ToList
+                                   For Each w In FormasAbiertas().ToList
                                        ' Mono's message box draws its text, which it keeps in a field of its own.
                                        mensajes.Add(CStr(w.GetType.GetField("msgbox_text", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(w)).Trim)
                                        w.Close()

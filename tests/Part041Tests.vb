@@ -6,7 +6,7 @@ Public Class Part041Tests
     Private Shared Function Run(name As String) As String
         Using t As New Timer With {.Interval = 100}
             AddHandler t.Tick, Sub()
-                                   For Each w In Application.OpenForms.Cast(Of Form).ToList
+                                   For Each w In FormasAbiertas().ToList
                                        w.Close()
                                    Next
                                End Sub

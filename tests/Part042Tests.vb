@@ -24,7 +24,7 @@ Public Class Part042Tests
         f.AppPath = AppPath
         Using t As New Timer With {.Interval = 200}
             AddHandler t.Tick, Sub()
-                                   For Each w In Application.OpenForms.Cast(Of Form).Where(Function(x) x IsNot f).ToList
+                                   For Each w In FormasAbiertas().Where(Function(x) x IsNot f).ToList
                                        If other Is Nothing Then w.Close() Else other(w)
                                    Next
                                End Sub

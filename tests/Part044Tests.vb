@@ -7,7 +7,7 @@ Public Class Part044Tests
         Dim texto As String = ""
         Using t As New Timer With {.Interval = 100}
             AddHandler t.Tick, Sub()
-                                   For Each w In Application.OpenForms.Cast(Of Form).ToList
+                                   For Each w In FormasAbiertas().ToList
                                        If w.Name <> "SELECDESC" Then w.Close() : Continue For
                                        t.Stop()
                                        texto = w.Controls("btnDesc4").Text

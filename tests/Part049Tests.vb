@@ -24,7 +24,7 @@ Public Class Part049Tests
         Dim bitacora As String = ""
         Using t As New Timer With {.Interval = 100}
             AddHandler t.Tick, Sub()
-                                   For Each w In Application.OpenForms.Cast(Of Form).Where(Function(x) x IsNot f).ToList
+                                   For Each w In FormasAbiertas().Where(Function(x) x IsNot f).ToList
                                        w.Close()
                                    Next
                                End Sub

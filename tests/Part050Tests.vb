@@ -28,7 +28,7 @@ Public Class Part050Tests
         f.MyParameters = CStr(Id)
         Using t As New Timer With {.Interval = 100}
             AddHandler t.Tick, Sub()
-                                   For Each w In Application.OpenForms.Cast(Of Form).Where(Function(x) x IsNot f).ToList
+                                   For Each w In FormasAbiertas().Where(Function(x) x IsNot f).ToList
                                        Dim si = w.Controls.OfType(Of Button).FirstOrDefault(Function(b) b.Text.Replace("&", "") = "Yes")
                                        If si IsNot Nothing Then si.PerformClick() Else w.Close()
                                    Next

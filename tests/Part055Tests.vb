@@ -19,7 +19,7 @@ Public Class Part055Tests
         Dim listadas As String() = Nothing, hecho As Boolean
         Using t As New Timer With {.Interval = 100}
             AddHandler t.Tick, Sub()
-                                   For Each w In Application.OpenForms.Cast(Of Form).ToList
+                                   For Each w In FormasAbiertas().ToList
                                        If w.Name <> "frmListaDeVentasPendientes" Then w.Close() : Continue For
                                        If hecho Then Continue For
                                        hecho = True

@@ -7,7 +7,7 @@ Public Class Part057Tests
         Dim visto As String = ""
         Using t As New Timer With {.Interval = 100}
             AddHandler t.Tick, Sub()
-                                   For Each w In Application.OpenForms.Cast(Of Form).ToList
+                                   For Each w In FormasAbiertas().ToList
                                        Dim s = w.Controls.OfType(Of SplitContainer).Single
                                        Dim g = {s.Panel1, s.Panel2}.Select(Function(p) p.Controls.OfType(Of DataGridView).Single).ToArray
                                        visto = w.Text & "|" & String.Join("|", g.Select(Function(x) x.Name & " " & x.AllowUserToAddRows & " " & x.EditMode.ToString))

@@ -25,7 +25,7 @@ Public Class Part062Tests
         f.MyParameters = "?Usuario=P062U?Nombre=Usuario 62"
         Using t As New Timer With {.Interval = 100}
             AddHandler t.Tick, Sub()
-                                   For Each w In Application.OpenForms.Cast(Of Form).Where(Function(x) x.Name <> "frmReportes").ToList
+                                   For Each w In FormasAbiertas().Where(Function(x) x.Name <> "frmReportes").ToList
                                        w.Close()
                                    Next
                                End Sub

@@ -11,7 +11,7 @@ Public Class Part063Tests
         f.AppPath = AppPath
         Using t As New Timer With {.Interval = 100}
             AddHandler t.Tick, Sub()
-                                   For Each w In Application.OpenForms.Cast(Of Form).Where(Function(x) x.Name <> "frmInputBox").ToList
+                                   For Each w In FormasAbiertas().Where(Function(x) x.Name <> "frmInputBox").ToList
                                        w.Close()
                                    Next
                                End Sub

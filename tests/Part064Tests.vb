@@ -24,7 +24,7 @@ Public Class Part064Tests
         Dim r As (Log As String, Aceptar As Boolean)
         Using t As New Timer With {.Interval = 100}
             AddHandler t.Tick, Sub()
-                                   For Each w In Application.OpenForms.Cast(Of Form).Where(Function(x) x.Name <> "Form1").ToList
+                                   For Each w In FormasAbiertas().Where(Function(x) x.Name <> "Form1").ToList
                                        w.Close()
                                    Next
                                End Sub

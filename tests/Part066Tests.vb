@@ -23,7 +23,7 @@ Public Class Part066Tests
         Dim vistas As New List(Of String)
         Using t As New Timer With {.Interval = 100}
             AddHandler t.Tick, Sub()
-                                   For Each w In Application.OpenForms.Cast(Of Form).ToList
+                                   For Each w In FormasAbiertas().ToList
                                        vistas.Add(w.Name & ":" & w.Text & ":" & String.Join("", w.Controls.Cast(Of Control).Select(Function(c) c.Text)))
                                        w.Close()
                                    Next

@@ -23,7 +23,7 @@ Public Class Part084Tests
         Dim mensaje As String = Nothing, cerradas As New List(Of Form)
         Using t As New Timer With {.Interval = 100}
             AddHandler t.Tick, Sub()
-                                   For Each w In Application.OpenForms.Cast(Of Form).ToList
+                                   For Each w In FormasAbiertas().ToList
                                        If w.Name <> "VerificationForm" Then
                                            w.Close()
                                            cerradas.Add(w)
@@ -78,7 +78,8 @@ Public Class Part084Tests
     <Fact>
     Public Sub A_finger_that_matches_a_users_template_records_his_attendance()
         Run(Sub(f)
-                Dim dpfp = Assembly.LoadFrom(Path.Combine(AppPath, "DPFP.dll"))
+                ' The reader's types as the script itself took them.
+                Dim dpfp = CType(f, Object).GetType.GetMethod("OnComplete").GetParameters()(1).ParameterType.Assembly
                 For Each b In {New Byte() {9, 9}, New Byte() {1, 2, 3}}
                     Dim dedo As Object = Activator.CreateInstance(dpfp.GetType("DPFP.FeatureSet"))
                     dedo.DeSerialize(b)

@@ -29,7 +29,7 @@ Public Class Part104Tests
         Dim hecho As Boolean
         Using t As New Timer With {.Interval = 100}
             AddHandler t.Tick, Sub()
-                                   Dim abiertas = Application.OpenForms.Cast(Of Form).ToList
+                                   Dim abiertas = FormasAbiertas().ToList
                                    For Each w In abiertas.Where(Function(f) f.Name <> "Form4")
                                        mensajes.Add(w.Controls("lblMensaje")?.Text)
                                        w.Close()

@@ -19,7 +19,7 @@ Public Class Part106Tests
         Dim hecho As Boolean
         Using t As New Timer With {.Interval = 100}
             AddHandler t.Tick, Sub()
-                                   Dim abiertas = Application.OpenForms.Cast(Of Form).ToList
+                                   Dim abiertas = FormasAbiertas().ToList
                                    For Each w In abiertas.Where(Function(f) f.Name <> "Form1")
                                        mensajes?.Add(CStr(w.GetType.GetField("msgbox_text", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)?.GetValue(w)))
                                        w.Close()

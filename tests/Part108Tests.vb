@@ -27,7 +27,7 @@ Public Class Part108Tests
         Dim hecho As Boolean
         Using t As New Timer With {.Interval = 100}
             AddHandler t.Tick, Sub()
-                                   Dim abiertas = Application.OpenForms.Cast(Of Form).ToList
+                                   Dim abiertas = FormasAbiertas().ToList
                                    For Each w In abiertas.Where(Function(f) f.Name <> "MENUCOMPONEN")
                                        mensajes?.Add(If(w.Controls("lblMensaje")?.Text, "?"))
                                        If w.Name = "MENSAJE" Then w.Close() Else w.DialogResult = DialogResult.Yes

@@ -11,25 +11,30 @@ Public Class Part110Tests
         Dispose()
         Dim ahora = Now
         Db("INSERT INTO r_mesas (mesa, estado) VALUES ('72', 'EN USO'); INSERT INTO r_mesas (mesa, estado) VALUES ('73', 'SUCIA');
-            INSERT INTO reservaciones (mesa, fecha, Hora) VALUES ('74', @p0, 'P110'); INSERT INTO reservaciones (mesa, fecha, Hora) VALUES ('75', @p1, 'P110');
+            INSERT INTO reservaciones (mesa, fecha) VALUES ('74', @p0); INSERT INTO reservaciones (mesa, fecha) VALUES ('75', @p1);
             INSERT INTO secciones (seccion, fumar, mesainicial, mesafinal) VALUES ('P110', 0, 76, 80)",
            ahora.ToString("yyyyMMdd HH:00"), ahora.AddDays(1).ToString("yyyyMMdd") & " 20:00")
     End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose
-        Db("DELETE FROM r_mesas WHERE mesa IN ('72', '73'); DELETE FROM reservaciones WHERE Hora = 'P110'; DELETE FROM secciones WHERE seccion = 'P110'")
+        Db("DELETE FROM r_mesas WHERE mesa IN ('72', '73'); DELETE FROM reservaciones WHERE mesa IN ('74', '75'); DELETE FROM secciones WHERE seccion = 'P110'")
     End Sub
 
     ' Runs the script as the host does; once its form is up alone, drive works it (outside the timer) and then
-    ' closes it. The timer answers the scripts it runs: SECCIONES picks section P110, RESERVAMESA tomorrow at 20:00.
+    ' closes it. The timer answers the scripts it runs: SECCIONES picks section P110, RESERVAMESA tomorrow at 20:00,
+    ' RESERVAR is closed and its title kept.
+    Private Shared Reservar As String
     Private Shared Sub Run(drive As Action(Of Form))
         Dim hecho As Boolean
         Using t As New Timer With {.Interval = 100}
             AddHandler t.Tick, Sub()
-                                   Dim abiertas = Application.OpenForms.Cast(Of Form).ToList
+                                   Dim abiertas = FormasAbiertas().ToList
                                    For Each w In abiertas.Where(Function(f) f.Name <> "Form10" AndAlso f.Visible)
                                        If w.Name = "SECCIONES" Then
                                            w.Controls.OfType(Of Button).FirstOrDefault(Function(b) b.Text = "P110")?.PerformClick()
+                                       ElseIf w.Name = "RESERVAR" Then
+                                           Reservar = w.Text
+                                           w.Close()
                                        ElseIf w.Name = "RESERVAMESA" Then
                                            w.Controls("txtHora").Text = "20:00"
                                            w.Controls.OfType(Of Button).First(Function(b) TypeOf b.Tag Is Date AndAlso CDate(b.Tag) = Today.AddDays(1)).PerformClick()
@@ -92,5 +97,15 @@ Public Class Part110Tests
         Assert.Equal({76, 77, 78, 79, 80}, visibles)
         Assert.Equal("SECCION: P110 - NO SE PUEDE FUMAR", texto)
         Assert.Equal({"LISTA", "RESERVADA"}, estados)
+    End Sub
+
+    <Fact>
+    Public Sub A_click_on_a_table_opens_its_booking()
+        Reservar = Nothing
+        Run(Sub(w)
+                Pulsa(w, "btn2")
+                Mesa(w, 40).PerformClick()
+            End Sub)
+        Assert.Equal("Reservar mesa: 40", Reservar)
     End Sub
 End Class

@@ -37,7 +37,7 @@ Public Class Part123Tests
         Dim texto As String = ""
         Using t As New Timer With {.Interval = 100}
             AddHandler t.Tick, Sub()
-                                   For Each w In Application.OpenForms.Cast(Of Form).ToList
+                                   For Each w In FormasAbiertas().ToList
                                        texto = w.Controls("lblMensaje").Text
                                        w.Close()
                                    Next

@@ -21,7 +21,7 @@ Public Class Part125Tests
         Using t As New Timer With {.Interval = 100}
             ' LOGIN's form is filled and confirmed once; whatever stays open after that is closed.
             AddHandler t.Tick, Sub()
-                                   For Each w In Application.OpenForms.Cast(Of Form).ToList
+                                   For Each w In FormasAbiertas().ToList
                                        If hecho Then
                                            w.Close()
                                        Else

@@ -20,7 +20,7 @@ Public Class Part130Tests
         Dim hecho As Boolean
         Using t As New Timer With {.Interval = 100}
             AddHandler t.Tick, Sub()
-                                   For Each w In Application.OpenForms.Cast(Of Form).ToList
+                                   For Each w In FormasAbiertas().ToList
                                        If hecho Then
                                            w.Close()
                                        Else

@@ -18,7 +18,7 @@ Public Class Part147Tests
     Private Shared Function CierraOtras() As Timer
         Dim t As New Timer With {.Interval = 100}
         AddHandler t.Tick, Sub()
-                               For Each w In Application.OpenForms.Cast(Of Form).Where(Function(f) f.Name <> "traspasos").ToList
+                               For Each w In FormasAbiertas().Where(Function(f) f.Name <> "traspasos").ToList
                                    w.Close()
                                Next
                            End Sub
@@ -38,32 +38,32 @@ Public Class Part147Tests
 
     <Fact>
     Public Sub A_pending_transfer_is_saved_with_its_lines_and_one_without_branch_is_refused()
-        Dim m As Form = Activator.CreateInstance(Assembly.LoadFile(Path.Combine(AppPath, "SourceScript", "147_part.dll")).GetType("MainClass"))
-        Dim s As Object = m
-        m.GetType.GetMethod("InitializeComponent", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(m, Nothing)
-        s.ConnectionString = ConnectionString
-        s.scriptsConnectionString = ConnectionString
-        s.AppPath = AppPath
-        s.sql.SetConnection(ConnectionString)
-        s.sOperacion = "ALTA"
-        s.sUsuario = "SUP"
-        s.sEstacion = "P147"
-        Dim campos = Sub(sucursal As String)
-                         For Each c In {("txtConcepto", "TRA"), ("txtDescrConcepto", "TRASPASO"), ("txtSucursal", sucursal), ("txtDescrSucursal", "DESTINO"), ("txtAlmacenO", "1")}
-                             m.Controls.Find(c.Item1, True).Single.Text = c.Item2
-                         Next
-                         CType(m.Controls.Find("chkPendiente", True).Single, CheckBox).Checked = True
-                     End Sub
-        Dim acepta = Sub() m.GetType.GetMethod("btnAceptar_Click", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(m, {m, EventArgs.Empty})
-        Using t = CierraOtras()
-            s.AgregaPartida("2", "P147A", "P147 Agua", "100", "16", "0", "", "2", "PZA", 1D)
-            campos("")
-            acepta()
-            Assert.Equal(0, Db("SELECT * FROM salpart WHERE articulo = 'P147A'").Rows.Count)
-            campos("P147DEST")
-            acepta()
+        Using m As Form = Activator.CreateInstance(Assembly.LoadFile(Path.Combine(AppPath, "SourceScript", "147_part.dll")).GetType("MainClass"))
+            Dim s As Object = m
+            m.GetType.GetMethod("InitializeComponent", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(m, Nothing)
+            s.ConnectionString = ConnectionString
+            s.scriptsConnectionString = ConnectionString
+            s.AppPath = AppPath
+            s.sql.SetConnection(ConnectionString)
+            s.sOperacion = "ALTA"
+            s.sUsuario = "SUP"
+            s.sEstacion = "P147"
+            Dim campos = Sub(sucursal As String)
+                             For Each c In {("txtConcepto", "TRA"), ("txtDescrConcepto", "TRASPASO"), ("txtSucursal", sucursal), ("txtDescrSucursal", "DESTINO"), ("txtAlmacenO", "1")}
+                                 m.Controls.Find(c.Item1, True).Single.Text = c.Item2
+                             Next
+                             CType(m.Controls.Find("chkPendiente", True).Single, CheckBox).Checked = True
+                         End Sub
+            Dim acepta = Sub() m.GetType.GetMethod("btnAceptar_Click", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(m, {m, EventArgs.Empty})
+            Using t = CierraOtras()
+                s.AgregaPartida("2", "P147A", "P147 Agua", "100", "16", "0", "", "2", "PZA", 1D)
+                campos("")
+                acepta()
+                Assert.Equal(0, Db("SELECT * FROM salpart WHERE articulo = 'P147A'").Rows.Count)
+                campos("P147DEST")
+                acepta()
+            End Using
         End Using
-        m.Dispose()
         Dim sal = Db("SELECT salida, estado, ocupado, esparasucursal, folio FROM salidas WHERE sucursal = 'P147DEST'")
         Assert.Equal(1, sal.Rows.Count)
         Assert.Equal({CObj("PE"), 0, 1, 1}, {sal.Rows(0)(1), CInt(sal.Rows(0)(2)), CInt(sal.Rows(0)(3)), CInt(sal.Rows(0)(4))})

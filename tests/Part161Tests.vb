@@ -24,7 +24,7 @@ Public Class Part161Tests
         Dim hecho As Boolean
         Using t As New Timer With {.Interval = 100}
             AddHandler t.Tick, Sub()
-                                   For Each w In Application.OpenForms.Cast(Of Form).ToList
+                                   For Each w In FormasAbiertas().ToList
                                        If w.Name <> "frmpermisosT" Then
                                            w.Close()
                                        ElseIf Not hecho Then

@@ -8,7 +8,7 @@ Public Class Part162Tests
         Dim hecho As Boolean
         Using t As New Timer With {.Interval = 100}
             AddHandler t.Tick, Sub()
-                                   For Each w In Application.OpenForms.Cast(Of Form).Where(Function(f) f.Name = "frmPregunta" AndAlso Not hecho).ToList
+                                   For Each w In FormasAbiertas().Where(Function(f) f.Name = "frmPregunta" AndAlso Not hecho).ToList
                                        hecho = True
                                        CType(w.Controls(answer(w)), Button).PerformClick()
                                    Next

@@ -25,7 +25,7 @@ Public Class Part163Tests
         Dim vistos As New List(Of String)
         Using t As New Timer With {.Interval = 100}
             AddHandler t.Tick, Sub()
-                                   For Each w In Application.OpenForms.Cast(Of Form).ToList
+                                   For Each w In FormasAbiertas().ToList
                                        vistos.Add(w.Name & ":" & w.Controls.Cast(Of Control).Select(Function(c) c.Text).FirstOrDefault(Function(s) s.Contains("Acceso")))
                                        w.Close()
                                    Next
@@ -52,7 +52,7 @@ Public Class Part163Tests
         Llama(f, "InitializeComponent")
         Using t As New Timer With {.Interval = 100}
             AddHandler t.Tick, Sub()
-                                   For Each w In Application.OpenForms.Cast(Of Form).Where(Function(x) x.Name <> "ACTIVAUSUARIOSV").ToList
+                                   For Each w In FormasAbiertas().Where(Function(x) x.Name <> "ACTIVAUSUARIOSV").ToList
                                        w.Close()
                                    Next
                                End Sub

@@ -20,7 +20,7 @@ Public Class Part165Tests
         Dim vistas As New HashSet(Of Form)
         Using t As New Timer With {.Interval = 100}
             AddHandler t.Tick, Sub()
-                                   For Each w In Application.OpenForms.Cast(Of Form).Where(Function(f) vistas.Add(f)).ToList
+                                   For Each w In FormasAbiertas().Where(Function(f) vistas.Add(f)).ToList
                                        Select Case w.Name
                                            Case "Form3"
                                                w.BeginInvoke(New MethodInvoker(Sub()

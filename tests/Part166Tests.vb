@@ -44,7 +44,7 @@ Public Class Part166Tests
         Dim avisos As New List(Of String), n As Integer, vistas As New HashSet(Of Form)
         Using t As New Timer With {.Interval = 100}
             AddHandler t.Tick, Sub()
-                                   For Each w In Application.OpenForms.Cast(Of Form).Where(Function(x) x.Name <> "MESAS" AndAlso vistas.Add(x)).ToList
+                                   For Each w In FormasAbiertas().Where(Function(x) x.Name <> "MESAS" AndAlso vistas.Add(x)).ToList
                                        If w.Name = "frmPregunta" Then
                                            CType(w.Controls("btn" & respuestas(n)), Button).PerformClick()
                                            n += 1

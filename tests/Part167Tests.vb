@@ -9,7 +9,7 @@ Public Class Part167Tests
         Dim hecho As Boolean
         Using t As New Timer With {.Interval = 100}
             AddHandler t.Tick, Sub()
-                                   For Each w In Application.OpenForms.Cast(Of Form).Where(Function(f) f.Name = "RESERVAMESA" AndAlso Not hecho).ToList
+                                   For Each w In FormasAbiertas().Where(Function(f) f.Name = "RESERVAMESA" AndAlso Not hecho).ToList
                                        hecho = True
                                        w.BeginInvoke(New MethodInvoker(Sub() pick(w)))
                                    Next

@@ -21,7 +21,7 @@ Public Class Part169Tests
         Dim hecho As Boolean, avisos As New List(Of String)
         Using t As New Timer With {.Interval = 100}
             AddHandler t.Tick, Sub()
-                                   For Each w In Application.OpenForms.Cast(Of Form).ToList
+                                   For Each w In FormasAbiertas().ToList
                                        If w.Name <> "frmReemplazo" Then
                                            avisos.Add(w.Controls("lblMensaje").Text)
                                            w.Close()

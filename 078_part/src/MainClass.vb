@@ -101,7 +101,7 @@ Public Class MainClass
                 Dim buttonCell As DataGridViewButtonCell
                 buttonCell = TryCast(DataGridView1.Rows(e.RowIndex).Cells(8), DataGridViewButtonCell)
 
-                Dim img As System.Drawing.Image = System.Drawing.Image.FromFile(AppPath & "\Interface\Imagenes\facturar2.jpg")
+                Dim img As System.Drawing.Image = System.Drawing.Image.FromFile(AppPath & "/interface/imagenes/facturar2.jpg")
                 e.Graphics.DrawImage(img, e.CellBounds.Left + 3, e.CellBounds.Top + 3)
                 e.Handled = True
             ElseIf e.ColumnIndex = 9 AndAlso e.RowIndex >= 0 Then
@@ -111,7 +111,7 @@ Public Class MainClass
                 Dim buttonCell As DataGridViewButtonCell
                 buttonCell = TryCast(DataGridView1.Rows(e.RowIndex).Cells(8), DataGridViewButtonCell)
 
-                Dim img As System.Drawing.Image = System.Drawing.Image.FromFile(AppPath & "\Interface\Imagenes\correo.png")
+                Dim img As System.Drawing.Image = System.Drawing.Image.FromFile(AppPath & "/interface/imagenes/correo.png")
                 e.Graphics.DrawImage(img, e.CellBounds.Left + 3, e.CellBounds.Top + 3)
                 e.Handled = True
             End If
@@ -140,8 +140,13 @@ Public Class MainClass
             MsgBox("No ha capturado sus datos de la cuenta de la nube, capturelos en la barra de tareas y despues de un clic en Registrarse en la nube")
         Else
             ' The tax id is trimmed and uppercased, so " abc " becomes "ABC". The sale GUID is
-            ' appended as is. Process.Start opens the URL in the default browser.
-            Process.Start("https://facturacion.example/autofactura.aspx?rfc=" & rows.Rows(0)("rfcazure").ToString.Trim.ToUpper & "&cuid=" & DataGridView1.Rows(DataGridView1.SelectedRows(0).Index).Cells("guid").Value)
+            ' appended as is. The URL opens in the default browser.
+            ' The setting AutoFacturaUrl of the program's .config points the portal elsewhere.
+            Dim portal As String = "https://facturacion.example/autofactura.aspx"
+            If Not String.IsNullOrEmpty(System.Configuration.ConfigurationManager.AppSettings("AutoFacturaUrl")) Then portal = System.Configuration.ConfigurationManager.AppSettings("AutoFacturaUrl")
+            Dim url As String = portal & "?rfc=" & rows.Rows(0)("rfcazure").ToString.Trim.ToUpper & "&cuid=" & DataGridView1.Rows(DataGridView1.SelectedRows(0).Index).Cells("guid").Value
+            ' Mono's shell execute opens no URL; there the desktop's opener shows it.
+            If IO.Path.DirectorySeparatorChar = "/"c Then Process.Start("xdg-open", url) Else Process.Start(url)
 
             ' The caller reads ReturnValue, the VENTA value, after ShowDialog returns. Cancel
             ' leaves it as "".
@@ -331,7 +336,7 @@ Public Class MainClass
         Me.btnAceptar.TabIndex = 7
         Me.btnAceptar.Text = ""
         Me.btnAceptar.UseVisualStyleBackColor = False
-        Me.btnAceptar.Image = System.Drawing.Image.FromFile(AppPath & "\Interface\Imagenes\aceptar.jpg")
+        Me.btnAceptar.Image = System.Drawing.Image.FromFile(AppPath & "/interface/imagenes/aceptar.jpg")
         Me.Controls.Add(Me.btnAceptar)
 
         Me.btnCancelar = New System.Windows.Forms.Button()
@@ -342,7 +347,7 @@ Public Class MainClass
         Me.btnCancelar.TabIndex = 8
         Me.btnCancelar.Text = ""
         Me.btnCancelar.UseVisualStyleBackColor = False
-        Me.btnCancelar.Image = System.Drawing.Image.FromFile(AppPath & "\Interface\Imagenes\cancelar.jpg")
+        Me.btnCancelar.Image = System.Drawing.Image.FromFile(AppPath & "/interface/imagenes/cancelar.jpg")
         Me.Controls.Add(Me.btnCancelar)
 
         '' frmLogin.

@@ -290,7 +290,7 @@ Partial Public Class MainClass
                Console.WriteLine(idPlatilloEnComandaSend)
 
                Dim ans As String
-               ans = EjecutaNetScript("R_OPCIONESPLATILLO", "", Uid, Estacion, True, "?R_OPCIONESPLATILLO=" & idPlatilloEnComandaSend, Nothing)
+               ans = EjecutaNetScript("R_OPCIONESPLATILLO", "", Uid, Estacion, True, "?R_IDPLATILLOCOMANDA=" & idPlatilloEnComandaSend, Nothing)
                ' Only "btnCambiar" and "btnEliminar" act. Any other answer from the options script
                ' leaves the order unchanged.
                Select Case ans

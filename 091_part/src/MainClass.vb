@@ -205,7 +205,7 @@ Partial Public Class MainClass
         bLeftUp.Text = ""
         bLeftUp.UseVisualStyleBackColor = True
         bLeftUp.BackColor = System.Drawing.Color.White
-        bLeftUp.Image = ResizeImage(Image.FromFile(AppPath + "\interface\imagenes\up.png"))
+        bLeftUp.Image = ResizeImage(Image.FromFile(AppPath + "/interface/imagenes/up.png"))
 
         bLeftDown.Location = New System.Drawing.Point(150, 0)
         bLeftDown.Name = "Down"
@@ -214,7 +214,7 @@ Partial Public Class MainClass
         bLeftDown.Text = ""
         bLeftDown.UseVisualStyleBackColor = True
         bLeftDown.BackColor = System.Drawing.Color.White
-        bLeftDown.Image = ResizeImage(Image.FromFile(AppPath + "\interface\imagenes\down.png"))
+        bLeftDown.Image = ResizeImage(Image.FromFile(AppPath + "/interface/imagenes/down.png"))
 
         bRightUp.Location = New System.Drawing.Point(320, 0)
         bRightUp.Name = "bLeftUp"
@@ -223,7 +223,7 @@ Partial Public Class MainClass
         bRightUp.Text = ""
         bRightUp.UseVisualStyleBackColor = True
         bRightUp.BackColor = System.Drawing.Color.White
-        bRightUp.Image = ResizeImage(Image.FromFile(AppPath + "\interface\imagenes\up.png"))
+        bRightUp.Image = ResizeImage(Image.FromFile(AppPath + "/interface/imagenes/up.png"))
 
         bRightDown.Location = New System.Drawing.Point(470, 0)
         bRightDown.Name = "Down"
@@ -232,7 +232,7 @@ Partial Public Class MainClass
         bRightDown.Text = ""
         bRightDown.UseVisualStyleBackColor = True
         bRightDown.BackColor = System.Drawing.Color.White
-        bRightDown.Image = ResizeImage(Image.FromFile(AppPath + "\interface\imagenes\down.png"))
+        bRightDown.Image = ResizeImage(Image.FromFile(AppPath + "/interface/imagenes/down.png"))
 
         bGridUp.Location = New System.Drawing.Point(860, 0)
         bGridUp.Name = "bLeftUp"
@@ -241,7 +241,7 @@ Partial Public Class MainClass
         bGridUp.Text = ""
         bGridUp.UseVisualStyleBackColor = True
         bGridUp.BackColor = System.Drawing.Color.White
-        bGridUp.Image = ResizeImage(Image.FromFile(AppPath + "\interface\imagenes\up.png"))
+        bGridUp.Image = ResizeImage(Image.FromFile(AppPath + "/interface/imagenes/up.png"))
 
         bGridDown.Location = New System.Drawing.Point(1010, 0)
         bGridDown.Name = "Down"
@@ -250,7 +250,7 @@ Partial Public Class MainClass
         bGridDown.Text = ""
         bGridDown.UseVisualStyleBackColor = True
         bGridDown.BackColor = System.Drawing.Color.White
-        bGridDown.Image = ResizeImage(Image.FromFile(AppPath + "\interface\imagenes\down.png"))
+        bGridDown.Image = ResizeImage(Image.FromFile(AppPath + "/interface/imagenes/down.png"))
 
         '
         'Form1
@@ -1369,9 +1369,9 @@ Partial Public Class MainClass
         i = dgv.Columns.Add("descuento", "Descuento")
         dgv.Columns(i).AutoSizeMode = DataGridViewAutoSizeColumnMode.DisplayedCells
         i = dgv.Columns.Add("impuesto", "impuesto")
-        dgv.Columns(i).Width = 0
+        dgv.Columns(i).Visible = False
         i = dgv.Columns.Add("id", "id")
-        dgv.Columns(i).Width = 0
+        dgv.Columns(i).Visible = False
         dgv.SelectionMode = DataGridViewSelectionMode.FullRowSelect
     End Sub
 

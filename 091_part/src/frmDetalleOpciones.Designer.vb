@@ -101,7 +101,7 @@ Partial Class frmDetalleOpciones
         'buttonTeclado
         '
         Me.buttonTeclado.Font = New System.Drawing.Font("Arial Black", 9.5!, System.Drawing.FontStyle.Bold, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
-        Me.buttonTeclado.Image = Global.System.Drawing.Image.FromFile(AppPath + "\interface\imagenes\tecladonumericoc.jpg")
+        Me.buttonTeclado.Image = Global.System.Drawing.Image.FromFile(AppPath + "/interface/imagenes/tecladonumericoc.jpg")
         Me.buttonTeclado.ImageAlign = System.Drawing.ContentAlignment.TopCenter
         Me.buttonTeclado.Location = New System.Drawing.Point(710, 204)
         Me.buttonTeclado.Name = "buttonTeclado"

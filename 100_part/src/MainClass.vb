@@ -176,7 +176,7 @@ Public Class MainClass
         icoImage.HeaderText = ""
         ' If the image file is missing, FromFile throws. That exception reaches Main, and the form
         ' is not shown.
-        icoImage.Image = Image.FromFile(AppPath & "\imagenes\terminal_small.png")
+        icoImage.Image = Image.FromFile(AppPath & "/imagenes/terminal_small.png")
 
         grid.Columns.Add(icoImage)
 
@@ -217,7 +217,7 @@ Public Class MainClass
                     f1 = ""
                 End If
 
-                rowN = grid.Rows.Add(Image.FromFile(AppPath & "\imagenes\terminal_small.png"), row("terminal"), row("description"), "" & row("status"), f1)
+                rowN = grid.Rows.Add(Image.FromFile(AppPath & "/imagenes/terminal_small.png"), row("terminal"), row("description"), "" & row("status"), f1)
                 grid.Rows(rowN).Height = 100
 
                 ' Prefix matching is case-sensitive. A status that starts with neither prefix

@@ -87,7 +87,7 @@ Partial Class MainClass
         'btnBuscar
         '
         Me.btnBuscar.BackColor = System.Drawing.Color.Yellow
-        Me.btnBuscar.BackgroundImage = System.Drawing.Image.FromFile(Me.AppPath & "\interface\imagenes\" & "buscar.jpg")
+        Me.btnBuscar.BackgroundImage = System.Drawing.Image.FromFile(Me.AppPath & "/interface/imagenes/" & "buscar.jpg")
         Me.btnBuscar.BackgroundImageLayout = System.Windows.Forms.ImageLayout.Stretch
         Me.btnBuscar.Location = New System.Drawing.Point(324, 12)
         Me.btnBuscar.Name = "btnBuscar"
@@ -99,7 +99,7 @@ Partial Class MainClass
         '
         Me.btnSalir.BackColor = System.Drawing.Color.White
         Me.btnSalir.Font = New System.Drawing.Font("Microsoft Sans Serif", 12.0!, System.Drawing.FontStyle.Bold, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
-        Me.btnSalir.Image = System.Drawing.Image.FromFile(Me.AppPath & "\interface\imagenes\" & "cancelar.jpg")
+        Me.btnSalir.Image = System.Drawing.Image.FromFile(Me.AppPath & "/interface/imagenes/" & "cancelar.jpg")
         Me.btnSalir.ImageAlign = System.Drawing.ContentAlignment.TopCenter
         Me.btnSalir.Location = New System.Drawing.Point(298, 119)
         Me.btnSalir.Name = "btnSalir"
@@ -113,7 +113,7 @@ Partial Class MainClass
         '
         Me.btnAceptar.BackColor = System.Drawing.Color.White
         Me.btnAceptar.Font = New System.Drawing.Font("Microsoft Sans Serif", 12.0!, System.Drawing.FontStyle.Bold, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
-        Me.btnAceptar.Image = System.Drawing.Image.FromFile(Me.AppPath & "\interface\imagenes\" & "aceptar.jpg")
+        Me.btnAceptar.Image = System.Drawing.Image.FromFile(Me.AppPath & "/interface/imagenes/" & "aceptar.jpg")
         Me.btnAceptar.ImageAlign = System.Drawing.ContentAlignment.TopCenter
         Me.btnAceptar.Location = New System.Drawing.Point(61, 119)
         Me.btnAceptar.Name = "btnAceptar"

@@ -76,7 +76,7 @@ Partial Class MainClass
         '
         Me.btnSalir.BackColor = System.Drawing.Color.White
         Me.btnSalir.Font = New System.Drawing.Font("Microsoft Sans Serif", 12.0!, System.Drawing.FontStyle.Bold, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
-        Me.btnSalir.Image = System.Drawing.Image.FromFile(AppPath & "\interface\imagenes\cancelar.jpg")
+        Me.btnSalir.Image = System.Drawing.Image.FromFile(AppPath & "/interface/imagenes/cancelar.jpg")
         Me.btnSalir.ImageAlign = System.Drawing.ContentAlignment.TopCenter
         Me.btnSalir.Location = New System.Drawing.Point(497, 393)
         Me.btnSalir.Name = "btnSalir"
@@ -90,7 +90,7 @@ Partial Class MainClass
         '
         Me.btnAceptar.BackColor = System.Drawing.Color.White
         Me.btnAceptar.Font = New System.Drawing.Font("Microsoft Sans Serif", 12.0!, System.Drawing.FontStyle.Bold, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
-        Me.btnAceptar.Image = System.Drawing.Image.FromFile(AppPath & "\interface\imagenes\aceptar.jpg")
+        Me.btnAceptar.Image = System.Drawing.Image.FromFile(AppPath & "/interface/imagenes/aceptar.jpg")
         Me.btnAceptar.ImageAlign = System.Drawing.ContentAlignment.TopCenter
         Me.btnAceptar.Location = New System.Drawing.Point(257, 393)
         Me.btnAceptar.Name = "btnAceptar"
@@ -222,7 +222,7 @@ Partial Class MainClass
         'btnBuscarIni
         '
         Me.btnBuscarIni.BackColor = System.Drawing.Color.Yellow
-        Me.btnBuscarIni.BackgroundImage = System.Drawing.Image.FromFile(AppPath & "\interface\imagenes\buscar.jpg")
+        Me.btnBuscarIni.BackgroundImage = System.Drawing.Image.FromFile(AppPath & "/interface/imagenes/buscar.jpg")
         Me.btnBuscarIni.BackgroundImageLayout = System.Windows.Forms.ImageLayout.Stretch
         Me.btnBuscarIni.Location = New System.Drawing.Point(333, 31)
         Me.btnBuscarIni.Name = "btnBuscarIni"
@@ -233,7 +233,7 @@ Partial Class MainClass
         'btnBuscarFin
         '
         Me.btnBuscarFin.BackColor = System.Drawing.Color.Yellow
-        Me.btnBuscarFin.BackgroundImage = System.Drawing.Image.FromFile(AppPath & "\interface\imagenes\buscar.jpg")
+        Me.btnBuscarFin.BackgroundImage = System.Drawing.Image.FromFile(AppPath & "/interface/imagenes/buscar.jpg")
         Me.btnBuscarFin.BackgroundImageLayout = System.Windows.Forms.ImageLayout.Stretch
         Me.btnBuscarFin.Location = New System.Drawing.Point(600, 31)
         Me.btnBuscarFin.Name = "btnBuscarFin"

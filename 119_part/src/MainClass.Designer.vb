@@ -63,7 +63,7 @@ Partial Class MainClass
         '
         Me.btnSalir.BackColor = System.Drawing.Color.White
         Me.btnSalir.Font = New System.Drawing.Font("Microsoft Sans Serif", 12.0!, System.Drawing.FontStyle.Bold, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
-        Me.btnSalir.Image = System.Drawing.Image.FromFile(AppPath & "\interface\imagenes\cancelar.jpg")
+        Me.btnSalir.Image = System.Drawing.Image.FromFile(AppPath & "/interface/imagenes/cancelar.jpg")
         Me.btnSalir.ImageAlign = System.Drawing.ContentAlignment.TopCenter
         Me.btnSalir.Location = New System.Drawing.Point(431, 293)
         Me.btnSalir.Name = "btnSalir"
@@ -77,7 +77,7 @@ Partial Class MainClass
         '
         Me.btnAceptar.BackColor = System.Drawing.Color.White
         Me.btnAceptar.Font = New System.Drawing.Font("Microsoft Sans Serif", 12.0!, System.Drawing.FontStyle.Bold, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
-        Me.btnAceptar.Image = System.Drawing.Image.FromFile(AppPath & "\interface\imagenes\aceptar.jpg")
+        Me.btnAceptar.Image = System.Drawing.Image.FromFile(AppPath & "/interface/imagenes/aceptar.jpg")
         Me.btnAceptar.ImageAlign = System.Drawing.ContentAlignment.TopCenter
         Me.btnAceptar.Location = New System.Drawing.Point(158, 293)
         Me.btnAceptar.Name = "btnAceptar"
@@ -128,7 +128,7 @@ Partial Class MainClass
         'btnBuscarBarra
         '
         Me.btnBuscarBarra.BackColor = System.Drawing.Color.Yellow
-        Me.btnBuscarBarra.BackgroundImage = System.Drawing.Image.FromFile(AppPath & "\interface\imagenes\buscar.jpg")
+        Me.btnBuscarBarra.BackgroundImage = System.Drawing.Image.FromFile(AppPath & "/interface/imagenes/buscar.jpg")
         Me.btnBuscarBarra.BackgroundImageLayout = System.Windows.Forms.ImageLayout.Stretch
         Me.btnBuscarBarra.Location = New System.Drawing.Point(324, 12)
         Me.btnBuscarBarra.Name = "btnBuscarBarra"
@@ -150,7 +150,7 @@ Partial Class MainClass
         'btnBuscarOpcion
         '
         Me.btnBuscarOpcion.BackColor = System.Drawing.Color.Yellow
-        Me.btnBuscarOpcion.BackgroundImage = System.Drawing.Image.FromFile(AppPath & "\interface\imagenes\buscar.jpg")
+        Me.btnBuscarOpcion.BackgroundImage = System.Drawing.Image.FromFile(AppPath & "/interface/imagenes/buscar.jpg")
         Me.btnBuscarOpcion.BackgroundImageLayout = System.Windows.Forms.ImageLayout.Stretch
         Me.btnBuscarOpcion.Location = New System.Drawing.Point(324, 44)
         Me.btnBuscarOpcion.Name = "btnBuscarOpcion"
@@ -247,7 +247,7 @@ Partial Class MainClass
         'btnBuscarTipo
         '
         Me.btnBuscarTipo.BackColor = System.Drawing.Color.Yellow
-        Me.btnBuscarTipo.BackgroundImage = System.Drawing.Image.FromFile(AppPath & "\interface\imagenes\buscar.jpg")
+        Me.btnBuscarTipo.BackgroundImage = System.Drawing.Image.FromFile(AppPath & "/interface/imagenes/buscar.jpg")
         Me.btnBuscarTipo.BackgroundImageLayout = System.Windows.Forms.ImageLayout.Stretch
         Me.btnBuscarTipo.Location = New System.Drawing.Point(324, 190)
         Me.btnBuscarTipo.Name = "btnBuscarTipo"
@@ -288,7 +288,7 @@ Partial Class MainClass
         'btnBuscarObjeto
         '
         Me.btnBuscarObjeto.BackColor = System.Drawing.Color.Yellow
-        Me.btnBuscarObjeto.BackgroundImage = System.Drawing.Image.FromFile(AppPath & "\interface\imagenes\buscar.jpg")
+        Me.btnBuscarObjeto.BackgroundImage = System.Drawing.Image.FromFile(AppPath & "/interface/imagenes/buscar.jpg")
         Me.btnBuscarObjeto.BackgroundImageLayout = System.Windows.Forms.ImageLayout.Stretch
         Me.btnBuscarObjeto.Location = New System.Drawing.Point(324, 222)
         Me.btnBuscarObjeto.Name = "btnBuscarObjeto"

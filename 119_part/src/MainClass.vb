@@ -110,7 +110,7 @@ Public Class MainClass
     End Sub
 
     private Sub btnImagen_Click(sender As Object, e As EventArgs) Handles btnImagen.Click
-        Dim sRuta As String = AppPath & "\interface\imagenes"
+        Dim sRuta As String = System.IO.Path.Combine(AppPath, "interface", "imagenes")
         OpenFileDialog1.InitialDirectory = sRuta
         OpenFileDialog1.FileName = ""
         OpenFileDialog1.Filter = "Image Files (*.bmp, *.jpg, *.png, *.gif)|*.bmp;*.jpg;*.png;*.gif"
@@ -129,7 +129,7 @@ Public Class MainClass
             Else
                 ' Only the file name is kept. The folder is rebuilt from AppPath for the preview.
                 txtImagen.Text = Dir(OpenFileDialog1.FileName)
-                ptbImagen.ImageLocation = sRuta & "\" & txtImagen.Text.Trim
+                ptbImagen.ImageLocation = System.IO.Path.Combine(sRuta, txtImagen.Text.Trim)
                 chkActiva.Focus()
             End If
         End If

@@ -334,7 +334,7 @@ Public Class MainClass
     Public Function clEmpty(ByVal param As String) As Boolean
         ' In VB, comparing a string to Nothing is also true for "", so both tests agree;
         ' whitespace-only text is not empty.
-        Return (param = System.Nothing) Or (param = "")
+        Return (param = Nothing) Or (param = "")
 
     End Function
 

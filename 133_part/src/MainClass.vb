@@ -188,7 +188,7 @@ Public Class MainClass
     Dim fireEvents As Boolean = False
 
     Public Sub dgv_SelectionChanged(sender As Object, e As EventArgs) Handles dgv.SelectionChanged
-        If dgv.CurrentRow.Cells.Item(0).Value Is Nothing Then
+        If dgv.CurrentRow Is Nothing OrElse dgv.CurrentRow.Cells.Item(0).Value Is Nothing Then
             Exit Sub
         End If
 

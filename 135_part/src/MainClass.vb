@@ -2,7 +2,6 @@ Imports SQLCloudV24
 Imports SQLCloudV24.SQLServerTools
 Imports System.Data.SqlClient
 Imports System.IO
-Imports System.IO.File
 
 ''' <summary>
 ''' Runs one backup check for the workstation in Estacion. It fires only when called during the

@@ -401,7 +401,7 @@ Partial Class MainClass
         'btnSalir
         '
         Me.btnSalir.BackColor = System.Drawing.Color.White
-        Me.btnSalir.BackgroundImage = System.Drawing.Image.FromFile(AppPath & "\interface\imagenes\salir.jpg")
+        Me.btnSalir.BackgroundImage = System.Drawing.Image.FromFile(AppPath & "/interface/imagenes/salir.jpg")
         Me.btnSalir.BackgroundImageLayout = System.Windows.Forms.ImageLayout.Zoom
         Me.btnSalir.Font = New System.Drawing.Font("Microsoft Sans Serif", 6.75!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
         Me.btnSalir.ImageAlign = System.Drawing.ContentAlignment.BottomLeft
@@ -416,7 +416,7 @@ Partial Class MainClass
         'btnGuardar
         '
         Me.btnGuardar.BackColor = System.Drawing.Color.White
-        Me.btnGuardar.BackgroundImage = System.Drawing.Image.FromFile(AppPath & "\interface\imagenes\aceptar.jpg")
+        Me.btnGuardar.BackgroundImage = System.Drawing.Image.FromFile(AppPath & "/interface/imagenes/aceptar.jpg")
         Me.btnGuardar.BackgroundImageLayout = System.Windows.Forms.ImageLayout.Zoom
         Me.btnGuardar.Font = New System.Drawing.Font("Microsoft Sans Serif", 6.75!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
         Me.btnGuardar.ImageAlign = System.Drawing.ContentAlignment.MiddleLeft
@@ -467,7 +467,7 @@ Partial Class MainClass
         'btnCrearRespaldo
         '
         Me.btnCrearRespaldo.BackColor = System.Drawing.Color.White
-        Me.btnCrearRespaldo.BackgroundImage = System.Drawing.Image.FromFile(AppPath & "\interface\imagenes\conexiones.png")
+        Me.btnCrearRespaldo.BackgroundImage = System.Drawing.Image.FromFile(AppPath & "/interface/imagenes/conexiones.png")
         Me.btnCrearRespaldo.BackgroundImageLayout = System.Windows.Forms.ImageLayout.Zoom
         Me.btnCrearRespaldo.Font = New System.Drawing.Font("Microsoft Sans Serif", 6.75!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
         Me.btnCrearRespaldo.ImageAlign = System.Drawing.ContentAlignment.TopLeft
@@ -482,7 +482,7 @@ Partial Class MainClass
         'btnEliminar
         '
         Me.btnEliminar.BackColor = System.Drawing.Color.White
-        Me.btnEliminar.BackgroundImage = System.Drawing.Image.FromFile(AppPath & "\interface\imagenes\eliminar.jpg")
+        Me.btnEliminar.BackgroundImage = System.Drawing.Image.FromFile(AppPath & "/interface/imagenes/eliminar.jpg")
         Me.btnEliminar.BackgroundImageLayout = System.Windows.Forms.ImageLayout.Zoom
         Me.btnEliminar.Font = New System.Drawing.Font("Microsoft Sans Serif", 6.75!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
         Me.btnEliminar.ImageAlign = System.Drawing.ContentAlignment.MiddleLeft
@@ -497,7 +497,7 @@ Partial Class MainClass
         'btnGuardarYSalir
         '
         Me.btnGuardarYSalir.BackColor = System.Drawing.Color.White
-        Me.btnGuardarYSalir.BackgroundImage = System.Drawing.Image.FromFile(AppPath & "\interface\imagenes\oksmall.jpg")
+        Me.btnGuardarYSalir.BackgroundImage = System.Drawing.Image.FromFile(AppPath & "/interface/imagenes/oksmall.jpg")
         Me.btnGuardarYSalir.BackgroundImageLayout = System.Windows.Forms.ImageLayout.Zoom
         Me.btnGuardarYSalir.Font = New System.Drawing.Font("Microsoft Sans Serif", 6.75!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
         Me.btnGuardarYSalir.ImageAlign = System.Drawing.ContentAlignment.MiddleLeft

@@ -574,9 +574,9 @@ Public Class MainClass
             strSBSQL.Append("'")
 
             ' The delete is tried up to three times before the user is told it failed.
-            If Not gf.ExecSQL(strSBSQL.ToString(), ConnectionString) Then
-                If Not gf.ExecSQL(strSBSQL.ToString(), ConnectionString) Then
-                    If Not gf.ExecSQL(strSBSQL.ToString(), ConnectionString) Then
+            If gf.ExecSQL(strSBSQL.ToString(), ConnectionString) <> "Ok." Then
+                If gf.ExecSQL(strSBSQL.ToString(), ConnectionString) <> "Ok." Then
+                    If gf.ExecSQL(strSBSQL.ToString(), ConnectionString) <> "Ok." Then
                         MessageBox.Show("No se pudo guardar la información, inténtelo nuevamente", "Respaldos", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
                         Exit Sub
                     End If

@@ -232,6 +232,8 @@ Public Class SQLCloudTools
         ' Esta función busca la información  del script indicado en la tabla formatosdelta y tambien la ruta en la que se guarda el script 
         ' de ser nesesario y si el archivo está desactualizado se recupera el codigo de esta tabla
         Dim sqlt As New SQLServerTools
+        ' Callers that keep their scripts in the same database pass no scripts connection ("").
+        If String.IsNullOrEmpty(scriptsConnection) Then scriptsConnection = ConnectionString
         Dim fileName As String = AppPath & "\SourceScript\" & scriptName & ".dll"
         Dim tbScript As DataTable = sqlt.SQLTable("SELECT usufecha, usuhora, referencias, csharp FROM formatosdelta WHERE formato = '" & Replace(scriptName, "'", "''") & "'", scriptsConnection)
         If tbScript.Rows.Count() = 0 Then

@@ -354,7 +354,7 @@ sealed partial class Session : IDisposable
     static Col FromDecl(string decl)
     {
         if (decl == null) return null;
-        var m = Regex.Match(decl.ToUpperInvariant(), @"^(\w+)(?:\((\d+)(?:,(\d+))?\))?");
+        var m = Regex.Match(decl.ToUpperInvariant(), @"^(\w+)(?: FLOAT)?(?:\((\d+)(?:,(\d+))?\))?");
         int a1 = m.Groups[2].Success ? int.Parse(m.Groups[2].Value) : 0, a2 = m.Groups[3].Success ? int.Parse(m.Groups[3].Value) : 0;
         return m.Groups[1].Value switch
         {

@@ -240,6 +240,8 @@ static partial class TSql
             if (n.Kind == K.Var && n.Text.Equals("@@IDENTITY", StringComparison.OrdinalIgnoreCase)) { a.Add(Raw(cx.Identity())); continue; }
             // DELETE table WHERE ...: FROM is optional in T-SQL.
             if (n.Is("DELETE") && a.Count == 0 && At(src, i + 1).IsName && !At(src, i + 1).Is("FROM")) { a.Add(n); a.Add(new Node(K.Word, "FROM")); continue; }
+            // INSERT table ...: INTO is optional in T-SQL too.
+            if (n.Is("INSERT") && a.Count == 0 && At(src, i + 1).IsName && !At(src, i + 1).Is("INTO")) { a.Add(n); a.Add(new Node(K.Word, "INTO")); continue; }
             if (n.Is("TOP") && a.Count > 0 && (a[^1].Is("SELECT") || a[^1].Is("DISTINCT")))
             {
                 var c = At(src, ++i);
@@ -419,8 +421,10 @@ static partial class TSql
         switch (t.ToUpperInvariant())
         {
             case "INT": case "INTEGER": return ("INT", false);
-            case "BIGINT": case "SMALLINT": case "TINYINT": case "BIT": case "MONEY": case "SMALLMONEY": case "DATE": case "UNIQUEIDENTIFIER": return (t.ToUpperInvariant(), false);
-            case "DECIMAL": case "NUMERIC": case "DEC": return ($"DECIMAL({n0 ?? "18"},{(a.Count > 1 ? a[1] : "0")})", false);
+            case "BIGINT": case "SMALLINT": case "TINYINT": case "BIT": case "DATE": case "UNIQUEIDENTIFIER": return (t.ToUpperInvariant(), false);
+            // FLOAT in the declared type gives the column REAL affinity: 200 stays 200.0, so 200/100 is 2.0 and 5/100 is 0.05, not 0.
+            case "MONEY": case "SMALLMONEY": return (t.ToUpperInvariant() + " FLOAT", false);
+            case "DECIMAL": case "NUMERIC": case "DEC": return ($"DECIMAL FLOAT({n0 ?? "18"},{(a.Count > 1 ? a[1] : "0")})", false);
             case "FLOAT": case "REAL": return ("FLOAT", false);
             case "DATETIME": case "SMALLDATETIME": case "DATETIME2": case "DATETIMEOFFSET": return ("DATETIME", false);
             case "TIME": return ("NVARCHAR(16)", true);
