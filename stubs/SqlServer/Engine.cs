@@ -90,7 +90,12 @@ sealed partial class Session : IDisposable
             $"sys_tables AS SELECT name COLLATE NOCASE AS name, name COLLATE NOCASE AS object_id, 1 AS schema_id, 'U' AS type, 'USER_TABLE' AS type_desc FROM main.sqlite_master WHERE type = 'table' AND {user}",
             $"sys_objects AS SELECT name COLLATE NOCASE AS name, name COLLATE NOCASE AS object_id, 1 AS schema_id, CASE type WHEN 'table' THEN 'U' ELSE 'V' END AS type FROM main.sqlite_master WHERE type IN ('table','view') AND {user}",
             "sysobjects AS SELECT name, object_id AS id, type AS xtype, type FROM sys_objects",
-            $"sys_columns AS SELECT m.name COLLATE NOCASE AS object_id, p.name COLLATE NOCASE AS name, p.cid + 1 AS column_id FROM main.sqlite_master m JOIN pragma_table_info(m.name) p WHERE m.type IN ('table','view') AND {muser}",
+            // The T-SQL type of a column (user_type_id, its name in sys_types) and max_length (bytes; -1 for MAX) from its declared type.
+            $"sys_columns AS SELECT m.name COLLATE NOCASE AS object_id, p.name COLLATE NOCASE AS name, p.cid + 1 AS column_id, "
+                + "CASE WHEN p.type LIKE 'NVARCHAR%' OR p.type = 'NTEXT' THEN 'nvarchar' WHEN p.type LIKE 'DECIMAL%' THEN 'decimal' WHEN p.type LIKE '% FLOAT' THEN lower(substr(p.type, 1, instr(p.type, ' ') - 1)) ELSE lower(p.type) END AS user_type_id, "
+                + "CASE WHEN p.type LIKE 'NVARCHAR(%' THEN 2 * CAST(substr(p.type, 10, length(p.type) - 10) AS INTEGER) WHEN p.type = 'NTEXT' THEN -1 WHEN p.type IN ('BIT', 'TINYINT') THEN 1 WHEN p.type = 'SMALLINT' THEN 2 WHEN p.type IN ('INT', 'DATE') THEN 4 WHEN p.type = 'UNIQUEIDENTIFIER' THEN 16 ELSE 8 END AS max_length "
+                + $"FROM main.sqlite_master m JOIN pragma_table_info(m.name) p WHERE m.type IN ('table','view') AND {muser}",
+            "sys_types AS SELECT column1 AS name, column1 AS user_type_id FROM (VALUES ('int'), ('bigint'), ('smallint'), ('tinyint'), ('bit'), ('date'), ('uniqueidentifier'), ('money'), ('smallmoney'), ('decimal'), ('float'), ('datetime'), ('nvarchar'), ('varbinary'))",
             "syscolumns AS SELECT object_id AS id, name, column_id AS colid FROM sys_columns",
             "sys_indexes AS SELECT tbl_name COLLATE NOCASE AS object_id, name COLLATE NOCASE AS name FROM main.sqlite_master WHERE type = 'index'",
             $"information_schema_tables AS SELECT '{dbq}' AS TABLE_CATALOG, 'dbo' AS TABLE_SCHEMA, name COLLATE NOCASE AS TABLE_NAME, CASE type WHEN 'table' THEN 'BASE TABLE' ELSE 'VIEW' END AS TABLE_TYPE FROM main.sqlite_master WHERE type IN ('table','view') AND {user}",
@@ -354,7 +359,7 @@ sealed partial class Session : IDisposable
     static Col FromDecl(string decl)
     {
         if (decl == null) return null;
-        var m = Regex.Match(decl.ToUpperInvariant(), @"^(\w+)(?: FLOAT)?(?:\((\d+)(?:,(\d+))?\))?");
+        var m = Regex.Match(decl.ToUpperInvariant(), @"^(\w+)(?: FLOAT| TEXT)?(?:\((\d+)(?:,(\d+))?\))?");
         int a1 = m.Groups[2].Success ? int.Parse(m.Groups[2].Value) : 0, a2 = m.Groups[3].Success ? int.Parse(m.Groups[3].Value) : 0;
         return m.Groups[1].Value switch
         {
@@ -474,6 +479,7 @@ static class Fns
             : ParseDate(v, -1, out var d) ? DateName(part, d) : throw new InvalidOperationException("Conversion failed when converting date and/or time from character string."), true);
         // Text columns compare as SQL_Latin1_General_CP1_CI_AS does: any case, trailing spaces ignored; LIKE likewise.
         c.CreateCollation("TSQL", (x, y) => string.Compare(x.TrimEnd(' '), y.TrimEnd(' '), StringComparison.OrdinalIgnoreCase));
+        c.CreateCollation("TSQLDATE", (x, y) => string.CompareOrdinal(ParseDate(x, -1, out var dx) ? Iso(dx) : x, ParseDate(y, -1, out var dy) ? Iso(dy) : y));
         c.CreateFunction<string, string, object>("like", (pat, v) => pat == null || v == null ? null : Like(pat, null).IsMatch(v), true);
         c.CreateFunction<string, string, string, object>("like", (pat, v, esc) => pat == null || v == null ? null : Like(pat, esc).IsMatch(v), true);
         c.CreateFunction("tsql_newid", () => (object)Guid.NewGuid().ToString().ToUpperInvariant());

@@ -313,6 +313,7 @@ static partial class TSql
                     return Raw($"(substr({t}, 1, ({at}) - 1) || {Args(p[3], cx)} || substr({t}, ({at}) + ({Args(p[2], cx)})))");
                 }
             case "SCOPE_IDENTITY": return Raw(cx.Identity());
+            case "OBJECT_NAME": return Raw("(" + Args(kids, cx) + ")"); // object_id is the table's name
             case "OBJECT_ID":
                 return Raw("(SELECT name FROM main.sqlite_master WHERE type IN ('table','view') AND name = tsql_objname("
                     + Render(Dml(Split(kids)[0], cx)) + ") COLLATE NOCASE)");
@@ -421,12 +422,15 @@ static partial class TSql
         switch (t.ToUpperInvariant())
         {
             case "INT": case "INTEGER": return ("INT", false);
-            case "BIGINT": case "SMALLINT": case "TINYINT": case "BIT": case "DATE": case "UNIQUEIDENTIFIER": return (t.ToUpperInvariant(), false);
+            case "BIGINT": case "SMALLINT": case "TINYINT": case "BIT": case "UNIQUEIDENTIFIER": return (t.ToUpperInvariant(), false);
+            // TEXT in the declared type keeps '20241201' as text (not the number 20241201), and ColSql's
+            // COLLATE TSQLDATE compares the dates the texts stand for, in whatever form they were written.
+            case "DATE": return ("DATE TEXT", false);
             // FLOAT in the declared type gives the column REAL affinity: 200 stays 200.0, so 200/100 is 2.0 and 5/100 is 0.05, not 0.
             case "MONEY": case "SMALLMONEY": return (t.ToUpperInvariant() + " FLOAT", false);
             case "DECIMAL": case "NUMERIC": case "DEC": return ($"DECIMAL FLOAT({n0 ?? "18"},{(a.Count > 1 ? a[1] : "0")})", false);
             case "FLOAT": case "REAL": return ("FLOAT", false);
-            case "DATETIME": case "SMALLDATETIME": case "DATETIME2": case "DATETIMEOFFSET": return ("DATETIME", false);
+            case "DATETIME": case "SMALLDATETIME": case "DATETIME2": case "DATETIMEOFFSET": return ("DATETIME TEXT", false);
             case "TIME": return ("NVARCHAR(16)", true);
             case "CHAR": case "NCHAR": case "VARCHAR": case "NVARCHAR":
                 return n0 != null && n0.Equals("MAX", StringComparison.OrdinalIgnoreCase) ? ("NTEXT", true) : ($"NVARCHAR({n0 ?? "1"})", true);
@@ -488,7 +492,7 @@ static partial class TSql
 
     public static string ColSql(ColDef c, bool alter) =>
         Q(c.Name) + " " + c.Decl + (c.NotNull && (!alter || c.Default != null) ? " NOT NULL" : "") + (c.Unique ? " UNIQUE" : "")
-        + (c.Default != null ? " DEFAULT " + c.Default : "") + (c.Text ? " COLLATE TSQL" : "");
+        + (c.Default != null ? " DEFAULT " + c.Default : "") + (c.Text ? " COLLATE TSQL" : c.Decl.EndsWith(" TEXT") ? " COLLATE TSQLDATE" : "");
 
     /// Name of the object after position i (skips dbo. and schema prefixes); i moves past it.
     public static string ObjName(List<Node> l, ref int i)
@@ -559,6 +563,12 @@ static partial class TSql
                 int f = item.FindIndex(x => x.Is("FOR")); string col = At(item, f + 1).Text;
                 r.Add($"CREATE TRIGGER {Q("_tsql_default_" + table + "_" + col)} AFTER INSERT ON {Q(table)} FOR EACH ROW WHEN NEW.{Q(col)} IS NULL BEGIN "
                     + $"UPDATE {Q(table)} SET {Q(col)} = ({Render(Dml(item.GetRange(3, f - 3), cx))}) WHERE rowid = NEW.rowid; END");
+                continue;
+            }
+            // ADD CONSTRAINT name PRIMARY KEY [CLUSTERED] (columns): a unique index on them.
+            if (h.Is("CONSTRAINT") && At(item, 2).Is("PRIMARY") && item.FindIndex(x => x.Kind == K.Group) is int g && g > 3)
+            {
+                r.Add($"CREATE UNIQUE INDEX {Q(At(item, 1).Text)} ON {Q(table)} ({Render(Dml(item[g].Kids, cx))})");
                 continue;
             }
             if (h.Is("CONSTRAINT") || h.Is("PRIMARY") || h.Is("UNIQUE") || h.Is("DEFAULT")) throw SqlError.Unsupported("ALTER TABLE ... ADD " + h.Text + " (write it in the CREATE TABLE)");
