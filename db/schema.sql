@@ -1767,3 +1767,14 @@ ALTER TABLE reservaciones ADD id int IDENTITY(1,1), tolerancia int NULL, reserva
 GO
 ALTER TABLE reservaciones ADD Hora nvarchar(30) NULL
 GO
+
+-- 074_part: stock receipts and their lines, copied by key
+CREATE TABLE entradas (
+    entrada int NULL
+)
+GO
+
+CREATE TABLE entpart (
+    id_entrada int NULL
+)
+GO

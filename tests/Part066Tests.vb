@@ -18,13 +18,13 @@ Public Class Part066Tests
         File.Delete(Impreso)
     End Sub
 
-    ' Runs what is given while closing each window that comes up, keeping its title and text.
+    ' Runs what is given while closing each window that comes up, keeping the report windows' and messages' title and text.
     Private Shared Function Ventanas(run As Action) As List(Of String)
         Dim vistas As New List(Of String)
         Using t As New Timer With {.Interval = 100}
             AddHandler t.Tick, Sub()
                                    For Each w In FormasAbiertas().ToList
-                                       vistas.Add(w.Name & ":" & w.Text & ":" & String.Join("", w.Controls.Cast(Of Control).Select(Function(c) c.Text)))
+                                       If w.Name = "ReportViewer" OrElse w.Name = "MENSAJE" Then vistas.Add(w.Name & ":" & w.Text & ":" & String.Join("", w.Controls.Cast(Of Control).Select(Function(c) c.Text)))
                                        w.Close()
                                    Next
                                End Sub

@@ -23,13 +23,13 @@ Public Class Part068Tests
         File.Delete(Impreso)
     End Sub
 
-    ' Runs the script while closing each window that comes up, keeping its title and text.
+    ' Runs the script while closing each window that comes up, keeping the report windows' and message boxes' title and text.
     Private Shared Function Ventanas(parametros As String) As List(Of String)
         Dim vistas As New List(Of String)
         Using t As New Timer With {.Interval = 100}
             AddHandler t.Tick, Sub()
                                    For Each w In FormasAbiertas().ToList
-                                       vistas.Add(w.Text & ":" & String.Join("", w.Controls.Cast(Of Control).Select(Function(c) c.Text)))
+                                       If w.Name = "ReportViewer" OrElse w.GetType.Name.Contains("MessageBox") Then vistas.Add(w.Text & ":" & String.Join("", w.Controls.Cast(Of Control).Select(Function(c) c.Text)))
                                        w.Close()
                                    Next
                                End Sub

@@ -23,7 +23,7 @@ Public Class Part078Tests
         Dim hecho As Boolean
         Using t As New Timer With {.Interval = 100}
             AddHandler t.Tick, Sub()
-                                   For Each w In Application.OpenForms.Cast(Of Form).ToList
+                                   For Each w In FormasAbiertas().ToList
                                        If w.Text <> "Crear factura por medio del portal" Then
                                            otra?.Invoke(w)
                                            w.Close()

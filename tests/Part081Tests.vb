@@ -35,7 +35,7 @@ Public Class Part081Tests
         Dim cerrada As Boolean = True
         Using t As New Timer With {.Interval = 100}
             AddHandler t.Tick, Sub()
-                                   For Each w In FormasAbiertas().Where(Function(x) x.Name <> "SELECCTARESTAURANT").ToList
+                                   For Each w In FormasAbiertas().Where(Function(v) v.Visible).Where(Function(x) x.Name <> "SELECCTARESTAURANT").ToList
                                        w.Close()
                                    Next
                                End Sub

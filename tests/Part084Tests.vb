@@ -23,7 +23,7 @@ Public Class Part084Tests
         Dim mensaje As String = Nothing, cerradas As New List(Of Form)
         Using t As New Timer With {.Interval = 100}
             AddHandler t.Tick, Sub()
-                                   For Each w In FormasAbiertas().ToList
+                                   For Each w In FormasAbiertas().Where(Function(v) v.Visible).ToList
                                        If w.Name <> "VerificationForm" Then
                                            w.Close()
                                            cerradas.Add(w)

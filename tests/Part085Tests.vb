@@ -32,7 +32,7 @@ Public Class Part085Tests
         Dim otras As New List(Of String)
         Using t As New Timer With {.Interval = 100}
             AddHandler t.Tick, Sub()
-                                   For Each w In FormasAbiertas().Where(Function(x) x.Name <> "frmRolProveedor").ToList
+                                   For Each w In FormasAbiertas().Where(Function(v) v.Visible).Where(Function(x) x.Name <> "frmRolProveedor").ToList
                                        otras.AddRange(w.Controls.Cast(Of Control).Select(Function(c) c.Text))
                                        w.Close()
                                    Next

@@ -45,7 +45,7 @@ Public Class Part088Tests
         Dim cerrada As Boolean = True
         Using t As New Timer With {.Interval = 100}
             AddHandler t.Tick, Sub()
-                                   For Each w In FormasAbiertas().Where(Function(x) x.Name <> "MESAS" AndAlso Not cerradas.Contains(x)).ToList
+                                   For Each w In FormasAbiertas().Where(Function(v) v.Visible).Where(Function(x) x.Name <> "MESAS" AndAlso Not cerradas.Contains(x)).ToList
                                        Dim si = w.Controls.OfType(Of Button).FirstOrDefault(Function(b) b.Text = "Yes")
                                        If si IsNot Nothing Then
                                            Dim r = If(cola.Count > 0, cola.Dequeue, DialogResult.No)

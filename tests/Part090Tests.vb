@@ -28,7 +28,7 @@ Public Class Part090Tests
         Dim cerrada As Boolean = True
         Using t As New Timer With {.Interval = 100}
             AddHandler t.Tick, Sub()
-                                   For Each w In FormasAbiertas().Where(Function(x) x.Name <> "frmConceptosCobro").ToList
+                                   For Each w In FormasAbiertas().Where(Function(v) v.Visible).Where(Function(x) x.Name <> "frmConceptosCobro").ToList
                                        w.Close()
                                    Next
                                End Sub

@@ -31,7 +31,7 @@ Public Class Part091Tests
         Dim propia As Form = CType(f, Form)
         Using t As New Timer With {.Interval = 100}
             AddHandler t.Tick, Sub()
-                                   For Each w In FormasAbiertas().Where(Function(x) x IsNot propia).ToList
+                                   For Each w In FormasAbiertas().Where(Function(v) v.Visible).Where(Function(x) x IsNot propia).ToList
                                        otras.Add(w.Text)
                                        w.Close()
                                    Next

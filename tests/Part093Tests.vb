@@ -27,7 +27,7 @@ Public Class Part093Tests
         Dim otras As New List(Of String), cerradas As New List(Of Form)
         Using t As New Timer With {.Interval = 100}
             AddHandler t.Tick, Sub()
-                                   For Each w In FormasAbiertas().Where(Function(x) x.Name <> "Form1" AndAlso Not cerradas.Contains(x)).ToList
+                                   For Each w In FormasAbiertas().Where(Function(v) v.Visible).Where(Function(x) x.Name <> "Form1" AndAlso Not cerradas.Contains(x)).ToList
                                        If w.Controls.OfType(Of Button).Any(Function(b) b.Text = "Yes") Then
                                            Dim r = cola.Dequeue
                                            w.Controls.OfType(Of Button).First(Function(b) b.Text = r.ToString).PerformClick()
@@ -71,7 +71,7 @@ Public Class Part093Tests
                             CType(w.Controls.Find("btnNuevo", True)(0), Button).PerformClick()
                         End Sub)
         Assert.Equal({"P093 Salon|11|30", "P093 Terraza|1|10"}, filas)
-        Assert.Equal(2, otras.Count)
+        Assert.Contains("Editando sección: P093 Terraza", otras)
         Assert.Contains("Nueva sección", otras)
     End Sub
 

@@ -32,7 +32,7 @@ Public Class Part094Tests
         Dim texto As String = Nothing
         Using t As New Timer With {.Interval = 100}
             AddHandler t.Tick, Sub()
-                                   For Each w In FormasAbiertas().ToList
+                                   For Each w In FormasAbiertas().Where(Function(v) v.Visible).ToList
                                        If w.Name = "ReportViewer" Then texto = w.Controls("txtReporte").Text
                                        w.Close()
                                    Next

@@ -25,7 +25,7 @@ Public Class Part099Tests
         Dim visto As String = Nothing
         Using t As New Timer With {.Interval = 100}
             AddHandler t.Tick, Sub()
-                                   For Each w In FormasAbiertas().Where(Function(x) x.Controls.Find("txtMensajes", True).Length > 0).ToList
+                                   For Each w In FormasAbiertas().Where(Function(v) v.Visible).Where(Function(x) x.Controls.Find("txtMensajes", True).Length > 0).ToList
                                        visto = w.Controls.Find("txtMensajes", True)(0).Text
                                        CType(w.Controls.Find(boton, True)(0), Button).PerformClick()
                                    Next

@@ -25,7 +25,7 @@ Public Class Part100Tests
         Dim vistas As New List(Of Form)
         Using t As New Timer With {.Interval = 100}
             AddHandler t.Tick, Sub()
-                                   For Each w In FormasAbiertas().Where(Function(x) x.Name <> "Form1" AndAlso Not vistas.Contains(x)).ToList
+                                   For Each w In FormasAbiertas().Where(Function(v) v.Visible).Where(Function(x) x.Name <> "Form1" AndAlso Not vistas.Contains(x)).ToList
                                        vistas.Add(w)
                                        otra(w)
                                        If w.Visible Then w.Close()

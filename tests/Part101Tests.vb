@@ -19,7 +19,7 @@ Public Class Part101Tests
     ' Runs the script as the host does; once its form is up alone, drive works its grid. Any other form
     ' (a message box) is closed as a user would, and its text is kept.
     Private Shared Function Run(parameters As String, drive As Action(Of Form, DataGridView), Optional mensajes As List(Of String) = Nothing) As String
-        Dim hecho As Boolean
+        Dim hecho As Boolean, fallo As Exception = Nothing
         Using t As New Timer With {.Interval = 100}
             AddHandler t.Tick, Sub()
                                    Dim abiertas = FormasAbiertas().ToList
@@ -30,11 +30,18 @@ Public Class Part101Tests
                                    Dim busqueda = abiertas.FirstOrDefault(Function(f) f.Name = "frmLogin")
                                    If abiertas.Count = 1 AndAlso busqueda IsNot Nothing AndAlso busqueda.Visible AndAlso Not hecho Then
                                        hecho = True
-                                       drive(busqueda, CType(busqueda.Controls("DataGridView1"), DataGridView))
+                                       Try
+                                           drive(busqueda, CType(busqueda.Controls("DataGridView1"), DataGridView))
+                                       Catch ex As Exception
+                                           fallo = ex
+                                           busqueda.Close()
+                                       End Try
                                    End If
                                End Sub
             t.Start()
-            Return RunScript("BUSQUEDA", parameters)
+            Dim r = RunScript("BUSQUEDA", parameters)
+            If fallo IsNot Nothing Then Throw fallo
+            Return r
         End Using
     End Function
 

@@ -26,7 +26,7 @@ Public Class Part104Tests
     ' must go on closing messages) and then Cerrar closes it.
     ' The messages shown through MENSAJE are closed as a user would, and their text is kept.
     Private Shared Sub Run(drive As Action(Of Form, DataGridView), mensajes As List(Of String))
-        Dim hecho As Boolean
+        Dim hecho As Boolean, fallo As Exception = Nothing
         Using t As New Timer With {.Interval = 100}
             AddHandler t.Tick, Sub()
                                    Dim abiertas = FormasAbiertas().ToList
@@ -38,13 +38,18 @@ Public Class Part104Tests
                                        hecho = True
                                        Dim w = abiertas(0)
                                        w.BeginInvoke(Sub()
-                                                         drive(w, CType(w.Controls("DataGridView1"), DataGridView))
+                                                         Try
+                                                             drive(w, CType(w.Controls("DataGridView1"), DataGridView))
+                                                         Catch ex As Exception
+                                                             fallo = ex
+                                                         End Try
                                                          CType(w.Controls("btnCerrar"), Button).PerformClick()
                                                      End Sub)
                                    End If
                                End Sub
             t.Start()
             RunScript("104_part")
+            If fallo IsNot Nothing Then Throw fallo
         End Using
     End Sub
 

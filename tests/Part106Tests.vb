@@ -16,7 +16,7 @@ Public Class Part106Tests
     ' Runs the script as the host does; once its form is up alone, drive works it (outside the timer, which
     ' must go on closing message boxes, whose text is kept).
     Private Shared Sub Run(drive As Action(Of Form), Optional mensajes As List(Of String) = Nothing)
-        Dim hecho As Boolean
+        Dim hecho As Boolean, fallo As Exception = Nothing
         Using t As New Timer With {.Interval = 100}
             AddHandler t.Tick, Sub()
                                    Dim abiertas = FormasAbiertas().ToList
@@ -26,11 +26,19 @@ Public Class Part106Tests
                                    Next
                                    If abiertas.Count = 1 AndAlso abiertas(0).Name = "Form1" AndAlso abiertas(0).Visible AndAlso Not hecho Then
                                        hecho = True
-                                       abiertas(0).BeginInvoke(Sub() drive(abiertas(0)))
+                                       abiertas(0).BeginInvoke(Sub()
+                                                                   Try
+                                                                       drive(abiertas(0))
+                                                                   Catch ex As Exception
+                                                                       fallo = ex
+                                                                       abiertas(0).Close()
+                                                                   End Try
+                                                               End Sub)
                                    End If
                                End Sub
             t.Start()
             RunScript("106_part", "90106")
+            If fallo IsNot Nothing Then Throw fallo
         End Using
     End Sub
 

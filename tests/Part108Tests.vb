@@ -24,7 +24,7 @@ Public Class Part108Tests
     ' Runs the script as the host does; once its form is up alone, drive works it (outside the timer, which must
     ' go on answering the other forms: MENSAJE is closed and its text kept, a question box is answered Yes).
     Private Shared Function Run(parametros As String, drive As Action(Of Form), Optional mensajes As List(Of String) = Nothing) As String
-        Dim hecho As Boolean
+        Dim hecho As Boolean, fallo As Exception = Nothing
         Using t As New Timer With {.Interval = 100}
             AddHandler t.Tick, Sub()
                                    Dim abiertas = FormasAbiertas().ToList
@@ -34,11 +34,20 @@ Public Class Part108Tests
                                    Next
                                    If abiertas.Count = 1 AndAlso abiertas(0).Name = "MENUCOMPONEN" AndAlso abiertas(0).Visible AndAlso Not hecho Then
                                        hecho = True
-                                       abiertas(0).BeginInvoke(Sub() drive(abiertas(0)))
+                                       abiertas(0).BeginInvoke(Sub()
+                                                                   Try
+                                                                       drive(abiertas(0))
+                                                                   Catch ex As Exception
+                                                                       fallo = ex
+                                                                       abiertas(0).Close()
+                                                                   End Try
+                                                               End Sub)
                                    End If
                                End Sub
             t.Start()
-            Return RunScript("108_part", parametros)
+            Dim r = RunScript("108_part", parametros)
+            If fallo IsNot Nothing Then Throw fallo
+            Return r
         End Using
     End Function
 

@@ -17,7 +17,7 @@ Public Class Part109Tests
     ' Runs the script as the host does; once its form is up alone, drive works it (outside the timer, which must
     ' go on answering the other forms: BUSQUEDA is accepted on its first row, MENSAJE closed and its text kept).
     Private Shared Sub Run(parametros As String, drive As Action(Of Form), Optional mensajes As List(Of String) = Nothing)
-        Dim hecho As Boolean
+        Dim hecho As Boolean, fallo As Exception = Nothing
         Using t As New Timer With {.Interval = 100}
             AddHandler t.Tick, Sub()
                                    Dim abiertas = FormasAbiertas().ToList
@@ -31,11 +31,19 @@ Public Class Part109Tests
                                    Next
                                    If abiertas.Count = 1 AndAlso abiertas(0).Name = "frmEstaciones" AndAlso abiertas(0).Visible AndAlso Not hecho Then
                                        hecho = True
-                                       abiertas(0).BeginInvoke(Sub() drive(abiertas(0)))
+                                       abiertas(0).BeginInvoke(Sub()
+                                                                   Try
+                                                                       drive(abiertas(0))
+                                                                   Catch ex As Exception
+                                                                       fallo = ex
+                                                                       abiertas(0).Close()
+                                                                   End Try
+                                                               End Sub)
                                    End If
                                End Sub
             t.Start()
             RunScript("109_part", parametros)
+            If fallo IsNot Nothing Then Throw fallo
         End Using
     End Sub
 

@@ -25,7 +25,7 @@ Public Class Part110Tests
     ' RESERVAR is closed and its title kept.
     Private Shared Reservar As String
     Private Shared Sub Run(drive As Action(Of Form))
-        Dim hecho As Boolean
+        Dim hecho As Boolean, fallo As Exception = Nothing
         Using t As New Timer With {.Interval = 100}
             AddHandler t.Tick, Sub()
                                    Dim abiertas = FormasAbiertas().ToList
@@ -45,13 +45,18 @@ Public Class Part110Tests
                                    If abiertas.Count = 1 AndAlso abiertas(0).Name = "Form10" AndAlso abiertas(0).Visible AndAlso Not hecho Then
                                        hecho = True
                                        abiertas(0).BeginInvoke(Sub()
-                                                                   drive(abiertas(0))
+                                                                   Try
+                                                                       drive(abiertas(0))
+                                                                   Catch ex As Exception
+                                                                       fallo = ex
+                                                                   End Try
                                                                    abiertas(0).Close()
                                                                End Sub)
                                    End If
                                End Sub
             t.Start()
             RunScript("110_part")
+            If fallo IsNot Nothing Then Throw fallo
         End Using
     End Sub
 

@@ -40,12 +40,18 @@ Public Class Part112Tests
                                        If w.Name = "MENSAJE" Then w.Close() Else w.DialogResult = DialogResult.Yes
                                    Next
                                End Sub
+            Dim fallo As Exception = Nothing
             AddHandler CType(f, Form).Shown, Sub(s, e) CType(s, Form).BeginInvoke(Sub()
-                                                                                     drive(CType(s, Form))
+                                                                                     Try
+                                                                                         drive(CType(s, Form))
+                                                                                     Catch ex As Exception
+                                                                                         fallo = ex
+                                                                                     End Try
                                                                                      CType(s, Form).Close()
                                                                                  End Sub)
             t.Start()
             f.Main()
+            If fallo IsNot Nothing Then Throw fallo
         End Using
     End Sub
 

@@ -19,7 +19,7 @@ Public Class Part117Tests
     ' Runs the script as the host does; once its form is up alone, drive works it (outside the timer, which closes
     ' the messages and keeps their text).
     Private Shared Sub Run(parametros As String, drive As Action(Of Form, DataGridView), Optional mensajes As List(Of String) = Nothing)
-        Dim hecho As Boolean
+        Dim hecho As Boolean, fallo As Exception = Nothing
         Using t As New Timer With {.Interval = 100}
             AddHandler t.Tick, Sub()
                                    Dim abiertas = FormasAbiertas().ToList
@@ -29,11 +29,19 @@ Public Class Part117Tests
                                    Next
                                    If abiertas.Count = 1 AndAlso abiertas(0).Name = "frmVisitaDeProveedores" AndAlso abiertas(0).Visible AndAlso Not hecho Then
                                        hecho = True
-                                       abiertas(0).BeginInvoke(Sub() drive(abiertas(0), CType(abiertas(0).Controls("dgvDatos"), DataGridView)))
+                                       abiertas(0).BeginInvoke(Sub()
+                                                                   Try
+                                                                       drive(abiertas(0), CType(abiertas(0).Controls("dgvDatos"), DataGridView))
+                                                                   Catch ex As Exception
+                                                                       fallo = ex
+                                                                       abiertas(0).Close()
+                                                                   End Try
+                                                               End Sub)
                                    End If
                                End Sub
             t.Start()
             RunScript("ROLVISITAPROVEEDORES", "?Usuario=SUP?Estacion=CAJA1" & parametros)
+            If fallo IsNot Nothing Then Throw fallo
         End Using
     End Sub
 

@@ -22,7 +22,7 @@ Public Class Part119Tests
         Dim hecho As Boolean, fallo As Exception = Nothing
         Using t As New Timer With {.Interval = 100}
             AddHandler t.Tick, Sub()
-                                   Dim abiertas = Application.OpenForms.Cast(Of Form).ToList
+                                   Dim abiertas = FormasAbiertas().ToList
                                    For Each w In abiertas.Where(Function(f) f.Name <> "frmOpcionBarra" AndAlso f.Visible)
                                        If w.Name = "frmLogin" Then
                                            w.Controls.OfType(Of Button).First.PerformClick()

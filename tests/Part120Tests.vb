@@ -19,10 +19,10 @@ Public Class Part120Tests
     ' on answering the other forms: RESERVAMESA picks tomorrow at 20:00, a question is answered Yes, MENSAJE is
     ' closed and its text kept).
     Private Shared Sub Run(drive As Action(Of Form), Optional mensajes As List(Of String) = Nothing)
-        Dim hecho As Boolean
+        Dim hecho As Boolean, fallo As Exception = Nothing
         Using t As New Timer With {.Interval = 100}
             AddHandler t.Tick, Sub()
-                                   Dim abiertas = Application.OpenForms.Cast(Of Form).ToList
+                                   Dim abiertas = FormasAbiertas().ToList
                                    For Each w In abiertas.Where(Function(f) f.Name <> "RESERVAR" AndAlso f.Visible)
                                        If w.Name = "RESERVAMESA" Then
                                            w.Controls("txtHora").Text = "20:00"
@@ -36,11 +36,19 @@ Public Class Part120Tests
                                    Next
                                    If abiertas.Count = 1 AndAlso abiertas(0).Name = "RESERVAR" AndAlso abiertas(0).Visible AndAlso Not hecho Then
                                        hecho = True
-                                       abiertas(0).BeginInvoke(Sub() drive(abiertas(0)))
+                                       abiertas(0).BeginInvoke(Sub()
+                                                                   Try
+                                                                       drive(abiertas(0))
+                                                                   Catch ex As Exception
+                                                                       fallo = ex
+                                                                       abiertas(0).Close()
+                                                                   End Try
+                                                               End Sub)
                                    End If
                                End Sub
             t.Start()
             RunScript("RES_RESERVAR", "?Mesa=9120")
+            If fallo IsNot Nothing Then Throw fallo
         End Using
     End Sub
 

@@ -498,7 +498,8 @@ Public Class MainClass
     Public Function CheckForInternetConnection() As Boolean
         Try
             Using client = New WebClient()
-                Using reader = client.OpenRead("http://www.google.com")
+                ' The setting InternetCheckUrl of the program's .config points the check elsewhere.
+                Using reader = client.OpenRead(If(System.Configuration.ConfigurationManager.AppSettings("InternetCheckUrl"), "http://www.google.com"))
                     Return True
                 End Using
             End Using

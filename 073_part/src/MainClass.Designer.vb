@@ -114,7 +114,7 @@ Partial Class MainClass
         '
         Me.btnAceptar.BackColor = System.Drawing.Color.White
         Me.btnAceptar.Font = New System.Drawing.Font("Microsoft Sans Serif", 12.0!, System.Drawing.FontStyle.Bold, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
-        Me.btnAceptar.Image = System.Drawing.Image.FromFile(AppPath & "\interface\imagenes\aceptar.jpg")
+        Me.btnAceptar.Image = System.Drawing.Image.FromFile(AppPath & "/interface/imagenes/aceptar.jpg")
         Me.btnAceptar.ImageAlign = System.Drawing.ContentAlignment.TopCenter
         Me.btnAceptar.Location = New System.Drawing.Point(50, 227)
         Me.btnAceptar.Name = "btnAceptar"
@@ -128,7 +128,7 @@ Partial Class MainClass
         '
         Me.btnSalir.BackColor = System.Drawing.Color.White
         Me.btnSalir.Font = New System.Drawing.Font("Microsoft Sans Serif", 12.0!, System.Drawing.FontStyle.Bold, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
-        Me.btnSalir.Image = System.Drawing.Image.FromFile(AppPath & "\interface\imagenes\cancelar.jpg")
+        Me.btnSalir.Image = System.Drawing.Image.FromFile(AppPath & "/interface/imagenes/cancelar.jpg")
         Me.btnSalir.ImageAlign = System.Drawing.ContentAlignment.TopCenter
         Me.btnSalir.Location = New System.Drawing.Point(250, 227)
         Me.btnSalir.Name = "btnSalir"
@@ -140,7 +140,7 @@ Partial Class MainClass
         '
         'PictureBox1
         '
-        Me.PictureBox1.Image = System.Drawing.Image.FromFile(AppPath & "\interface\imagenes\azuread.png")
+        Me.PictureBox1.Image = System.Drawing.Image.FromFile(AppPath & "/interface/imagenes/azuread.png")
         Me.PictureBox1.Location = New System.Drawing.Point(600, 150)
         Me.PictureBox1.Name = "PictureBox1"
         Me.PictureBox1.Size = New System.Drawing.Size(250, 180)

@@ -17,6 +17,10 @@ Public Class MainClass
 
     Public Sub Main()
         Try
+            ' The settings ConnectionStringFuente and ConnectionStringDestino of the program's .config point
+            ' the copy at other servers.
+            If Not String.IsNullOrEmpty(System.Configuration.ConfigurationManager.AppSettings("ConnectionStringFuente")) Then ConnectionStringFuente = System.Configuration.ConfigurationManager.AppSettings("ConnectionStringFuente")
+            If Not String.IsNullOrEmpty(System.Configuration.ConfigurationManager.AppSettings("ConnectionStringDestino")) Then ConnectionStringDestino = System.Configuration.ConfigurationManager.AppSettings("ConnectionStringDestino")
             sqlFuente.SetConnection(ConnectionStringFuente)
             sqlDestino.SetConnection(ConnectionStringDestino)
 

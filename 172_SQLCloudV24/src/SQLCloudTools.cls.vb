@@ -864,7 +864,8 @@ Public Class SQLCloudTools
     Public Function CheckForInternetConnection() As Boolean
         Try
             Using client = New System.Net.WebClient()
-                Using stream = client.OpenRead("http://www.google.com")
+                ' The setting InternetCheckUrl of the program's .config points the check elsewhere.
+                Using stream = client.OpenRead(If(System.Configuration.ConfigurationManager.AppSettings("InternetCheckUrl"), "http://www.google.com"))
                     Return True
                 End Using
             End Using
