@@ -13,7 +13,10 @@ Public Class Part023Tests
         Dispose()
         nube.CreateIfNotExists()
         For Each e In nube.ExecuteQuery(New TableQuery(Of DynamicTableEntity)().Where(TableQuery.GenerateFilterCondition("PartitionKey", QueryComparisons.Equal, Cuenta))).ToList
-            nube.Execute(TableOperation.Delete(e))
+            Try
+                nube.Execute(TableOperation.Delete(e))
+            Catch ex As StorageException When ex.RequestInformation.HttpStatusCode = 404 ' a retried delete finds it gone
+            End Try
         Next
     End Sub
 

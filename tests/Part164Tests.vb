@@ -17,7 +17,10 @@ Public Class Part164Tests
     Public Sub Dispose() Implements IDisposable.Dispose
         Db("DELETE FROM cfd_datos WHERE rfcAzure = 'p164xaxx'; DELETE FROM ventas WHERE guid LIKE 'P164%'")
         For Each m In Pendientes()
-            Mensajes.Execute(TableOperation.Delete(m))
+            Try
+                Mensajes.Execute(TableOperation.Delete(m))
+            Catch ex As StorageException When ex.RequestInformation.HttpStatusCode = 404 ' a retried delete finds it gone
+            End Try
         Next
     End Sub
 

@@ -319,7 +319,7 @@ Public Class MainClass
             ' literal.
             sql.SQLExec("DELETE FROM terminales WHERE terminal = '" & terminal.Replace("'", "''") & "'")
 
-            For Each row As DataGridViewRow In grid.Rows
+            For Each row As DataGridViewRow In grid.Rows.Cast(Of DataGridViewRow).ToList
                 If row.Cells(1).Value = terminal Then
                     grid.Rows.Remove(row)
                 End If

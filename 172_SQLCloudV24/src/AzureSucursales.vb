@@ -62,7 +62,11 @@ Public Class cloudData
 
     Public Sub delete()
         ETag = "*"
-        Table.Execute(TableOperation.Delete(Me))
+        Try
+            Table.Execute(TableOperation.Delete(Me))
+        Catch ex As StorageException When ex.RequestInformation.HttpStatusCode = 404
+            ' The storage client retries a delete whose answer it lost; the retry finds the row gone.
+        End Try
     End Sub
 
     ' A page of the account's values changed after timeStamp.
