@@ -63,7 +63,11 @@ Namespace touchScreen
             html.Append("</body></html>")
             Directory.CreateDirectory(carpeta)
             File.WriteAllText(carpeta & archivo, html.ToString)
-            web.Navigate(carpeta & archivo)
+            ' Mono's WebBrowser, which has no engine to draw with here, can fail in Navigate; the page is written either way.
+            Try
+                web.Navigate(carpeta & archivo)
+            Catch ex As NullReferenceException
+            End Try
         End Sub
     End Class
 
