@@ -30,7 +30,10 @@ Public Class Part091Tests
         f.Estacion = "P091"
         Dim propia As Form = CType(f, Form)
         Using t As New Timer With {.Interval = 100}
+            Dim listo As Boolean
             AddHandler t.Tick, Sub()
+                                   ' Mono may leave the form up after a nested dialog: the user closes it again.
+                                   If listo AndAlso Not propia.IsDisposed Then propia.DialogResult = DialogResult.Cancel
                                    For Each w In FormasAbiertas().Where(Function(v) v.Visible).Where(Function(x) x IsNot propia).ToList
                                        otras.Add(w.Text)
                                        w.Close()
@@ -39,6 +42,7 @@ Public Class Part091Tests
             AddHandler propia.Shown, Sub(s, e)
                                          drive(s)
                                          propia.Close()
+                                         listo = True
                                      End Sub
             t.Start()
             f.Main()
