@@ -53,7 +53,7 @@ Public Module Common
             AddHandler t.Tick, Sub()
                                    For Each w In FormasAbiertas().ToList
                                        If w.Name <> formName Then
-                                           If w.Name = "MENSAJE" AndAlso mensajes IsNot Nothing Then mensajes.Add(w.Text & ": " & w.Controls("lblMensaje").Text)
+                                           If w.Name = "MENSAJE" AndAlso mensajes IsNot Nothing Then mensajes.Add(Mensaje(w))
                                            w.Close()
                                        ElseIf Not hecho Then
                                            hecho = True
@@ -72,12 +72,17 @@ Public Module Common
         Dim t As New Timer With {.Interval = 100}
         AddHandler t.Tick, Sub()
                                For Each w In FormasAbiertas().Where(Function(x) x.Name = "MENSAJE").ToList
-                                   If mensajes IsNot Nothing Then mensajes.Add(w.Text & ": " & w.Controls("lblMensaje").Text)
+                                   If mensajes IsNot Nothing Then mensajes.Add(Mensaje(w))
                                    w.Close()
                                Next
                            End Sub
         t.Start()
         Return t
+    End Function
+
+    ''' <summary>What a message window of MENSAJE shows: "Titulo: Mensaje".</summary>
+    Private Function Mensaje(w As Form) As String
+        Return w.Text & ": " & w.Controls("lblMensaje").Text
     End Function
 
     ''' <summary>Runs act with the desktop's opener, xdg-open, standing in as a script that notes what it is asked
