@@ -1,0 +1,4 @@
+Partial Class MainClass
+    'Dinero que sale del cajón
+    Const IngEg As String = "E"
+End Class

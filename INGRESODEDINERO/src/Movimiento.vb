@@ -1,0 +1,4 @@
+Partial Class MainClass
+    'Dinero que entra al cajón
+    Const IngEg As String = "I"
+End Class
