@@ -1778,3 +1778,13 @@ CREATE TABLE entpart (
     id_entrada int NULL
 )
 GO
+
+-- 064_My: a customer's folio is text (064 adds it as NVARCHAR(50), 136 keeps a String), not 086's int
+ALTER TABLE clients DROP COLUMN folio
+GO
+ALTER TABLE clients ADD folio nvarchar(50) NULL
+GO
+
+-- 091_part / 025_part: a payment's cash-flow row belongs to the open cut (CORTE X, CORTE Z and CORTECIEGO read corte = 0)
+ALTER TABLE flujo ADD CONSTRAINT DF_flujo_corte DEFAULT 0 FOR corte
+GO

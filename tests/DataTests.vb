@@ -1,7 +1,7 @@
 ''' <summary>SQL Server and SQLite access, and the builder of INSERT and UPDATE that their callers use.</summary>
 Public Class DataTests
     <Fact>
-    Public Sub Builder_writes_insert_and_update_with_each_kind_of_value()
+    Public Sub Builder_writes_insert_and_update_with_each_kind_of_value_each_a_new_statement()
         Dim b As New SQLiteBuilder
         b.CreateInsert("clientes")
         b.AddField("nombre", "O'Neil")
@@ -14,6 +14,9 @@ Public Class DataTests
         b.CreateUpdate("clientes", "cliente = 7")
         b.AddField("saldo", 0)
         Assert.Equal("UPDATE clientes SET saldo = 0 WHERE cliente = 7", b.CreateQuery())
+        b.CreateInsert("notas")
+        b.AddField("nota", "")
+        Assert.Equal("INSERT INTO notas (nota) VALUES ('')", b.SQL)
     End Sub
 
     <Fact>

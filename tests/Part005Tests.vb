@@ -28,9 +28,9 @@ Public Class Part005Tests
     End Function
 
     <Fact>
-    Public Sub Main_packs_the_upgrade_batches_the_usuario_columns_the_listed_scripts_and_AUTOFACTURA()
+    Public Sub Main_replaces_the_package_with_the_upgrade_batches_the_usuario_columns_the_listed_scripts_and_AUTOFACTURA()
         Dim upg = Path.Combine(AppPath, "SourceScript", "upgradeto2012.upg")
-        File.Delete(upg)
+        Script(upg).insertProcess("P005PROC", 0) ' the package of a run before, which Main replaces
         Dim agregada = Db("SELECT forma FROM formasdelta WHERE forma = 'AUTOFACTURA'").Rows.Count = 0
         If agregada Then Db("INSERT INTO formasdelta (forma, descrip, codigo, frm) VALUES ('AUTOFACTURA', 'Autofactura', 'Sub Main()', '<frm/>')")
         Try

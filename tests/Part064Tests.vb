@@ -51,6 +51,7 @@ Public Class Part064Tests
         Dim r = Importa(csv)
         Assert.True(r.Aceptar)
         Assert.Equal({"P064A|ANA LOPEZ|p064tipo|150|T01|1", "P064B|LUIS PEREZ|p064tipo|200.5|T02|1"}, Clientes())
+        Assert.Equal("p064a", Db("SELECT * FROM clients WHERE cliente = 'P064A'").Rows(0)("folio"))
         Assert.Equal(1, Db("SELECT * FROM tipos WHERE tipo = 'P064TIPO'").Rows.Count)
     End Sub
 

@@ -74,4 +74,15 @@ Public Class Part090Tests
         Assert.False(cerrada)
         Assert.Empty(Db("SELECT * FROM concxc WHERE clave_con = 'P090B'").Rows)
     End Sub
+
+    <Fact>
+    Public Sub Enter_in_Formato_accepts_a_registered_script()
+        Dim mensajes As New List(Of String)
+        RunDriving("090_part", "?Clave=P090A", "frmConceptosCobro", Sub(w)
+                                                                       C(w, "txtFormato").Text = "MENSAJE"
+                                                                       GetType(Control).GetMethod("OnKeyDown", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(C(w, "txtFormato"), {New KeyEventArgs(Keys.Return)})
+                                                                       w.Close()
+                                                                   End Sub, mensajes)
+        Assert.Empty(mensajes)
+    End Sub
 End Class

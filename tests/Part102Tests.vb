@@ -20,7 +20,7 @@ Public Class Part102Tests
 
     Public Sub Dispose() Implements IDisposable.Dispose
         Db("DELETE FROM promopordia WHERE idpromo IN (SELECT id FROM promociones WHERE codigo = 'P102C'); DELETE FROM promociones WHERE codigo = 'P102C';
-            DELETE FROM promocionesdet WHERE articulo LIKE 'P102%'; DELETE FROM terminales WHERE terminal = 'T102'; DELETE FROM terminaltareas WHERE emisor = 'T102'")
+            DELETE FROM promocionesdet WHERE articulo LIKE 'P102%'; DELETE FROM terminales WHERE terminal LIKE 'T102%'; DELETE FROM terminaltareas WHERE emisor LIKE 'T102%'")
         EnTerminal("DELETE FROM promociones; DELETE FROM promopordia; DELETE FROM promocionesdet")
     End Sub
 
@@ -48,8 +48,9 @@ Public Class Part102Tests
     End Sub
 
     <Fact>
-    Public Sub An_unreachable_terminal_keeps_its_task_and_gets_the_error_as_status()
+    Public Sub An_unreachable_terminal_keeps_its_task_when_another_gets_the_promotion_and_gets_the_error_as_status()
         Db("UPDATE terminales SET data_source = '127.0.0.1,1' WHERE terminal = 'T102'")
+        Db("INSERT INTO terminales (terminal, data_source, initial_catalog, user_id, password) VALUES ('T102B', '127.0.0.1,1433', 'p102t', 'sa', 'pos'); INSERT INTO terminaltareas (tipo, mensaje, guid, emisor) VALUES ('', 'promo', @p0, 'T102B')", Id.ToString)
         RunScript("102_My")
         Assert.Equal(1, Db("SELECT * FROM terminaltareas WHERE emisor = 'T102'").Rows.Count)
         Dim t = Db("SELECT status, ultimocontacto FROM terminales WHERE terminal = 'T102'").Rows(0)

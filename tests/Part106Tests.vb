@@ -57,6 +57,9 @@ Public Class Part106Tests
         Assert.Equal("nuevo@p106.example", ClienteDeLaVenta())
         Dim c = Db("SELECT nombre, correo, tipo, vend, usuario, nuevo FROM clients WHERE cliente = 'nuevo@p106.example'").Rows.Cast(Of DataRow).Single
         Assert.Equal({"nuevo@p106.example", "nuevo@p106.example", "SYS", "SYS", "FenriBex", "1"}, c.ItemArray.Select(Function(v) v.ToString))
+        Dim u = Db("SELECT usufecha, usuhora FROM clients WHERE cliente = 'nuevo@p106.example'").Rows(0)
+        Assert.Equal(Today, CDate(u("usufecha")).Date)
+        Assert.Matches("^\d\d:\d\d:\d\d$", CStr(u("usuhora")))
     End Sub
 
     <Fact>

@@ -17,8 +17,8 @@ Public Class Part120Tests
 
     ' Runs the script as the host does; once its form is up alone, drive works it (outside the timer, which must go
     ' on answering the other forms: RESERVAMESA picks tomorrow at 20:00, a question is answered Yes, MENSAJE is
-    ' closed and its text kept).
-    Private Shared Sub Run(drive As Action(Of Form), Optional mensajes As List(Of String) = Nothing)
+    ' closed and its text kept, and so is a question's).
+    Private Shared Sub Run(drive As Action(Of Form), Optional mensajes As List(Of String) = Nothing, Optional preguntas As List(Of String) = Nothing)
         Dim hecho As Boolean, fallo As Exception = Nothing
         Using t As New Timer With {.Interval = 100}
             AddHandler t.Tick, Sub()
@@ -31,6 +31,7 @@ Public Class Part120Tests
                                            mensajes?.Add(w.Controls("lblMensaje").Text)
                                            w.Close()
                                        Else
+                                           preguntas?.Add(CStr(w.GetType.GetField("msgbox_text", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)?.GetValue(w)))
                                            w.DialogResult = DialogResult.Yes
                                        End If
                                    Next
@@ -95,16 +96,19 @@ Public Class Part120Tests
     End Sub
 
     <Fact>
-    Public Sub Eliminar_deletes_the_selected_booking()
+    Public Sub Eliminar_asks_and_deletes_the_selected_booking()
+        Dim preguntas As New List(Of String)
         Db("INSERT INTO reservaciones (mesa, fecha, hora, tolerancia, reservado) VALUES ('9120', @p0, '20:00', 30, 'Ana P120'); INSERT INTO reservaciones (mesa, fecha, hora, tolerancia, reservado) VALUES ('9120', @p1, '14:00', 30, 'Beto P120')",
            Manana & " 20:00", Today.AddDays(2).ToString("yyyyMMdd") & " 14:00")
+        Dim id = Db("SELECT id FROM reservaciones WHERE reservado = 'Beto P120'").Rows(0)(0)
         Run(Sub(w)
                 Dim g = CType(w.Controls("DataGrid"), DataGridView)
                 g.ClearSelection()
                 g.Rows.Cast(Of DataGridViewRow).First(Function(r) CStr(r.Cells("Reservado").Value) = "Beto P120").Cells(0).Selected = True
                 Pulsa(w, "btnEliminar")
                 Pulsa(w, "btnCancelar")
-            End Sub)
+            End Sub, Nothing, preguntas)
+        Assert.Equal({"Desea eliminar la reservación " & id & " de la mesa 9120?"}, preguntas)
         Assert.Equal({"9120|" & Manana & " 20:00|20:00|30|Ana P120"}, Reservas())
     End Sub
 End Class

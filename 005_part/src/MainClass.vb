@@ -38,8 +38,8 @@ Public Class MainClass
     Sub Main()
 
         'Eliminamos el archivo anterior
-        If IO.File.Exists(AppPath & "\SourceScript\upgradeto2016.upg") Then
-            IO.File.Delete(AppPath & "\SourceScript\upgradeto2016.upg")
+        If IO.File.Exists(AppPath & "\SourceScript\upgradeto2012.upg") Then
+            IO.File.Delete(AppPath & "\SourceScript\upgradeto2012.upg")
         End If
 
         'Inicializamos el archivo SQLite donde almacenaremos los procesos y formas, así como la instrucciones SQL para actualizar

@@ -160,7 +160,7 @@ Public Class MainClass
 
     Private Sub txtFormato_KeyDown(sender As Object, e As KeyEventArgs) Handles txtFormato.KeyDown
         If e.KeyCode = Keys.Enter Or e.KeyValue = 13 Then
-            If Not cExisteFormato("concxc", "clave_con", txtFormato.Text.Trim()) Then
+            If Not cExisteFormato("formatosdelta", "formato", txtFormato.Text.Trim()) Then
                 MyMessage("El formato no existe")
                 Return
             End If

@@ -79,7 +79,7 @@ Public Class MainClass
 
         ' The task is removed only after a full copy succeeds. Failed tasks remain and are retried
         ' on the next run.
-        sql.SQLExec("DELETE FROM terminaltareas WHERE guid = '" & r("guid").ToString.Replace("'", "''") & "'")
+        sql.SQLExec("DELETE FROM terminaltareas WHERE guid = '" & r("guid").ToString.Replace("'", "''") & "' AND mensaje = 'promo' AND emisor = '" & cNull(terminal("terminal")).Replace("'", "''") & "'")
 
         Return "Ok."
     End Function

@@ -75,7 +75,7 @@ Public Class MainClass
                 '---------SEGUIMIENTO Y DEPURACIÓN--------------
                 '---------Actividad: Selección de una reservación del grid
                 '---------Proposito: eliminarla
-                LaMesa = Me.DataGrid.Rows(Me.DataGrid.SelectedCells(0).RowIndex).Cells(1).Value.ToString
+                LaMesa = Me.DataGrid.Rows(Me.DataGrid.SelectedCells(0).RowIndex).Cells(3).Value.ToString
                 ' Column 0 is ID only because of the column order in llenaGrid's SELECT; changing
                 ' that query changes which row the delete targets.
                 Id = Me.DataGrid.Rows(Me.DataGrid.SelectedCells(0).RowIndex).Cells(0).Value.ToString

@@ -4,6 +4,7 @@ Imports System.Text
 ''' <summary>
 ''' Builds the INSERT and UPDATE statements of the program: CreateInsert or CreateUpdate names the
 ''' table, AddField adds each column with its value, and SQL (or CreateQuery) gives the statement.
+''' Naming a table after another begins a new statement; fields added after Reset go into the first.
 ''' SQLServerTools and SQLiteTools run what it builds.
 ''' </summary>
 Public Class SQLiteBuilder
@@ -20,11 +21,13 @@ Public Class SQLiteBuilder
     End Sub
 
     Public Sub CreateInsert(TableName As String)
+        If m_table <> "" Then m_fields.Clear()
         m_table = TableName
         m_insert = True
     End Sub
 
     Public Sub CreateUpdate(TableName As String, Condition As String)
+        If m_table <> "" Then m_fields.Clear()
         m_table = TableName
         m_where = Condition
         m_insert = False
