@@ -19,8 +19,9 @@ Public Class Part050Tests
     End Sub
 
     ' Shows the form as Main does for the line and the user; drive works it once it is on screen. Any
-    ' other form (a message, the question before deleting) is answered Yes or closed as a user would.
-    Private Function Run(uid As String, drive As Action(Of Form)) As String
+    ' other form (a message, the question before deleting) is answered Yes or closed as a user would;
+    ' on the keypad (TECLADONUMERICO) teclado is typed and accepted.
+    Private Function Run(uid As String, drive As Action(Of Form), Optional teclado As String = "") As String
         Dim f As Object = Activator.CreateInstance(Reflection.Assembly.LoadFile(Path.Combine(AppPath, "SourceScript", "MODIFICAPARTIDA.dll")).GetType("MainClass"))
         f.ConnectionString = ConnectionString
         f.AppPath = AppPath
@@ -30,7 +31,16 @@ Public Class Part050Tests
             AddHandler t.Tick, Sub()
                                    For Each w In FormasAbiertas().Where(Function(x) x IsNot f).ToList
                                        Dim si = w.Controls.OfType(Of Button).FirstOrDefault(Function(b) b.Text.Replace("&", "") = "Yes")
-                                       If si IsNot Nothing Then si.PerformClick() Else w.Close()
+                                       If w.Name = "frmTecladoNumerico" Then
+                                           For Each c In teclado
+                                               CType(w.Controls.Find("btn" & c, True)(0), Button).PerformClick()
+                                           Next
+                                           CType(w.Controls("btnAceptar"), Button).PerformClick()
+                                       ElseIf si IsNot Nothing Then
+                                           si.PerformClick()
+                                       Else
+                                           w.Close()
+                                       End If
                                    Next
                                End Sub
             t.Start()
@@ -84,5 +94,18 @@ Public Class Part050Tests
                                             End Sub))
         Assert.Equal({False, True, True}, estado)
         Assert.Equal("P050 Refresco cola|100.0000|2.0000|0.0000", Partida())
+    End Sub
+
+    <Fact>
+    Public Sub The_keypad_fills_the_quantity_box_left_last()
+        Dim cantidad As String = ""
+        Assert.Equal("ACCEPT", Run("P050U", Sub(w)
+                                                w.GetType.GetMethod("txtCantidad_Leave", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(w, {Nothing, EventArgs.Empty})
+                                                CObj(w).buttonTeclado_Click(Nothing, EventArgs.Empty)
+                                                cantidad = w.Controls("txtCantidad").Text
+                                                CType(w.Controls("buttonAceptar"), Button).PerformClick()
+                                            End Sub, "3"))
+        Assert.Equal("3", cantidad)
+        Assert.Equal("P050 Refresco cola|100.0000|3.0000|0.0000", Partida())
     End Sub
 End Class

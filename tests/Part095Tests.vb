@@ -1,4 +1,4 @@
-''' <summary>095_part: backs up the database (BACKUP DATABASE, a file on the server, this machine) by hand or on its
+''' <summary>095_part (respaldoaut): backs up the database (BACKUP DATABASE, a file on the server, this machine) by hand or on its
 ''' schedule, and records each backup in fechasDeRespaldo.</summary>
 Public Class Part095Tests
     Implements IDisposable
@@ -21,7 +21,7 @@ Public Class Part095Tests
 
     <Fact>
     Public Sub A_manual_backup_writes_the_database_file_and_records_it()
-        RunScript("095_part", "?respaldoManual=Si")
+        RunScript("respaldoaut", "?respaldoManual=Si")
         Dim r = Respaldos()
         Assert.Single(r)
         Assert.Matches("^Resp_Manual_\d{14}\.bak\|1$", r(0))
@@ -30,7 +30,7 @@ Public Class Part095Tests
 
     <Fact>
     Public Sub On_the_once_a_day_schedule_a_run_makes_an_automatic_backup()
-        RunScript("095_part")
+        RunScript("respaldoaut")
         Dim r = Respaldos()
         Assert.Single(r)
         Assert.Matches("^Resp_\d{14}\.bak\|0$", r(0))

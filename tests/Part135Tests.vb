@@ -1,4 +1,4 @@
-''' <summary>135_part (respaldoaut): backs up the database at the station's configured minute and copies the file to its local folders.</summary>
+''' <summary>135_part: backs up the database at the station's configured minute and copies the file to its local folders.</summary>
 Public Class Part135Tests
     Implements IDisposable
     Private ReadOnly Carpeta As String = Path.Combine(Path.GetTempPath(), "p135")
@@ -18,7 +18,7 @@ Public Class Part135Tests
     Private Function Run(hora As String) As String()
         Db("INSERT INTO respaldos (estacion, nombre, ubicacionEnElServidor, ubicacionLocal1, ubicacionLocal2, unaVez, horaDelRespaldo) VALUES ('P135CAJA', 'P135 pos', @p0, @p1, @p2, 1, @p3)",
            Path.Combine(Carpeta, "servidor"), Path.Combine(Carpeta, "local1"), Path.Combine(Carpeta, "no existe"), hora)
-        Dim s As Object = Activator.CreateInstance(Reflection.Assembly.LoadFile(Path.Combine(AppPath, "SourceScript", "respaldoaut.dll")).GetType("MainClass"))
+        Dim s As Object = Activator.CreateInstance(Reflection.Assembly.LoadFile(Path.Combine(AppPath, "SourceScript", "135_part.dll")).GetType("MainClass"))
         s.ConnectionString = ConnectionString
         s.Estacion = "P135CAJA"
         s.Main()

@@ -13,19 +13,26 @@ Public Class Part140Tests
     End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose
-        Db("DELETE FROM estaciones WHERE estacion = 'P140CAJA'; DELETE FROM respaldos WHERE estacion = 'P140CAJA'")
+        Db("DELETE FROM estaciones WHERE estacion = 'P140CAJA'; DELETE FROM respaldos WHERE estacion = 'P140CAJA'; DELETE FROM fechasDeRespaldo WHERE estacion = 'CAJA1'")
         If Directory.Exists(Carpeta) Then Directory.Delete(Carpeta, True)
     End Sub
 
     ' Runs the script as the host does; once its window is up, drive works it (outside the timer's tick).
-    ' Messages (MsgBox, MessageBox) are closed as a user would and counted.
+    ' Messages (MsgBox, MessageBox) are closed as a user would and counted; in the calendar of Fechas
+    ' (RESPALDOCALENDARIO) the date three days on is added.
     Private Shared Function Run(drive As Action(Of Form)) As List(Of String)
-        Dim mensajes As New List(Of String)
+        Dim mensajes As New List(Of String), vistas As New HashSet(Of Form)
         Dim hecho As Boolean
         Using t As New Timer With {.Interval = 100}
             AddHandler t.Tick, Sub()
                                    For Each w In FormasAbiertas().ToList
-                                       If w.Name <> "frmRespaldo" Then
+                                       If w.Name = "frmRespaldoCalendario" Then
+                                           If vistas.Add(w) Then
+                                               CType(w.Controls("dtpFecha"), DateTimePicker).Value = Today.AddDays(3)
+                                               CType(w.Controls("btnAgregar"), Button).PerformClick()
+                                               CType(w.Controls("btnSalir"), Button).PerformClick()
+                                           End If
+                                       ElseIf w.Name <> "frmRespaldo" Then
                                            mensajes.Add(w.Text)
                                            w.Close()
                                        ElseIf Not hecho Then
@@ -84,5 +91,20 @@ Public Class Part140Tests
         Assert.Equal(2, mensajes.Count)
         Assert.Empty(Directory.GetFiles(Carpeta, "*", SearchOption.AllDirectories))
         Assert.Equal(0, Db("SELECT COUNT(*) FROM respaldos WHERE estacion = 'P140CAJA'").Rows(0)(0))
+    End Sub
+
+    <Fact>
+    Public Sub On_specific_dates_the_backup_takes_a_date_picked_in_Fechas_and_the_plan_is_saved()
+        Dim mensajes = Run(Sub(w)
+                               Llena(w, "P140 pos", Path.Combine(Carpeta, "servidor"), Path.Combine(Carpeta, "local"))
+                               CType(w.Controls.Find("rdbFechas", True)(0), RadioButton).Checked = True
+                               CType(w.Controls.Find("btnFechas", True)(0), Button).PerformClick()
+                               CType(w.Controls.Find("btnCrearRespaldo", True)(0), Button).PerformClick()
+                               CType(w.Controls.Find("btnGuardarYSalir", True)(0), Button).PerformClick()
+                           End Sub)
+        Assert.Equal({"Respaldos"}, mensajes)
+        Assert.True(File.Exists(Path.Combine(Carpeta, "servidor", "P140 pos " & Now.ToString("ddMMyyyy") & ".bak")))
+        Assert.Equal(1, CInt(Db("SELECT enFechas FROM respaldos WHERE estacion = 'P140CAJA'").Rows(0)(0)))
+        Assert.Equal(Today.AddDays(3), CDate(Db("SELECT fecha FROM fechasDeRespaldo WHERE estacion = 'CAJA1'").Rows.Cast(Of DataRow).Single()(0)))
     End Sub
 End Class

@@ -16,7 +16,7 @@ Public Class Part166Tests
             INSERT INTO r_impresoras (impresora, impresora_windows) VALUES ('P166 BARRA', 'P166-BARRA');
             INSERT INTO impuestos (impuesto, valor, descrip) VALUES ('P166IVA', 16, 'IVA');
             INSERT INTO prods (articulo, descrip, impuesto, precio1, costo_u) VALUES ('P166-COLA', 'Cola', 'P166IVA', 25, 10), ('P166-AGUA', 'Agua', 'P166IVA', 15, 5);
-            INSERT INTO usuarios (usuario, nombre, area, supervisor) VALUES ('P166U', 'P166 Mesero', 'MESEROS', 1);
+            INSERT INTO usuarios (usuario, nombre, area, supervisor, clave) VALUES ('P166U', 'P166 Mesero', 'MESEROS', 1, '=>?');
             INSERT INTO econfig (empresa) VALUES ('P166 Restaurante');
             INSERT INTO estaciones (estacion, pticket) VALUES ('P166CAJA', 'P166-TICKET')")
         File.Delete(Impresion)
@@ -31,7 +31,8 @@ Public Class Part166Tests
     End Sub
 
     ' Opens table 9166 as the host's call RES_MESAS ?Mesa=9166 does (for user P166U at station P166CAJA); once
-    ' it is up, drive works it. PREGUNTA is answered from respuestas in turn; each message (MENSAJE) is kept
+    ' it is up, drive works it. PREGUNTA is answered from respuestas in turn; RES_VALIDAUSUARIO with P166U's
+    ' account and password (123, kept in usuarios.clave as '=>?'); each message (MENSAJE) is kept
     ' and closed, as is any other script's form. Returns the messages.
     Private Shared Function Run(drive As Action(Of Form), ParamArray respuestas As String()) As List(Of String)
         Dim f As Object = Activator.CreateInstance(Reflection.Assembly.LoadFile(Path.Combine(AppPath, "SourceScript", "RES_MESAS.dll")).GetType("MainClass"))
@@ -48,6 +49,10 @@ Public Class Part166Tests
                                        If w.Name = "frmPregunta" Then
                                            CType(w.Controls("btn" & respuestas(n)), Button).PerformClick()
                                            n += 1
+                                       ElseIf w.Name = "frmValidaUsuario" Then
+                                           w.Controls("txtUsuario").Text = "P166U"
+                                           w.Controls("txtClave").Text = "123"
+                                           CType(w.Controls("btnAceptar"), Button).PerformClick()
                                        Else
                                            If w.Name = "MENSAJE" Then avisos.Add(w.Controls("lblMensaje").Text)
                                            w.Close()
@@ -150,5 +155,14 @@ Public Class Part166Tests
             End Sub)
         Dim m = Db("SELECT comensales, propina_importe, estado FROM r_mesas WHERE mesa = '9166'")
         Assert.Equal("4|50|LISTA", m.Rows(0)(0) & "|" & CDec(m.Rows(0)(1)).ToString("0") & "|" & m.Rows(0)(2))
+    End Sub
+
+    <Fact>
+    Public Sub A_table_without_a_waiter_opens_once_a_waiters_account_is_given_and_is_his()
+        Db("UPDATE r_mesas SET mesero = '' WHERE mesa = '9166'")
+        Dim abierta As Boolean
+        Run(Sub(w) abierta = True)
+        Assert.True(abierta)
+        Assert.Equal("P166U", Db("SELECT mesero FROM r_mesas WHERE mesa = '9166'").Rows(0)(0))
     End Sub
 End Class

@@ -4,13 +4,15 @@ Imports System.Windows.Forms
 ''' an hour, into a folder.</summary>
 Public Class Part168Tests
     Implements IDisposable
+    Private ReadOnly Carpeta As String = Path.Combine(Path.GetTempPath(), "p168")
 
     Public Sub New()
         Dispose()
     End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose
-        Db("DELETE FROM respaldos WHERE ubicacionLocal1 LIKE '%p168%'")
+        Db("DELETE FROM respaldos WHERE ubicacionLocal1 LIKE '%p168%'; DELETE FROM fechasDeRespaldo WHERE nombre LIKE 'Resp_Manual_%'")
+        If Directory.Exists(Carpeta) Then Directory.Delete(Carpeta, True)
     End Sub
 
     ' Runs the script as the host does; once its form is up, drive works it (then Salir, if it is still open).
@@ -62,5 +64,12 @@ Public Class Part168Tests
                 CType(w.Controls("btnGuardar"), Button).PerformClick()
             End Sub)
         Assert.Equal({"/new/p168|1|0|0|"}, Db("SELECT ubicacionLocal1, unaVez, losDias, lunes, nombre FROM respaldos").Rows.Cast(Of DataRow).Select(Function(r) String.Join("|", r.ItemArray)))
+    End Sub
+
+    <Fact>
+    Public Sub Respaldo_backs_up_the_database_at_once_into_the_schedules_folder()
+        Db("INSERT INTO respaldos (estacion, ubicacionLocal1, unaVez) VALUES ('', @p0, 1)", Carpeta)
+        Run(Sub(w) CType(w.Controls("Button1"), Button).PerformClick())
+        Assert.Single(Directory.GetFiles(Carpeta, "Resp_Manual_*.bak"))
     End Sub
 End Class
