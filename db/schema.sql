@@ -1746,6 +1746,14 @@ GO
 -- 117_part: the estimated and the actual purchase of a supplier's visit
 ALTER TABLE visitaDeProveedores ADD montoEstimado decimal(18,2) NULL, montoCompra decimal(18,2) NULL
 GO
+-- 117_part: the amounts are money, as it saves them from its grid as text ("1,500.00"), and 0 for the visits that
+-- 013 (ROLSEMANAL) writes without them.
+UPDATE visitaDeProveedores SET montoEstimado = 0 WHERE montoEstimado IS NULL;
+UPDATE visitaDeProveedores SET montoCompra = 0 WHERE montoCompra IS NULL;
+ALTER TABLE visitaDeProveedores ALTER COLUMN montoEstimado money NOT NULL;
+ALTER TABLE visitaDeProveedores ALTER COLUMN montoCompra money NOT NULL;
+ALTER TABLE visitaDeProveedores ADD CONSTRAINT DF_visitaDeProveedores_montoEstimado DEFAULT 0 FOR montoEstimado, CONSTRAINT DF_visitaDeProveedores_montoCompra DEFAULT 0 FOR montoCompra
+GO
 
 -- 139_part (TICKETTOUCH): the delivery data of an online order, and the sale a lot went out with.
 CREATE TABLE datos_entrega (
@@ -1780,9 +1788,7 @@ CREATE TABLE entpart (
 GO
 
 -- 064_My: a customer's folio is text (064 adds it as NVARCHAR(50), 136 keeps a String), not 086's int
-ALTER TABLE clients DROP COLUMN folio
-GO
-ALTER TABLE clients ADD folio nvarchar(50) NULL
+ALTER TABLE clients ALTER COLUMN folio nvarchar(50) NULL
 GO
 
 -- 091_part / 025_part: a payment's cash-flow row belongs to the open cut (CORTE X, CORTE Z and CORTECIEGO read corte = 0)

@@ -106,4 +106,13 @@ Public Module Common
             Environment.SetEnvironmentVariable("PATH", ruta)
         End Try
     End Function
+
+    ''' <summary>Whether a grid's cell shows a value as Mono draws the grid: its inside holds more than one colour.</summary>
+    Public Function Muestra(g As DataGridView, fila As Integer, columna As Integer) As Boolean
+        Dim r = g.GetCellDisplayRectangle(columna, fila, False)
+        Using b As New Drawing.Bitmap(g.Width, g.Height)
+            g.DrawToBitmap(b, New Drawing.Rectangle(Drawing.Point.Empty, g.Size))
+            Return Enumerable.Range(r.X + 2, r.Width - 4).SelectMany(Function(x) Enumerable.Range(r.Y + 2, r.Height - 4).Select(Function(y) b.GetPixel(x, y))).Distinct.Count > 1
+        End Using
+    End Function
 End Module

@@ -24,12 +24,12 @@ Public Class Part025Tests
         Db("DELETE FROM concxc WHERE clave_con LIKE '025%'; DELETE FROM monedas WHERE usufecha = '2025-02-05'; DELETE FROM ventas WHERE venta = 92501; DELETE FROM partvta WHERE venta = 92501;
             DELETE FROM ventaspagos WHERE venta = 92501; DELETE FROM prods WHERE articulo = 'P025A'; DELETE FROM movsinv WHERE articulo = 'P025A'; DELETE FROM clients WHERE cliente = 'C025';
             DELETE FROM flujo WHERE venta = 92501; DELETE FROM cobranza WHERE venta = 92501; DELETE FROM cobdet WHERE venta = 92501; DELETE FROM NotasWC WHERE orden = 2501;
-            DELETE FROM consec WHERE dato = 'P025Ticket'; DELETE FROM vales WHERE vale IN (92501, 92502)")
+            DELETE FROM consec WHERE dato = 'P025Ticket'; DELETE FROM vales WHERE vale IN (92501, 92502); DELETE FROM concxc WHERE descrip = '025 VALE'")
     End Sub
 
     ' Shows the checkout as Main does; drive works it once it is up, any other form (MENSAJE) is closed
-    ' as a user would. Gives the script's ReturnValue.
-    Private Shared Function Run(drive As Action(Of Form), Optional parametros As String = Parametros) As String
+    ' as a user would, or worked once by dialogos. Gives the script's ReturnValue.
+    Private Shared Function Run(drive As Action(Of Form), Optional parametros As String = Parametros, Optional dialogos As Action(Of Form) = Nothing) As String
         ' The host finds Inventario.dll beside it in AppPath; this process starts elsewhere.
         Assembly.LoadFrom(Path.Combine(AppPath, "Inventario.dll"))
         Dim f As Object = Activator.CreateInstance(Assembly.LoadFile(Path.Combine(AppPath, "SourceScript", "025_part.dll")).GetType("MainClass"))
@@ -39,10 +39,15 @@ Public Class Part025Tests
         f.Uid = "U025"
         f.Estacion = "P025"
         f.MyParameters = parametros
+        Dim vistas As New HashSet(Of Form)
         Using t As New Timer With {.Interval = 100}
             AddHandler t.Tick, Sub()
                                    For Each w In FormasAbiertas().Where(Function(x) x.Name <> "frmCobroV24").ToList
-                                       w.Close()
+                                       If dialogos Is Nothing Then
+                                           w.Close()
+                                       ElseIf vistas.Add(w) Then
+                                           w.BeginInvoke(dialogos, w)
+                                       End If
                                    Next
                                End Sub
             AddHandler CType(f, Form).Shown, Sub(s, e)
@@ -86,9 +91,9 @@ Public Class Part025Tests
         Dim vista As String() = Nothing
         Dim r = Run(Sub(w)
                         Paga(w, "025T - TARJETA", "116")
-                        vista = {Texto(w, "txtComision"), Texto(w, "txtCambio"), CStr(w.Visible)}
+                        vista = {Texto(w, "txtComision"), Texto(w, "txtCambio"), CStr(w.Visible), CStr(Muestra(CType(w.Controls.Find("dgvPagos", True)(0), DataGridView), 0, 1))}
                     End Sub)
-        Assert.Equal({"3.48", "-3.48", "True"}, vista)
+        Assert.Equal({"3.48", "-3.48", "True", "True"}, vista)
         Assert.Equal("", r)
         Assert.Equal("PE", Db("SELECT estado FROM ventas WHERE venta = 92501").Rows(0)(0))
         Assert.Equal(1, Db("SELECT * FROM ventaspagos WHERE venta = 92501 AND concepto = '025T' AND pago = 116").Rows.Count)
@@ -154,5 +159,27 @@ Public Class Part025Tests
                 Next
             End Sub)
         Assert.Equal({"False ", "False ", "True 40.00"}, vista)
+    End Sub
+
+    <Fact>
+    Public Sub A_voucher_and_then_its_amount_are_typed_on_the_keypad()
+        Db("INSERT INTO concxc (clave_con, descrip, vista, nControl, orden, ingreso, comision, solicitarcuenta) VALUES ('DEV', '025 VALE', 1, '118', 97, 1, 0, 0)")
+        Dim teclas As New Queue(Of String)({"92501", "30"}), vista As String() = Nothing
+        ' NETINPUTBOX refuses Aceptar while empty (Valida=Si); its keypad (Teclado=1) gives the voucher.
+        Run(Sub(w)
+                w.GetType.GetMethod("txtImporte_KeyDown", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(w, {Nothing, New KeyEventArgs(Keys.F7)})
+                vista = {Texto(w, "txtMPago"), Texto(w, "txtImporte")}
+            End Sub, Parametros & "?nTeclado=1", Sub(d)
+                                                     If d.Name = "frmTecladoNumerico" Then
+                                                         For Each c In teclas.Dequeue
+                                                             CType(d.Controls.Find("btn" & c, True)(0), Button).PerformClick()
+                                                         Next
+                                                     Else
+                                                         CType(d.Controls("btnAceptar"), Button).PerformClick()
+                                                         CType(d.Controls("btnTeclado"), Button).PerformClick()
+                                                     End If
+                                                     CType(d.Controls("btnAceptar"), Button).PerformClick()
+                                                 End Sub)
+        Assert.Equal({"DEV - 025 VALE", "30"}, vista)
     End Sub
 End Class

@@ -51,17 +51,33 @@ Public Class Part117Tests
 
     <Fact>
     Public Sub Todos_lists_the_visits_and_Aceptar_saves_what_was_changed()
-        Dim vistas As String() = Nothing
+        Dim vistas As String() = Nothing, dibujado As Boolean
         Run("?TodasFechas=Si?TodosProveedores=Si", Sub(w, g)
                                                        vistas = Filas(g)
+                                                       dibujado = Muestra(g, 0, 5)
                                                        Dim fila = g.Rows.Cast(Of DataGridViewRow).First(Function(r) CStr(r.Cells(2).Value) = "P117A")
                                                        fila.Cells(6).Value = "240.50"
                                                        fila.Cells(7).Value = True
                                                        CType(w.Controls("btnAceptar"), Button).PerformClick()
                                                    End Sub)
         Assert.Equal({"P117B|Bebidas P117|11:00:00|100.00|90.00|True", "P117A|Abarrotes P117|10:00:00|250.00|0.00|False"}, vistas)
+        Assert.True(dibujado)
         Dim v = Db("SELECT montoCompra, realizoLaVisita, usuario FROM visitaDeProveedores WHERE proveedor = 'P117A'").Rows(0)
         Assert.Equal({"240.5", "1", "SUP"}, {CDbl(v(0)).ToString(Globalization.CultureInfo.InvariantCulture), v(1).ToString, v(2).ToString})
+    End Sub
+
+    <Fact>
+    Public Sub A_visit_written_without_amounts_as_013_does_lists_as_zero_and_a_formatted_amount_is_saved()
+        Db("INSERT INTO visitaDeProveedores (proveedor, fecha, horaVisita, usuario) VALUES ('P117C', @p0, '09:00:00', 'SUP')", Today)
+        Dim vistas As String() = Nothing
+        Run("?TodasFechas=Si?ProveedorInicial=P117C?ProveedorFinal=P117C", Sub(w, g)
+                                                                               vistas = Filas(g)
+                                                                               g.CurrentCell = g(5, 0)
+                                                                               g.CurrentCell.Value = "1500"
+                                                                               CType(w.Controls("btnAceptar"), Button).PerformClick()
+                                                                           End Sub)
+        Assert.Equal({"P117C||09:00:00|0.00|0.00|False"}, vistas)
+        Assert.Equal(1500, CDbl(Db("SELECT montoEstimado FROM visitaDeProveedores WHERE proveedor = 'P117C'").Rows(0)(0)))
     End Sub
 
     <Fact>

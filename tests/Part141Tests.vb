@@ -68,16 +68,18 @@ Public Class Part141Tests
 
     <Fact>
     Public Sub The_line_combo_lists_lines_and_the_grid_lists_the_lines_products_with_or_without_tax()
-        Dim lineas As DataTable = Nothing, sinImp = New Dictionary(Of String, String), conImp = sinImp, conExist = sinImp
+        Dim lineas As DataTable = Nothing, sinImp = New Dictionary(Of String, String), conImp = sinImp, conExist = sinImp, dibujado As Boolean
         Assert.Equal("", Run(Sub(w)
                                  Llama(w, "DBLinea_DropDown", w, EventArgs.Empty)
                                  lineas = CType(CType(w.Controls("DBLinea"), ComboBox).DataSource, DataTable)
                                  sinImp = Filtra(w, False, False)
+                                 dibujado = Muestra(CType(w.Controls("DataGridView1"), DataGridView), 0, 2)
                                  conImp = Filtra(w, True, False)
                                  conExist = Filtra(w, False, True)
                              End Sub))
         Assert.Contains(lineas.Rows.Cast(Of DataRow), Function(r) CStr(r("linea")) = "P141L")
         Assert.Equal((100D).ToString("#####0.00"), sinImp("P141A"))
+        Assert.True(dibujado)
         Assert.Equal((116D).ToString("#####0.00"), conImp("P141A"))
         Assert.Equal((11.6D).ToString("#####0.00"), conImp("P141B"))
         Assert.Equal({"P141A"}, conExist.Keys.ToArray)

@@ -172,6 +172,8 @@ Partial Class MainClass
         Me.dgvPagos.Margin = New System.Windows.Forms.Padding(5, 4, 5, 4)
         Me.dgvPagos.MultiSelect = False
         Me.dgvPagos.Name = "dgvPagos"
+        ' Rows as tall as their font needs: Mono draws no text in a cell shorter than that.
+        Me.dgvPagos.RowTemplate.Height = 37
         Me.dgvPagos.ReadOnly = True
         DataGridViewCellStyle7.Font = New System.Drawing.Font("Lucida Sans Typewriter", 18.0!, System.Drawing.FontStyle.Bold, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
         Me.dgvPagos.RowsDefaultCellStyle = DataGridViewCellStyle7

@@ -69,6 +69,8 @@ Partial Class MainClass
         Me.dgvDatos.DefaultCellStyle = DataGridViewCellStyle3
         Me.dgvDatos.Location = New System.Drawing.Point(1, 60)
         Me.dgvDatos.Name = "dgvDatos"
+        ' Rows as tall as their font needs: Mono draws no text in a cell shorter than that.
+        Me.dgvDatos.RowTemplate.Height = 28
         Me.dgvDatos.Size = New System.Drawing.Size(910, 323)
         Me.dgvDatos.TabIndex = 0
         '

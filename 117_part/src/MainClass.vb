@@ -268,14 +268,18 @@ Public Class MainClass
         Me.Close()
     End Sub
 
+    Private bFormateando As Boolean
+
     'Validar los valores capturados en el grid
     Private Sub dgvDatos_CellValueChanged(sender As Object, e As DataGridViewCellEventArgs) Handles dgvDatos.CellValueChanged
 
         ' Uses CurrentCell, not e, so it acts on the cell being edited. Assigning celda.Value
-        ' raises this event again. Each formatted value formats to itself ("1,234.50" stays
-        ' "1,234.50", "14:30:00" stays "14:30:00"), so the nested call changes nothing further.
+        ' raises this event again (Mono raises it even for an equal value), so that nested call
+        ' returns at once.
         Dim celda As DataGridViewCell = dgvDatos.CurrentCell
 
+        If bFormateando Then Exit Sub
+        bFormateando = True
         If celda Is Nothing Then
             'No hay celda seleccionada
         ElseIf celda.ColumnIndex = 4 Then
@@ -290,6 +294,7 @@ Public Class MainClass
                 celda.Value = "0.00"
             End If
         End If
+        bFormateando = False
 
     End Sub
 

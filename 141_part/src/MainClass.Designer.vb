@@ -121,6 +121,8 @@ Partial Class MainClass
         Me.DataGridView1.Margin = New System.Windows.Forms.Padding(6, 6, 6, 6)
         Me.DataGridView1.MultiSelect = False
         Me.DataGridView1.Name = "DataGridView1"
+        ' Rows as tall as their font needs: Mono draws no text in a cell shorter than that.
+        Me.DataGridView1.RowTemplate.Height = 28
         DataGridViewCellStyle2.Font = New System.Drawing.Font("Microsoft Sans Serif", 12.0!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
         Me.DataGridView1.RowsDefaultCellStyle = DataGridViewCellStyle2
         Me.DataGridView1.Size = New System.Drawing.Size(1042, 448)

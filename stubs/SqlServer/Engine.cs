@@ -197,6 +197,11 @@ sealed partial class Session : IDisposable
                     foreach (var q in TSql.AlterAdd(l, cx)) Run(q, out _);
                     outs.Add(new Done()); return;
                 }
+                if (At(1).Is("TABLE") && l.Any(x => x.Is("COLUMN")))
+                {
+                    foreach (var q in TSql.AlterColumn(l, cx)) Run(q, out _);
+                    outs.Add(new Done()); return;
+                }
                 break;
             case "DROP":
                 if (At(1).Is("TABLE"))
@@ -482,6 +487,10 @@ static class Fns
         c.CreateCollation("TSQLDATE", (x, y) => string.CompareOrdinal(ParseDate(x, -1, out var dx) ? Iso(dx) : x, ParseDate(y, -1, out var dy) ? Iso(dy) : y));
         c.CreateFunction<string, string, object>("like", (pat, v) => pat == null || v == null ? null : Like(pat, null).IsMatch(v), true);
         c.CreateFunction<string, string, string, object>("like", (pat, v, esc) => pat == null || v == null ? null : Like(pat, esc).IsMatch(v), true);
+        // A text as SQL Server converts it to money: a currency sign and thousands commas may stand in it; '' is 0.
+        c.CreateFunction<string, object>("tsql_money", v => v == null ? null : (object)(v.Trim() == "" ? 0.0
+            : decimal.TryParse(Regex.Replace(v, @"\p{Sc}", ""), NumberStyles.Number, Inv, out var m) ? (double)Math.Round(m, 4, MidpointRounding.AwayFromZero)
+            : throw new InvalidOperationException("Cannot convert a char value to money. The char value has incorrect syntax.")), true);
         c.CreateFunction("tsql_newid", () => (object)Guid.NewGuid().ToString().ToUpperInvariant());
         c.CreateFunction<object, object>("tsql_objname", v => N(v) == null ? null : Str(v).Split('.')[^1].Trim('[', ']', '"', ' '), true);
     }

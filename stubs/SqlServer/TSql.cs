@@ -536,6 +536,7 @@ static partial class TSql
         if (rowid && pk != null) cons.RemoveAt(cons.FindIndex(x => x.StartsWith("PRIMARY")));
         bool temp = table.StartsWith("#");
         sql.Add($"CREATE {(temp ? "TEMP " : "")}TABLE {Q(table)} ({string.Join(", ", defs.Concat(cons))})");
+        sql.AddRange(cols.SelectMany(c => Money(table, c)));
         if (id != null && !temp)
         {
             ident = id.Name;
@@ -588,6 +589,7 @@ static partial class TSql
             string fn = c.Default != null && System.Text.RegularExpressions.Regex.IsMatch(c.Default, @"\w\s*\(") ? c.Default : null;
             if (fn != null) c.Default = null;
             r.Add($"ALTER TABLE {Q(table)} ADD COLUMN {ColSql(c, true)}");
+            r.AddRange(Money(table, c));
             if (fn != null)
                 r.Add($"CREATE TRIGGER {Q("_tsql_default_" + table + "_" + c.Name)} AFTER INSERT ON {Q(table)} FOR EACH ROW WHEN NEW.{Q(c.Name)} IS NULL BEGIN "
                     + $"UPDATE {Q(table)} SET {Q(c.Name)} = {fn} WHERE rowid = NEW.rowid; END");
@@ -596,6 +598,24 @@ static partial class TSql
         }
         return r;
     }
+
+    /// ALTER TABLE t ALTER COLUMN c type: SQLite keeps a column's declared type, so the column is made again with the new
+    /// one (last in the table) and takes the values it had.
+    public static List<string> AlterColumn(List<Node> l, Ctx cx)
+    {
+        int i = 2; string table = ObjName(l, ref i), t = Q(table);
+        if (!At(l, i).Is("ALTER") || !At(l, i + 1).Is("COLUMN")) throw SqlError.Unsupported("ALTER TABLE ... " + At(l, i).Text);
+        var c = Column(l.GetRange(i + 2, l.Count - i - 2), cx); string old = Q("_tsql_old_" + c.Name);
+        var r = new List<string> { $"ALTER TABLE {t} RENAME COLUMN {Q(c.Name)} TO {old}", $"ALTER TABLE {t} ADD COLUMN {ColSql(c, true)}" };
+        r.AddRange(Money(table, c));
+        r.Add($"UPDATE {t} SET {Q(c.Name)} = {old}"); r.Add($"ALTER TABLE {t} DROP COLUMN {old}");
+        return r;
+    }
+
+    /// Text written into a money column becomes money as SQL Server converts it ('1,500.00', '$1,500.00'): by triggers.
+    static IEnumerable<string> Money(string table, ColDef c) => !c.Decl.Contains("MONEY") ? Enumerable.Empty<string>() : new[] { "INSERT", "UPDATE OF " + Q(c.Name) }.Select(ev =>
+        $"CREATE TRIGGER {Q($"_tsql_money_{table}_{c.Name}_{ev[0]}")} AFTER {ev} ON {Q(table)} FOR EACH ROW WHEN typeof(NEW.{Q(c.Name)}) = 'text' BEGIN "
+        + $"UPDATE {Q(table)} SET {Q(c.Name)} = tsql_money(NEW.{Q(c.Name)}) WHERE rowid = NEW.rowid; END");
 
     public static string CreateIndex(List<Node> l, Ctx cx)
     {
