@@ -7,6 +7,7 @@ root="$(cd "$(dirname "$0")" && pwd)"
 cd "$root"
 [ -f out/host.exe ] || dotnet build SQLCloud.sln -v q -nologo
 bash stubs/SqlServer/start.sh >/dev/null
+bash stubs/SqlServer/start.sh 53100 >/dev/null   # the server that 143 names itself (TCP:localhost,53100)
 bash stubs/azurite.sh >/dev/null
 bash stubs/CloudServices/start.sh >/dev/null
 bash stubs/SignalR/start.sh >/dev/null

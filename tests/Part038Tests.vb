@@ -2,12 +2,14 @@ Imports System.Windows.Forms
 
 ''' <summary>038_part: re-prints the tickets of each day of a range as PDF files, under
 ''' C:/Tickets/&lt;day&gt;/&lt;branch&gt;/ (a folder "C:" of the working directory here), with the ticket layout
-''' mrt/Ticket2.mrt.</summary>
+''' mrt/Ticket2.mrt. It runs as the host does, from out/, where the outside program C:\AngelSQLNet\AngelSQL\DB.exe
+''' (stubs/DB) notes what it is asked in C:/AngelSQLNet/AngelSQL/DB.log.</summary>
 Public Class Part038Tests
     Implements IDisposable
 
     Private ReadOnly hoy As String = Today.ToString("yyyyMMdd")
-    Private ReadOnly carpeta As String = Path.Combine(Environment.CurrentDirectory, "C:")
+    Private ReadOnly carpeta As String = Path.Combine(AppPath, "C:", "Tickets", hoy)
+    Private ReadOnly pedidos As String = Path.Combine(AppPath, "C:", "AngelSQLNet", "AngelSQL", "DB.log")
 
     Public Sub New()
         Dispose()
@@ -22,7 +24,8 @@ Public Class Part038Tests
 
     Public Sub Dispose() Implements IDisposable.Dispose
         Db("DELETE FROM sucursal WHERE sucursal = 'S38'; DELETE FROM ClaveSucursales WHERE SucursalNueva = 'S38'; DELETE FROM ventas WHERE venta BETWEEN 93801 AND 93803; DELETE FROM partvta WHERE venta = 93801")
-        If Directory.Exists(carpeta) Then Directory.Delete(carpeta, True)
+        If Directory.Exists(Path.Combine(carpeta, "S38")) Then Directory.Delete(Path.Combine(carpeta, "S38"), True)
+        File.Delete(pedidos)
     End Sub
 
     ' Shows the form as Main does; drive works it, then it is closed. Gives the form's progress text.
@@ -37,7 +40,13 @@ Public Class Part038Tests
                                              texto = CType(s, Form).Controls("TextBox1").Text
                                              CType(s, Form).Close()
                                          End Sub
-        f.Main()
+        Dim antes = Environment.CurrentDirectory
+        Environment.CurrentDirectory = AppPath
+        Try
+            f.Main()
+        Finally
+            Environment.CurrentDirectory = antes
+        End Try
         Return texto
     End Function
 
@@ -47,7 +56,7 @@ Public Class Part038Tests
     End Sub
 
     Private Function Pdf(sucursal As String, nombre As String) As String
-        Return Path.Combine(carpeta, "Tickets", hoy, sucursal, nombre)
+        Return Path.Combine(carpeta, sucursal, nombre)
     End Function
 
     <Fact>
@@ -66,7 +75,21 @@ Public Class Part038Tests
         Assert.Contains("S38 Centro 38", ticket)
         Assert.Contains("nImporteOrigen: $ 100.00", ticket)
         Assert.True(File.Exists(Pdf("S38", "S38-CAJA2-6.pdf")))
-        Assert.False(Directory.Exists(Path.Combine(carpeta, "Tickets", hoy, "399")))
+        Assert.False(Directory.Exists(Path.Combine(carpeta, "399")))
+    End Sub
+
+    <Fact>
+    Public Sub One_branch_is_refreshed_by_the_outside_program_under_each_code_then_printed()
+        Dim texto = Run(Sub(w) Inicia(w, "S38,Centro 38"))
+        Assert.Contains("Proceso terminado", texto)
+        Dim pedido = File.ReadAllLines(pedidos)
+        Assert.Equal(2, pedido.Length)
+        Assert.StartsWith("SCRIPT FILE ", pedido(0))
+        Assert.Contains("""fechaInicial"":""" & Today.ToString("yyyy-MM-dd") & """", pedido(0))
+        Assert.Contains("areadenegocio = S38", pedido(0))
+        Assert.Contains("areadenegocio = 338", pedido(1))
+        Assert.True(File.Exists(Pdf("S38", "S38-CAJA1-5.pdf")))
+        Assert.True(File.Exists(Pdf("S38", "S38-CAJA2-6.pdf")))
     End Sub
 
     <Fact>

@@ -1,33 +1,48 @@
 Imports System.Reflection
 
 ''' <summary>143_My: copies the data dictionary (iadb) of SQL Server into a SQLite file, updating the rows it finds.
-''' Its server and file are fixed in its public fields (a server on port 53100, a C:\ path): run from the start
-''' here it stops at that server; the copy is tested with the fields pointed at this machine.</summary>
+''' Its server and file are fixed in its public fields: database "my" of a server on port 53100 (the SQL Server
+''' stand-in started there too) and C:\SolbeRix2019\configuracion\my_data.db, which run from out/ is a file of out/.</summary>
 Public Class Part143Tests
     Implements IDisposable
 
     Private ReadOnly Archivo As String = Path.Combine(Path.GetTempPath(), "p143_my_data.db")
+    Private Const Fijo As String = "Data Source=TCP:localhost,53100; Initial Catalog = my; Persist Security Info=True; User ID=sa; Password=YOUR_PASSWORD"
+    Private ReadOnly MyData As New SQLiteTools
 
     Public Sub New()
+        MyData.SetConnection("Data Source=" & Path.Combine(AppPath, "C:", "SolbeRix2019", "configuracion", "my_data.db") & ";Version=3;")
         Dispose()
+    End Sub
+
+    Private Sub EnMy(sql As String)
+        Using cn As New SqlConnection(Fijo), cmd As New SqlCommand(sql, cn)
+            cn.Open()
+            cmd.ExecuteNonQuery()
+        End Using
     End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose
         Db("DELETE FROM iadb WHERE table_name LIKE 'P143%'")
         File.Delete(Archivo)
+        EnMy("DELETE FROM iadb WHERE table_name LIKE 'P143%'")
+        MyData.SQLExec("DELETE FROM iadb WHERE table_name LIKE 'P143%'")
     End Sub
 
     <Fact>
-    Public Sub Run_from_the_start_it_stops_at_its_fixed_server_and_copies_nothing()
-        Dim w As New StringWriter, antes = Console.Out
+    Public Sub Run_from_the_start_it_copies_its_fixed_server_into_its_fixed_file()
+        EnMy("INSERT INTO iadb (table_name, field_name, field_type, description) VALUES ('P143F', 'x', 'int', 'fijo')")
+        Dim w As New StringWriter, antes = Console.Out, carpeta = Environment.CurrentDirectory
         Console.SetOut(w)
+        Environment.CurrentDirectory = AppPath
         Try
             Assert.Equal("", RunScript("143_My"))
         Finally
             Console.SetOut(antes)
+            Environment.CurrentDirectory = carpeta
         End Try
-        Assert.Contains("SqlException", w.ToString)
-        Assert.DoesNotContain("Proceso terminado", w.ToString)
+        Assert.Contains("Proceso terminado", w.ToString)
+        Assert.Equal("int|fijo", String.Join("|", MyData.SQLTable("SELECT field_type, description FROM iadb WHERE table_name = 'P143F'").Rows(0).ItemArray))
     End Sub
 
     <Fact>
