@@ -16,7 +16,7 @@ Public Class Part091Tests
 
     Public Sub Dispose() Implements IDisposable.Dispose
         Db("DELETE FROM ventas WHERE venta IN (SELECT venta FROM partvta WHERE articulo LIKE 'P091%'); DELETE FROM partvta WHERE articulo LIKE 'P091%';
-            DELETE FROM prods WHERE articulo LIKE 'P091%'; DELETE FROM impuestos WHERE impuesto = 'P091IVA'; DELETE FROM econfig WHERE empresa = 'P091 EMPRESA'; DELETE FROM touchscreen WHERE boton LIKE 'P091%'")
+            DELETE FROM prods WHERE articulo LIKE 'P091%'; DELETE FROM impuestos WHERE impuesto = 'P091IVA'; DELETE FROM econfig WHERE empresa = 'P091 EMPRESA'; DELETE FROM touchscreen WHERE boton LIKE 'P091%'; DELETE FROM consec WHERE dato = 'P091CORTEXNET'")
     End Sub
 
     ' Shows the script's form as the engine does; drive works it once it is up; other forms are closed.
@@ -58,15 +58,16 @@ Public Class Part091Tests
     <Fact>
     Public Sub A_scanned_product_and_a_touched_one_join_the_same_pending_sale_and_the_left_menu_runs_the_cut()
         Dim filas As Integer
-        Dim otras = Run(Sub(f)
+        Run(Sub(f)
                 CType(f, Form).Controls.Find("txtProducto", True)(0).Text = "P091A"
                 f.GetType.GetMethod("txtProducto_KeyUp", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(f, {Nothing, New KeyEventArgs(Keys.Enter)})
                 Enlace(f, "Web2", "PRODUCTO_P091CERVEZA")
                 filas = CType(CType(f, Form).Controls.Find("dgv", True)(0), DataGridView).Rows.Count
-                ' The left menu runs its procedure by name: the partial cut (094, CORTE X) shows its report.
+                ' The left menu runs its procedure by name: the partial cut (094, CORTE X) takes the station's next
+                ' cut number as it shows its report. (Mono may end that report's window before any timer sees it.)
                 Enlace(f, "Web1", "PROCEDIMIENTO_OPT_CORTE")
             End Sub)
-        Assert.Contains("CorteXNet", otras)
+        Assert.Equal(1, CInt(Db("SELECT consec FROM consec WHERE dato = 'P091CORTEXNET'").Rows(0)(0)))
         Assert.Equal(2, filas)
         Dim l = Db("SELECT venta, articulo, precio, importe FROM partvta WHERE articulo LIKE 'P091%' ORDER BY articulo")
         Assert.Equal(2, l.Rows.Count)
