@@ -39,9 +39,26 @@ Public Module Common
     End Function
 
     ''' <summary>Runs a script by name as the host does.</summary>
-    Public Function RunScript(name As String, Optional parameters As String = "") As String
-        Return New SQLCloudTools().RunFromDatabase(name, ConnectionString, parameters, "SUP", "CAJA1", AppPath, Nothing, ConnectionString)
+    Public Function RunScript(name As String, Optional parameters As String = "", Optional estacion As String = "CAJA1") As String
+        Return New SQLCloudTools().RunFromDatabase(name, ConnectionString, parameters, "SUP", estacion, AppPath, Nothing, ConnectionString)
     End Function
+
+    ''' <summary>The touch screen (091) as the engine makes it: its class from out/SourceScript with the engine's fields set.</summary>
+    Public Function Touch091(uid As String, estacion As String, Optional parametros As String = "") As Object
+        Reflection.Assembly.LoadFrom(Path.Combine(AppPath, "SolbeRix.dll"))
+        Dim f As Object = Activator.CreateInstance(Reflection.Assembly.LoadFile(Path.Combine(AppPath, "SourceScript", "091_part.dll")).GetType("MainClass"))
+        f.ConnectionString = ConnectionString
+        f.AppPath = AppPath
+        f.Uid = uid
+        f.Estacion = estacion
+        f.MyParameters = parametros
+        Return f
+    End Function
+
+    ''' <summary>A link of 091's menu pages (Web1 the left, Web2 the right), as the page's WebBrowser hands it to the form.</summary>
+    Public Sub Enlace(f As Object, pagina As String, accion As String)
+        f.GetType.GetMethod(pagina & "_Navigating", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(f, {Nothing, New WebBrowserNavigatingEventArgs(New Uri(AppPath & "\interface\" & accion, UriKind.RelativeOrAbsolute), "")})
+    End Sub
 
     ''' <summary>Runs a script as the host does while a timer stands in for the user: once the script's form
     ''' (named formName) is up, fill drives it, from the form's own message loop, so that a message window it

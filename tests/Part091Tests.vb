@@ -22,12 +22,7 @@ Public Class Part091Tests
     ' Shows the script's form as the engine does; drive works it once it is up; other forms are closed.
     Private Shared Function Run(drive As Action(Of Object)) As List(Of String)
         Dim otras As New List(Of String)
-        Assembly.LoadFrom(Path.Combine(AppPath, "SolbeRix.dll"))
-        Dim f As Object = Activator.CreateInstance(Assembly.LoadFile(Path.Combine(AppPath, "SourceScript", "091_part.dll")).GetType("MainClass"))
-        f.ConnectionString = ConnectionString
-        f.AppPath = AppPath
-        f.Uid = "SUP"
-        f.Estacion = "P091"
+        Dim f As Object = Touch091("SUP", "P091")
         Dim propia As Form = CType(f, Form)
         Using t As New Timer With {.Interval = 100}
             Dim listo As Boolean
@@ -49,11 +44,6 @@ Public Class Part091Tests
         End Using
         Return otras
     End Function
-
-    ' A link of the menu pages, as the page's WebBrowser hands it to the form.
-    Private Shared Sub Enlace(f As Object, pagina As String, accion As String)
-        f.GetType.GetMethod(pagina & "_Navigating", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(f, {Nothing, New WebBrowserNavigatingEventArgs(New Uri(AppPath & "\interface\" & accion, UriKind.RelativeOrAbsolute), "")})
-    End Sub
 
     <Fact>
     Public Sub A_scanned_product_and_a_touched_one_join_the_same_pending_sale_and_the_left_menu_runs_the_cut()

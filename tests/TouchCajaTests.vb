@@ -45,24 +45,14 @@ Public Class TouchCajaTests
         Return visto
     End Function
 
-    Private Shared Function Corre(script As String, estacion As String, Optional parametros As String = "0") As String
-        Return New SQLCloudTools().RunFromDatabase(script, ConnectionString, parametros, "SUP", estacion, AppPath, Nothing, ConnectionString)
-    End Function
-
     <Fact>
     Public Sub Money_put_in_from_the_touch_screen_menu_is_a_cash_flow_row_of_the_open_cut_with_its_voucher()
         Dim visto = Conduce(Sub()
-                                Assembly.LoadFrom(Path.Combine(AppPath, "SolbeRix.dll"))
-                                Dim f As Object = Activator.CreateInstance(Assembly.LoadFile(Path.Combine(AppPath, "SourceScript", "091_part.dll")).GetType("MainClass"))
-                                f.ConnectionString = ConnectionString
-                                f.AppPath = AppPath
-                                f.Uid = "SUP"
-                                f.Estacion = "TCJ1"
-                                f.MyParameters = "?Empresa=TCJ EMPRESA?PorPantalla=1"
+                                Dim f As Object = Touch091("SUP", "TCJ1", "?Empresa=TCJ EMPRESA?PorPantalla=1")
                                 Dim propia As Form = CType(f, Form)
                                 ' The left menu's link, as its WebBrowser hands it to the form.
                                 AddHandler propia.Shown, Sub()
-                                                             f.GetType.GetMethod("Web1_Navigating", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(f, {Nothing, New WebBrowserNavigatingEventArgs(New Uri(AppPath & "\interface\PROCEDIMIENTO_OPT_INGRESO", UriKind.RelativeOrAbsolute), "")})
+                                                             Enlace(f, "Web1", "PROCEDIMIENTO_OPT_INGRESO")
                                                              propia.DialogResult = DialogResult.Cancel
                                                          End Sub
                                 f.Main()
@@ -85,8 +75,8 @@ Public Class TouchCajaTests
             INSERT INTO flujo (estacion, ing_eg, corte, concepto2, concepto, importe) VALUES ('TCJ2', 'I', 0, 'EFE', 'CLIEN', 500), ('TCJ2', 'E', 0, 'CAM', 'CAM', 20), ('TCJ2', 'E', 0, 'EFE', 'TCJGAS', 100), ('TCJ2', 'I', 1, 'EFE', 'CLIEN', 999);
             INSERT INTO ventas (venta, no_referen, tipo_doc, estado, cierre, corte, caja, estacion, tipo_cam, importe, impuesto) VALUES (99201, 'TCJ1', 'REM', 'CO', 0, 'N', 'TCJ2', 'TCJ2', 1, 200, 32);
             INSERT INTO partvta (id_salida, venta, articulo, cantidad, precio, descuento, impuesto, invent) VALUES (99201, 99201, 'TCJA', 2, 100, 0, 16, 1)")
-        Corre("CORTE Z", "TCJ2")
-        Corre("CORTE Z", "TCJ2")
+        RunScript("CORTE Z", "0", "TCJ2")
+        RunScript("CORTE Z", "0", "TCJ2")
         Dim z = Db("SELECT corte, numerocorte, totalcaja, totalegresos, totalventas, impuesto, clientesatendidos, cajero FROM corteszx WHERE estacion = 'TCJ2' ORDER BY numerocorte")
         Assert.Equal(2, z.Rows.Count)
         ' Cash 500 less the change (20) and the money taken out (100); the second cut finds nothing open.
@@ -104,7 +94,7 @@ Public Class TouchCajaTests
     <Fact>
     Public Sub The_blind_cut_records_the_counted_cash_beside_the_figures_and_leaves_the_cut_open()
         Db("INSERT INTO flujo (estacion, ing_eg, corte, concepto2, concepto, importe) VALUES ('TCJ3', 'I', 0, 'EFE', 'CLIEN', 500)")
-        Conduce(Sub() Corre("CORTECIEGO", "TCJ3"), "frmCorteCiego", Sub(w)
+        Conduce(Sub() RunScript("CORTECIEGO", "0", "TCJ3"), "frmCorteCiego", Sub(w)
                                                                       w.Controls("txtImporte").Text = "470"
                                                                       CType(w.Controls("btnAceptar"), Button).PerformClick()
                                                                   End Sub)
@@ -117,7 +107,7 @@ Public Class TouchCajaTests
     <Fact>
     Public Sub A_product_is_shown_and_saved_with_its_price_with_tax_and_kept_without_it()
         Dim mostrado As String = Nothing
-        Conduce(Sub() Corre("ALTAOMODIFICACIONDEARTICULOS", "TCJ4", "?FormatoDecimal=##,###,##0.00?ArticulosConImpuesto=1"), "frmArticulo",
+        Conduce(Sub() RunScript("ALTAOMODIFICACIONDEARTICULOS", "?FormatoDecimal=##,###,##0.00?ArticulosConImpuesto=1", "TCJ4"), "frmArticulo",
                 Sub(w)
                     w.Controls("txtArticulo").Text = "TCJA"
                     w.GetType.GetMethod("txtArticulo_Leave", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(w, {Nothing, EventArgs.Empty})

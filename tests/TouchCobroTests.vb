@@ -25,12 +25,7 @@ Public Class TouchCobroTests
     ' Shows 091 as the engine does and works it (drive) once it is up; fill works each dialog named nombre that
     ' it opens, and any other window is closed.
     Private Shared Function Touch(drive As Action(Of Object), nombre As String, fill As Action(Of Form)) As Object
-        Assembly.LoadFrom(Path.Combine(AppPath, "SolbeRix.dll"))
-        Dim f As Object = Activator.CreateInstance(Assembly.LoadFile(Path.Combine(AppPath, "SourceScript", "091_part.dll")).GetType("MainClass"))
-        f.ConnectionString = ConnectionString
-        f.AppPath = AppPath
-        f.Uid = "TCOSUP"
-        f.Estacion = "TCO1"
+        Dim f As Object = Touch091("TCOSUP", "TCO1")
         Dim propia As Form = CType(f, Form), vistas As New List(Of Form), listo As Boolean
         Using t As New Timer With {.Interval = 100}
             AddHandler t.Tick, Sub()
@@ -55,11 +50,6 @@ Public Class TouchCobroTests
     Private Shared Sub Teclea(f As Object, texto As String, tecla As Keys)
         CType(f, Form).Controls.Find("txtProducto", True)(0).Text = texto
         f.GetType.GetMethod("txtProducto_KeyUp", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(f, {Nothing, New KeyEventArgs(tecla)})
-    End Sub
-
-    ' A link of the menu pages, as the page's WebBrowser hands it to the form.
-    Private Shared Sub Enlace(f As Object, pagina As String, accion As String)
-        f.GetType.GetMethod(pagina & "_Navigating", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(f, {Nothing, New WebBrowserNavigatingEventArgs(New Uri(AppPath & "\interface\" & accion, UriKind.RelativeOrAbsolute), "")})
     End Sub
 
     Private Shared Sub Pulsa(w As Form, boton As String)
