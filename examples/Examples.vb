@@ -61,12 +61,20 @@ Module Examples
         Console.WriteLine("160 ProductosDao.get_by_id: " & String.Join(" | ", p.articulo, p.descripcion, p.precio1, p.existencia))
         productos.UpdateData("EJ-A")
         Muestra("  marcado:", "SELECT articulo, sincwc FROM prods WHERE articulo = 'EJ-A'")
-        Dim orden As New VentasBean With {.CLIENTE = "EJ-C", .orden = 9077, .TIPO_DOC = "REM", .ESTADO = "PE", .IMPORTE = 100, .OBSERV = "Pedido en linea", .F_EMISION = Now, .F_VENC = Now, .USUFECHA = Now, .fechacierre = Now}
+        ' The DAOs write each value as text: the numeric fields get numbers, and their dates (written in the current
+        ' culture) are written under the invariant one, whose month/day/year SQL Server reads, as the shop's sync does.
+        Dim orden As New VentasBean With {.CLIENTE = "EJ-C", .orden = 9077, .TIPO_DOC = "REM", .ESTADO = "PE", .IMPORTE = 100, .OBSERV = "Pedido en linea", .F_EMISION = Now, .F_VENC = Now, .USUFECHA = Now, .fechacierre = Now,
+            .DESCUENTO = 0, .IMPUESTO = 16, .PRECIO = 0, .COSTO = 0, .TIPO_CAM = 1, .DESC1 = 0, .DESC2 = 0, .DESC3 = 0, .DESC4 = 0, .DESC5 = 0, .Pago1 = 0, .Pago2 = 0, .Pago3 = 0, .pago4 = 0,
+            .Comision = 0, .interes = 0, .redondeo = 0, .iespecial = 0, .donativo = 0}
+        Dim cultura = Threading.Thread.CurrentThread.CurrentCulture
+        Threading.Thread.CurrentThread.CurrentCulture = Globalization.CultureInfo.InvariantCulture
         Dim ventas As New VentasDao(fc, orden)
         ventas.InsertData()
         Dim numero As Integer = ventas.ventaActual()
-        Dim linea As New VentasPartDao(fc, New VentasPartBean With {.VENTA = numero, .ARTICULO = "EJ-A", .CANTIDAD = 2, .PRECIO = 50, .UsuFecha = Now})
+        Dim linea As New VentasPartDao(fc, New VentasPartBean With {.VENTA = numero, .ARTICULO = "EJ-A", .CANTIDAD = 2, .PRECIO = 50, .UsuFecha = Now,
+            .COSTO = 0, .DESCUENTO = 0, .IMPUESTO = 16, .PRCANTIDAD = 1, .PrecioBase = 50, .costo_u = 0})
         linea.InsertData()
+        Threading.Thread.CurrentThread.CurrentCulture = cultura
         Muestra("160 VentasDao/VentasPartDao, leido:", "SELECT v.venta, v.orden, v.importe, v.sincwc, l.articulo, l.cantidad FROM ventas v INNER JOIN partvta l ON l.venta = v.venta WHERE v.orden = 9077")
         ' atributosDao is internal to its library: made and called by late binding.
         Dim atributos As Object = Activator.CreateInstance(GetType(ProductosDao).Assembly.GetType("FreeCommerceV20.Models.Dao.atributosDao"), fc)

@@ -12,7 +12,8 @@ mkdir -p "$here" "$data"
 if [ ! -x "$here/node_modules/.bin/azurite" ]; then
   npm install --no-save --no-audit --no-fund --prefix "$here" azurite@3.37.0 >"$data/npm-install.log" 2>&1
 fi
-nohup "$here/node_modules/.bin/azurite" --silent --skipApiVersionCheck --loose --location "$data" \
+# azurite-nocontent.js: its answers without content leave 50 ms late (see that file).
+NODE_OPTIONS="--require $here/../azurite-nocontent.js" nohup "$here/node_modules/.bin/azurite" --silent --skipApiVersionCheck --loose --location "$data" \
   --blobHost 127.0.0.1 --tableHost 127.0.0.1 --queueHost 127.0.0.1 >"$data/azurite.log" 2>&1 &
 for i in $(seq 1 60); do
   if listening 10000 && listening 10002; then echo "azurite: listening on 10000/10002"; exit 0; fi

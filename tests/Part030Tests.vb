@@ -5,7 +5,6 @@ Public Class Part030Tests
 
     Public Sub New()
         Dispose()
-        Directory.CreateDirectory(Path.Combine(AppPath, "Temp"))
         Db("INSERT INTO movsinv (consec, guid, articulo, cantidad, f_movim, tipo_movim) VALUES (93001, 'P030-M1', 'P030A', 2, '2026-12-15', 'TK')")
     End Sub
 

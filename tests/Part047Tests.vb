@@ -32,7 +32,6 @@ Public Class Part047Tests
     <Fact>
     Public Sub Main_makes_its_tables_and_stops_at_the_cloud_sign_in()
         Dim log = Path.Combine(AppPath, "Temp", "LogEnviaEstadoCuenta" & Now.ToString("yyyyMMdd") & ".txt")
-        Directory.CreateDirectory(Path.Combine(AppPath, "Temp"))
         Dim antes As Integer = If(File.Exists(log), File.ReadAllText(log).Length, 0)
         Assert.Equal("", RunScript("047_part", "?UID=P047U"))
         Assert.Contains("Error en SERVICIO", File.ReadAllText(log).Substring(antes))

@@ -3,7 +3,6 @@
 Public Class Part056Tests
     <Fact>
     Public Sub Main_signs_in_and_stops_at_the_licence_check_without_listing_stock()
-        Directory.CreateDirectory(Path.Combine(AppPath, "Temp"))
         Dim log = Path.Combine(AppPath, "Temp", "WR_flujo" & Now.ToString("yyyyMMdd") & ".txt")
         Dim antes As String = If(File.Exists(log), File.ReadAllText(log), "")
         Db("INSERT INTO cfd_datos (usuarioAzure, passwordazure) VALUES ('C056USER', 'pw056')")

@@ -7,7 +7,6 @@ Public Class Part065Tests
 
     Public Sub New()
         Dispose()
-        Directory.CreateDirectory(Path.Combine(AppPath, "Temp"))
         Directory.CreateDirectory(Carpeta)
     End Sub
 

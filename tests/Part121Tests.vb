@@ -9,7 +9,6 @@ Public Class Part121Tests
 
     <Fact>
     Public Sub Main_stops_at_the_licence_check()
-        Directory.CreateDirectory(Path.Combine(AppPath, "Temp"))
         Dim log = Path.Combine(AppPath, "Temp", "WR_CXPVencimientos" & Now.ToString("yyyyMMdd") & ".txt")
         Dim antes As Integer = If(File.Exists(log), File.ReadAllText(log).Length, 0)
         Db("INSERT INTO cfd_datos (usuarioAzure, passwordazure, areadenegocio) VALUES ('P121USER', 'pw121', 'A121')")

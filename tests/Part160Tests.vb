@@ -47,14 +47,14 @@ Public Class Part160Tests
 
     <Fact>
     Public Sub An_online_order_is_written_found_by_its_number_and_updated_with_its_line()
-        Dim v = Bean("FreeCommerce.Models.Bean.VentasBean", New Dictionary(Of String, Object) From {{"CLIENTE", "P160C"}, {"TIPO_DOC", "REM"}, {"ESTADO", "PE"}, {"orden", "P160-77"}, {"OBSERV", ""}, {"IMPORTE", "100"},
+        Dim v = Bean("FreeCommerce.Models.Bean.VentasBean", New Dictionary(Of String, Object) From {{"CLIENTE", "P160C"}, {"TIPO_DOC", "REM"}, {"ESTADO", "PE"}, {"orden", "16077"}, {"OBSERV", ""}, {"IMPORTE", "100"},
                                                                                                   {"F_EMISION", "2026-12-15 10:00:00"}, {"F_VENC", "2026-12-15 10:00:00"}, {"USUFECHA", "2026-12-15 10:00:00"}, {"fechacierre", "2026-12-15 10:00:00"}})
         Dim dao = Nuevo("FreeCommerce.Models.Dao.VentasDao", Sql(), v)
         Db("INSERT INTO query (query, sqlcol) VALUES ('WcVentasOrden', 'SELECT venta FROM ventas WHERE orden = ''orden''')")
         Assert.False(dao.record_exist())
         dao.InsertData()
         Assert.True(dao.record_exist())
-        Dim venta As Integer = CInt(Db("SELECT venta FROM ventas WHERE orden = 'P160-77'").Rows(0)(0))
+        Dim venta As Integer = CInt(Db("SELECT venta FROM ventas WHERE orden = 16077").Rows(0)(0))
         Assert.True(dao.ventaActual() >= venta)
 
         Dim l = Bean("FreeCommerce.Models.Bean.VentasPartBean", New Dictionary(Of String, Object) From {{"VENTA", venta}, {"ARTICULO", "P160A"}, {"CANTIDAD", "2"}, {"PRECIO", "50"}, {"UsuFecha", "2026-12-15 10:00:00"}})

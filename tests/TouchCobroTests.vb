@@ -22,8 +22,8 @@ Public Class TouchCobroTests
             DELETE FROM concxc WHERE clave_con LIKE 'TCO%'; DELETE FROM usuarios WHERE usuario = 'TCOSUP'; DELETE FROM touchscreen WHERE boton LIKE 'TCO%'")
     End Sub
 
-    ' Shows 091 as the engine does and works it (drive) once it is up; fill works each dialog named nombre that
-    ' it opens, and any other window is closed.
+    ' Shows 091 as the engine does and works it (drive) once it is up; fill works each dialog named in nombre
+    ' (names joined by |) that it opens, and any other window is closed.
     Private Shared Function Touch(drive As Action(Of Object), nombre As String, fill As Action(Of Form)) As Object
         Dim f As Object = Touch091("TCOSUP", "TCO1")
         Dim propia As Form = CType(f, Form), vistas As New List(Of Form), listo As Boolean
@@ -32,7 +32,7 @@ Public Class TouchCobroTests
                                    If listo AndAlso Not propia.IsDisposed Then propia.DialogResult = DialogResult.Cancel
                                    For Each w In FormasAbiertas().Where(Function(v) v.Visible AndAlso v IsNot propia AndAlso Not vistas.Contains(v)).ToList
                                        vistas.Add(w)
-                                       If w.Name = nombre Then w.BeginInvoke(New MethodInvoker(Sub() fill(w))) Else w.Close()
+                                       If nombre.Split("|"c).Contains(w.Name) Then w.BeginInvoke(New MethodInvoker(Sub() fill(w))) Else w.Close()
                                    Next
                                End Sub
             AddHandler propia.Shown, Sub()
@@ -80,11 +80,18 @@ Public Class TouchCobroTests
 
     <Fact>
     Public Sub Only_a_supervisor_with_his_password_discounts_every_line_of_the_sale()
-        Dim mensaje As String = Nothing
+        Dim mensaje As String = Nothing, total As Decimal
         Dim f = Touch(Sub(t)
                           Teclea(t, "TCOA", Keys.Enter)
                           Enlace(t, "Web1", "PROCEDIMIENTO_OPT_DESCUENTO")
-                      End Sub, "frmDescuento", Sub(w)
+                          total = t.total
+                          Enlace(t, "Web1", "PROCEDIMIENTO_OPT_COBRAR")
+                      End Sub, "frmDescuento|frmCobro", Sub(w)
+                                                   If w.Name = "frmCobro" Then
+                                                       CType(w.Controls("dgvPagos"), DataGridView).Rows.Cast(Of DataGridViewRow).First(Function(r) r.Cells(0).Value = "TCOEFE").Cells("importe").Value = "200"
+                                                       Pulsa(w, "btnCobrar")
+                                                       Return
+                                                   End If
                                                    w.Controls("txtUsuario").Text = "tcosup"
                                                    w.Controls("txtClave").Text = "otra"
                                                    w.Controls("txtDescuento").Text = "10"
@@ -94,8 +101,10 @@ Public Class TouchCobroTests
                                                    Pulsa(w, "btnAceptar")
                                                End Sub)
         Assert.Equal("Usuario no autorizado", mensaje)
-        Assert.Equal({"TCOSUP", "104.4"}, {f.autorizaDescuento, CDec(f.total).ToString("0.##")})
+        Assert.Equal({"TCOSUP", "104.4"}, {f.autorizaDescuento, total.ToString("0.##")})
         Assert.Equal(10D, CDec(Db("SELECT descuento FROM partvta WHERE articulo = 'TCOA'").Rows(0)(0)))
+        ' The discount ends with the charged sale: the next sale starts without one.
+        Assert.Equal(0D, CDec(f.descuento))
     End Sub
 
     <Fact>

@@ -1129,6 +1129,7 @@ Partial Public Class MainClass
             Me.Venta = 0
             Me.total = 0
             Me.impuesto = 0
+            Me.descuento = 0
             txtTotal.Text = 0
             dgv.Rows.Clear()
             Console.WriteLine("Enviado venta: " & Me.tools.RunFromDatabase("SALVAVENTASAZURE", ConnectionString, "", Me.Uid, Me.Estacion, Me.AppPath, vbNullString, ""))

@@ -355,7 +355,9 @@ sealed partial class Session : IDisposable
         if ((x = Regex.Match(m, @"^(?:table|index) ""?(.*?)""? already exists$")).Success) return new SqlError($"There is already an object named '{x.Groups[1].Value}' in the database.", 2714);
         if ((x = Regex.Match(m, @"^UNIQUE constraint failed: (\w+)")).Success) return new SqlError($"Violation of PRIMARY KEY or UNIQUE KEY constraint. Cannot insert duplicate key in object 'dbo.{x.Groups[1].Value}'. ({m})", 2627);
         if ((x = Regex.Match(m, @"^NOT NULL constraint failed: (\w+)\.(\w+)")).Success) return new SqlError($"Cannot insert the value NULL into column '{x.Groups[2].Value}', table '{x.Groups[1].Value}'; column does not allow nulls.", 515);
+        if (m.StartsWith("Conversion failed when converting date")) return new SqlError(m, 241);
         if (m.StartsWith("Conversion failed")) return new SqlError(m, 245);
+        if (m.StartsWith("Error converting data type")) return new SqlError(m, 8114);
         if (m.StartsWith("database is locked")) return new SqlError("Lock request time out period exceeded.", 1222);
         return new SqlError(m);
     }
@@ -436,6 +438,9 @@ sealed partial class Session : IDisposable
     }
     static decimal Pow10(int n) { decimal p = 1; for (int i = 0; i < n && i < 28; i++) p *= 10; return n >= 28 ? decimal.MaxValue : p; }
 
+    /// A text that a trigger is about to store in a typed column (TSql.Money) must read back as that type.
+    public static object Check(string decl, object v) { if (v is string && FromDecl(decl) is Col c) To(c, v); return null; }
+
     static object To(Col col, object v)
     {
         string TypeName() => col.T switch { 'i' => "int", 'b' => "bit", 'd' => "numeric", 'f' => "float", 'g' => "uniqueidentifier", _ => "varbinary" };
@@ -446,7 +451,7 @@ sealed partial class Session : IDisposable
                 case 'i': return v is long ? v : v is double d ? (long)Math.Truncate(d) : ((string)v).Trim() == "" ? 0L : long.Parse(((string)v).Trim(), Inv); // '' is 0 in SQL Server
                 case 'b': return v is long l ? l != 0 : v is double d2 ? d2 != 0 : ((string)v).Trim() is "1" or "true" or "True";
                 case 'd': return Math.Round(v is string s ? decimal.Parse(s.Trim(), NumberStyles.Float, Inv) : Convert.ToDecimal(v, Inv), col.Scale, MidpointRounding.AwayFromZero);
-                case 'f': return v is string s2 ? double.Parse(s2.Trim(), NumberStyles.Float, Inv) : Convert.ToDouble(v, Inv);
+                case 'f': return v is string s2 ? (s2.Trim() == "" ? 0.0 : double.Parse(s2.Trim(), NumberStyles.Float, Inv)) : Convert.ToDouble(v, Inv); // '' is 0 in SQL Server
                 case 't': return Fns.ParseDate(v, -1, out var dt) ? dt : throw new SqlError("Conversion failed when converting date and/or time from character string.", 241);
                 case 's': return Fns.Str(v);
                 case 'x': return v is byte[] ? v : Encoding.UTF8.GetBytes(Fns.Str(v));
@@ -455,7 +460,8 @@ sealed partial class Session : IDisposable
         }
         catch (Exception e) when (e is FormatException or InvalidCastException or OverflowException or ArgumentException)
         {
-            throw new SqlError($"Conversion failed when converting the value '{Fns.Str(v)}' to data type {TypeName()}.", 245);
+            throw col.T == 'd' ? new SqlError("Error converting data type varchar to numeric.", 8114)
+                : new SqlError($"Conversion failed when converting the value '{Fns.Str(v)}' to data type {TypeName()}.", 245);
         }
         return v;
     }
@@ -491,6 +497,7 @@ static class Fns
         c.CreateFunction<string, object>("tsql_money", v => v == null ? null : (object)(v.Trim() == "" ? 0.0
             : decimal.TryParse(Regex.Replace(v, @"\p{Sc}", ""), NumberStyles.Number, Inv, out var m) ? (double)Math.Round(m, 4, MidpointRounding.AwayFromZero)
             : throw new InvalidOperationException("Cannot convert a char value to money. The char value has incorrect syntax.")), true);
+        c.CreateFunction<string, object, object>("tsql_check", (decl, v) => Session.Check(decl, N(v)), true);
         c.CreateFunction("tsql_newid", () => (object)Guid.NewGuid().ToString().ToUpperInvariant());
         c.CreateFunction<object, object>("tsql_objname", v => N(v) == null ? null : Str(v).Split('.')[^1].Trim('[', ']', '"', ' '), true);
     }

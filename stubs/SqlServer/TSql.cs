@@ -606,15 +606,22 @@ static partial class TSql
         int i = 2; string table = ObjName(l, ref i), t = Q(table);
         if (!At(l, i).Is("ALTER") || !At(l, i + 1).Is("COLUMN")) throw SqlError.Unsupported("ALTER TABLE ... " + At(l, i).Text);
         var c = Column(l.GetRange(i + 2, l.Count - i - 2), cx); string old = Q("_tsql_old_" + c.Name);
-        var r = new List<string> { $"ALTER TABLE {t} RENAME COLUMN {Q(c.Name)} TO {old}", $"ALTER TABLE {t} ADD COLUMN {ColSql(c, true)}" };
+        // The old column's triggers go first: SQLite drops no column that a trigger names.
+        var r = new[] { "check", "money" }.SelectMany(k => new[] { 'I', 'U' }.Select(e => $"DROP TRIGGER IF EXISTS {Q($"_tsql_{k}_{table}_{c.Name}_{e}")}")).ToList();
+        r.Add($"ALTER TABLE {t} RENAME COLUMN {Q(c.Name)} TO {old}"); r.Add($"ALTER TABLE {t} ADD COLUMN {ColSql(c, true)}");
         r.AddRange(Money(table, c));
         r.Add($"UPDATE {t} SET {Q(c.Name)} = {old}"); r.Add($"ALTER TABLE {t} DROP COLUMN {old}");
         return r;
     }
 
     /// Text written into a money column becomes money as SQL Server converts it ('1,500.00', '$1,500.00'): by triggers.
-    static IEnumerable<string> Money(string table, ColDef c) => !c.Decl.Contains("MONEY") ? Enumerable.Empty<string>() : new[] { "INSERT", "UPDATE OF " + Q(c.Name) }.Select(ev =>
-        $"CREATE TRIGGER {Q($"_tsql_money_{table}_{c.Name}_{ev[0]}")} AFTER {ev} ON {Q(table)} FOR EACH ROW WHEN typeof(NEW.{Q(c.Name)}) = 'text' BEGIN "
+    /// Text written into another typed column is stored only where it reads back as that type (a date SQL Server reads,
+    /// '' as an int); else the statement fails with SQL Server's conversion error (tsql_check), as SQL Server refuses it.
+    static IEnumerable<string> Money(string table, ColDef c) => c.Text || c.Decl is "BIT" or "VARBINARY" ? Enumerable.Empty<string>() : new[] { "INSERT", "UPDATE OF " + Q(c.Name) }.Select(ev =>
+        !c.Decl.Contains("MONEY")
+        ? $"CREATE TRIGGER {Q($"_tsql_check_{table}_{c.Name}_{ev[0]}")} BEFORE {ev} ON {Q(table)} FOR EACH ROW WHEN typeof(NEW.{Q(c.Name)}) = 'text' BEGIN "
+            + $"SELECT tsql_check('{c.Decl}', NEW.{Q(c.Name)}); END"
+        : $"CREATE TRIGGER {Q($"_tsql_money_{table}_{c.Name}_{ev[0]}")} AFTER {ev} ON {Q(table)} FOR EACH ROW WHEN typeof(NEW.{Q(c.Name)}) = 'text' BEGIN "
         + $"UPDATE {Q(table)} SET {Q(c.Name)} = tsql_money(NEW.{Q(c.Name)}) WHERE rowid = NEW.rowid; END");
 
     public static string CreateIndex(List<Node> l, Ctx cx)
