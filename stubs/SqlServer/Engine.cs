@@ -438,7 +438,7 @@ sealed partial class Session : IDisposable
     }
     static decimal Pow10(int n) { decimal p = 1; for (int i = 0; i < n && i < 28; i++) p *= 10; return n >= 28 ? decimal.MaxValue : p; }
 
-    /// A text that a trigger is about to store in a typed column (TSql.Money) must read back as that type.
+    /// A text that a trigger is about to store in a typed column (TSql.TypeTriggers) must read back as that type.
     public static object Check(string decl, object v) { if (v is string && FromDecl(decl) is Col c) To(c, v); return null; }
 
     static object To(Col col, object v)

@@ -536,7 +536,7 @@ static partial class TSql
         if (rowid && pk != null) cons.RemoveAt(cons.FindIndex(x => x.StartsWith("PRIMARY")));
         bool temp = table.StartsWith("#");
         sql.Add($"CREATE {(temp ? "TEMP " : "")}TABLE {Q(table)} ({string.Join(", ", defs.Concat(cons))})");
-        sql.AddRange(cols.SelectMany(c => Money(table, c)));
+        sql.AddRange(cols.SelectMany(c => TypeTriggers(table, c)));
         if (id != null && !temp)
         {
             ident = id.Name;
@@ -589,7 +589,7 @@ static partial class TSql
             string fn = c.Default != null && System.Text.RegularExpressions.Regex.IsMatch(c.Default, @"\w\s*\(") ? c.Default : null;
             if (fn != null) c.Default = null;
             r.Add($"ALTER TABLE {Q(table)} ADD COLUMN {ColSql(c, true)}");
-            r.AddRange(Money(table, c));
+            r.AddRange(TypeTriggers(table, c));
             if (fn != null)
                 r.Add($"CREATE TRIGGER {Q("_tsql_default_" + table + "_" + c.Name)} AFTER INSERT ON {Q(table)} FOR EACH ROW WHEN NEW.{Q(c.Name)} IS NULL BEGIN "
                     + $"UPDATE {Q(table)} SET {Q(c.Name)} = {fn} WHERE rowid = NEW.rowid; END");
@@ -609,7 +609,7 @@ static partial class TSql
         // The old column's triggers go first: SQLite drops no column that a trigger names.
         var r = new[] { "check", "money" }.SelectMany(k => new[] { 'I', 'U' }.Select(e => $"DROP TRIGGER IF EXISTS {Q($"_tsql_{k}_{table}_{c.Name}_{e}")}")).ToList();
         r.Add($"ALTER TABLE {t} RENAME COLUMN {Q(c.Name)} TO {old}"); r.Add($"ALTER TABLE {t} ADD COLUMN {ColSql(c, true)}");
-        r.AddRange(Money(table, c));
+        r.AddRange(TypeTriggers(table, c));
         r.Add($"UPDATE {t} SET {Q(c.Name)} = {old}"); r.Add($"ALTER TABLE {t} DROP COLUMN {old}");
         return r;
     }
@@ -617,7 +617,7 @@ static partial class TSql
     /// Text written into a money column becomes money as SQL Server converts it ('1,500.00', '$1,500.00'): by triggers.
     /// Text written into another typed column is stored only where it reads back as that type (a date SQL Server reads,
     /// '' as an int); else the statement fails with SQL Server's conversion error (tsql_check), as SQL Server refuses it.
-    static IEnumerable<string> Money(string table, ColDef c) => c.Text || c.Decl is "BIT" or "VARBINARY" ? Enumerable.Empty<string>() : new[] { "INSERT", "UPDATE OF " + Q(c.Name) }.Select(ev =>
+    static IEnumerable<string> TypeTriggers(string table, ColDef c) => c.Text || c.Decl is "BIT" or "VARBINARY" ? Enumerable.Empty<string>() : new[] { "INSERT", "UPDATE OF " + Q(c.Name) }.Select(ev =>
         !c.Decl.Contains("MONEY")
         ? $"CREATE TRIGGER {Q($"_tsql_check_{table}_{c.Name}_{ev[0]}")} BEFORE {ev} ON {Q(table)} FOR EACH ROW WHEN typeof(NEW.{Q(c.Name)}) = 'text' BEGIN "
             + $"SELECT tsql_check('{c.Decl}', NEW.{Q(c.Name)}); END"
