@@ -98,6 +98,17 @@ Public Class Part007Tests
     End Sub
 
     <Fact>
+    Public Sub An_option_without_an_image_moves_up_and_a_redraw_keeps_the_move_for_Aceptar()
+        Db("UPDATE opcionesBarra SET imagen = '' WHERE id = @p0", Opcion(1))
+        Run(Sub(w)
+                Clic(w, "btnSubirOpc" & Opcion(1))
+                Clic(w, "btnExpandINVENT")
+                Clic(w, "btnAceptar")
+            End Sub)
+        Assert.Equal({"Cortes", "Punto de venta"}, Db("SELECT descripcion FROM opcionesBarra WHERE usuario = 'T007' ORDER BY orden").Rows.Cast(Of DataRow).Select(Function(r) CStr(r(0))).ToArray)
+    End Sub
+
+    <Fact>
     Public Sub A_bar_that_still_has_options_is_not_deleted()
         Run(Sub(w)
                 Clic(w, "btnDelBarraVENTAS")

@@ -92,5 +92,8 @@ Public Class Part012Tests
         Assert.Equal({"FORMATO NO ENCONTRADO", "Formato de prueba", "Forma de prueba"}, nombres)
         Dim tareas = Db("SELECT emisor, guid FROM terminaltareas WHERE emisor LIKE 'P012%' ORDER BY emisor, guid").Rows.Cast(Of DataRow).Select(Function(r) r(0) & "/" & r(1))
         Assert.Equal({"P012A/P012_FMT", "P012A/P012_FRM", "P012B/P012_FMT", "P012B/P012_FRM"}, tareas)
+        ' A code taken with Enter gets its type as one found through the search does.
+        Dim tipos = Db("SELECT DISTINCT guid, mensaje, tipo FROM terminaltareas WHERE emisor LIKE 'P012%' ORDER BY guid").Rows.Cast(Of DataRow).Select(Function(r) String.Join("/", r.ItemArray))
+        Assert.Equal({"P012_FMT/formatos/formatos", "P012_FRM/formas/formas"}, tipos)
     End Sub
 End Class

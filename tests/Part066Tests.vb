@@ -34,6 +34,16 @@ Public Class Part066Tests
         Return vistas
     End Function
 
+    ' The script's class with the fields that the engine sets.
+    Private Shared Function Script(Optional parametros As String = "") As Object
+        Dim s As Object = Activator.CreateInstance(Reflection.Assembly.LoadFile(Path.Combine(AppPath, "SourceScript", "ORDEN NTS.dll")).GetType("MainClass"))
+        s.GlobalFunctions = New GlobalFunctions
+        s.ConnectionString = ConnectionString
+        s.AppPath = AppPath
+        s.MyParameters = parametros
+        Return s
+    End Function
+
     <Fact>
     Public Sub Main_prints_the_order_its_lines_supplier_and_variables_on_the_named_printer()
         Assert.Empty(Ventanas(Sub() RunScript("ORDEN NTS", Parametros & "?PorPantalla=0?Impresora=P066PRN")))
@@ -57,11 +67,17 @@ Public Class Part066Tests
     End Sub
 
     <Fact>
+    Public Sub An_order_that_does_not_exist_shows_the_error_message_and_no_report()
+        Dim s As Object = Script("?Usuario=SUP?Estacion=CAJA1?IdDocumento=9067?PorPantalla=1")
+        Dim vistas = Ventanas(Sub() s.Main())
+        Assert.Equal(1, vistas.Count)
+        Assert.StartsWith("MENSAJE:", vistas(0))
+        Assert.Contains("no se puede mostrar el reporte", vistas(0))
+    End Sub
+
+    <Fact>
     Public Sub Its_message_on_a_failed_report_runs_MENSAJE_through_the_engine_created_by_its_earlier_COM_name()
-        Dim s As Object = Activator.CreateInstance(Reflection.Assembly.LoadFile(Path.Combine(AppPath, "SourceScript", "ORDEN NTS.dll")).GetType("MainClass"))
-        s.GlobalFunctions = New GlobalFunctions
-        s.ConnectionString = ConnectionString
-        s.AppPath = AppPath
+        Dim s As Object = Script()
         Dim r As String = Nothing
         Dim vistas = Ventanas(Sub() r = s.EjecutaNetScript("MENSAJE", "", "SUP", "CAJA1", True, "?Mensaje=Error, no se puede mostrar el reporte?Imagen=4?Titulo=FenriBex POS"))
         Assert.DoesNotContain("Error", r)

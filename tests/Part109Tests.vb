@@ -68,6 +68,20 @@ Public Class Part109Tests
     End Sub
 
     <Fact>
+    Public Sub The_callers_station_stays_locked_against_the_search()
+        ' The search would give P109CAJA2, the first station it finds.
+        Db("DELETE FROM estaciones WHERE estacion = 'P109CAJA'; INSERT INTO estaciones (estacion, FreeCommerce, TecladoCobro, Pines) VALUES ('P109CAJA2', 0, 0, 0), ('P109CAJA', 0, 1, 1)")
+        Dim estacion As String = Nothing
+        Run("?Estacion=P109CAJA", Sub(w)
+                                      Dim txt = CType(w.Controls("txtEstacion"), TextBox)
+                                      w.GetType.GetMethod("txtEstacion_KeyDown", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(w, {txt, New KeyEventArgs(Keys.Down)})
+                                      estacion = txt.Text
+                                      w.Close()
+                                  End Sub)
+        Assert.Equal("P109CAJA", estacion)
+    End Sub
+
+    <Fact>
     Public Sub Down_looks_the_station_up_through_BUSQUEDA_and_an_unknown_one_is_not_saved()
         Dim hallada As String = Nothing, mensajes As New List(Of String), abierta As Boolean
         Run("", Sub(w)

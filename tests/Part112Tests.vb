@@ -80,6 +80,25 @@ Public Class Part112Tests
     End Sub
 
     <Fact>
+    Public Sub The_last_dish_deleted_leaves_no_button_and_a_subclassification_goes_only_from_its_classification()
+        Db("INSERT INTO r_subclasificacion (subclasificacion, clasificacion) VALUES ('P112 Refrescos', 'P112 POSTRES');
+            INSERT INTO r_menu (descripcion1, clasificacion, subclasificacion, incluirencarta, precio) VALUES ('Soda P112', 'P112 POSTRES', 'P112 Refrescos', 1, 20)")
+        Dim visible As Boolean = True
+        Run(Sub(w)
+                Pulsa(w, "P112 BEBIDAS")
+                Pulsa(w, "P112 Refrescos")
+                Pulsa(w, Id.ToString("000000") & " : Cola P112")
+                CType(w.Controls("btnEliminarProd"), Button).PerformClick()
+                visible = w.Controls.OfType(Of Button).Any(Function(b) b.Visible AndAlso b.Text.EndsWith(": Cola P112"))
+                Pulsa(w, "P112 Refrescos")
+                CType(w.Controls("btnEliminarSub"), Button).PerformClick()
+            End Sub)
+        Assert.False(visible)
+        Assert.Equal({"P112 POSTRES"}, Db("SELECT clasificacion FROM r_subclasificacion WHERE subclasificacion = 'P112 Refrescos'").Rows.Cast(Of DataRow).Select(Function(r) r(0)))
+        Assert.Equal(1, Db("SELECT * FROM r_menu WHERE descripcion1 = 'Soda P112'").Rows.Count)
+    End Sub
+
+    <Fact>
     Public Sub Deleting_a_dish_drops_its_product_and_deleting_a_classification_drops_its_whole_tree()
         Dim mensajes As New List(Of String)
         Run(Sub(w)

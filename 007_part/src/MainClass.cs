@@ -627,8 +627,8 @@ public class MainClass : System.Windows.Forms.Form
 			
 			//MUEVE LA OPCION ACTUAL ARRIBA
 			Controls["chkBoxOpcion" + strIdOpcion].Top -= iFactor;
-			// This throws if the option has no PictureBox, because Controls[...] returns null.
-			Controls["PictureBox" + strIdOpcion].Top -= iFactor;
+			// An option without an image has no PictureBox, so ObtienePicture stands in for it.
+			ObtienePicture("PictureBox" + strIdOpcion).Top -= iFactor;
 			Controls["btnSubirOpc" + strIdOpcion].Top -= iFactor;
 			Controls["btnBajarOpc" + strIdOpcion].Top -= iFactor;
 			Controls["btnModOpc" + strIdOpcion].Top -= iFactor;
@@ -675,7 +675,7 @@ public class MainClass : System.Windows.Forms.Form
 				
 				//MUEVE LA OPCION ACTUAL ARRIBA
 				Controls["chkBoxOpcion" + strIdOpcion].Top -= iFactor;
-				Controls["PictureBox" + strIdOpcion].Top -= iFactor;
+				ObtienePicture("PictureBox" + strIdOpcion).Top -= iFactor;
 				Controls["btnSubirOpc" + strIdOpcion].Top -= iFactor;
 				Controls["btnBajarOpc" + strIdOpcion].Top -= iFactor;
 				Controls["btnModOpc" + strIdOpcion].Top -= iFactor;
@@ -683,14 +683,14 @@ public class MainClass : System.Windows.Forms.Form
 				
 				//CLAVES DE EDICION
 				strChkBoxOpcArriba = Conversions.ToString(Controls["chkBoxOpcion" + strIdOpcion].Tag);
-				strPictureBoxArriba = Conversions.ToString(Controls["PictureBox" + strIdOpcion].Tag);
+				strPictureBoxArriba = Conversions.ToString(ObtienePicture("PictureBox" + strIdOpcion).Tag);
 				strBtnSubirOpcArriba = Conversions.ToString(Controls["btnSubirOpc" + strIdOpcion].Tag);
 				strBtnBajarOpcArriba = Conversions.ToString(Controls["btnBajarOpc" + strIdOpcion].Tag);
 				strBtnModOpcArriba = Conversions.ToString(Controls["btnModOpc" + strIdOpcion].Tag);
 				strBtnDelOpcArriba = Conversions.ToString(Controls["btnDelOpc" + strIdOpcion].Tag);
 				
 				Controls["chkBoxOpcion" + strIdOpcion].Tag = Controls["chkBoxOpcion" + Conversions.ToString(idOpcAnterior)].Tag;
-				Controls["PictureBox" + strIdOpcion].Tag = Controls["PictureBox" + Conversions.ToString(idOpcAnterior)].Tag;
+				ObtienePicture("PictureBox" + strIdOpcion).Tag = ObtienePicture("PictureBox" + Conversions.ToString(idOpcAnterior)).Tag;
 				Controls["btnSubirOpc" + strIdOpcion].Tag = Controls["btnSubirOpc" + Conversions.ToString(idOpcAnterior)].Tag;
 				Controls["btnBajarOpc" + strIdOpcion].Tag = Controls["btnBajarOpc" + Conversions.ToString(idOpcAnterior)].Tag;
 				Controls["btnModOpc" + strIdOpcion].Tag = Controls["btnModOpc" + Conversions.ToString(idOpcAnterior)].Tag;
@@ -701,7 +701,7 @@ public class MainClass : System.Windows.Forms.Form
 				gf.ExecSQL("UPDATE opcionesBarra SET ordenTemporal = " + ObtieneValor(Conversions.ToString(Controls["chkBoxOpcion" + strIdOpcion].Tag), "OrdenOpcion") + " WHERE id = " + strIdOpcion, ConnectionString);
 				
 				Controls["chkBoxOpcion" + Conversions.ToString(idOpcAnterior)].Tag = strChkBoxOpcArriba;
-				Controls["PictureBox" + Conversions.ToString(idOpcAnterior)].Tag = strPictureBoxArriba;
+				ObtienePicture("PictureBox" + Conversions.ToString(idOpcAnterior)).Tag = strPictureBoxArriba;
 				Controls["btnSubirOpc" + Conversions.ToString(idOpcAnterior)].Tag = strBtnSubirOpcArriba;
 				Controls["btnBajarOpc" + Conversions.ToString(idOpcAnterior)].Tag = strBtnBajarOpcArriba;
 				Controls["btnModOpc" + Conversions.ToString(idOpcAnterior)].Tag = strBtnModOpcArriba;
@@ -738,7 +738,7 @@ public class MainClass : System.Windows.Forms.Form
 				Controls["btnDelBarra" + strBarra].Tag = Strings.Replace(Conversions.ToString(Controls["btnDelBarra" + strBarra].Tag), "?OrdenGlobal=" + Conversions.ToString(intOGlobal), "?OrdenGlobal=" + Conversions.ToString(intOGlobalAnterior), 1, -1, CompareMethod.Binary);
 				//CAMBIA LAS CLAVES EN LA OPCION ANTERIOR
 				Controls["chkBoxOpcion" + Conversions.ToString(idOpcAnterior)].Tag = Strings.Replace(Conversions.ToString(Controls["chkBoxOpcion" + Conversions.ToString(idOpcAnterior)].Tag), "?OrdenGlobal=" + Conversions.ToString(intOGlobalAnterior), "?OrdenGlobal=" + Conversions.ToString(intOGlobal), 1, -1, CompareMethod.Binary);
-				Controls["PictureBox" + Conversions.ToString(idOpcAnterior)].Tag = Strings.Replace(Conversions.ToString(Controls["PictureBox" + Conversions.ToString(idOpcAnterior)].Tag), "?OrdenGlobal=" + Conversions.ToString(intOGlobalAnterior), "?OrdenGlobal=" + Conversions.ToString(intOGlobal), 1, -1, CompareMethod.Binary);
+				ObtienePicture("PictureBox" + Conversions.ToString(idOpcAnterior)).Tag = Strings.Replace(Conversions.ToString(ObtienePicture("PictureBox" + Conversions.ToString(idOpcAnterior)).Tag), "?OrdenGlobal=" + Conversions.ToString(intOGlobalAnterior), "?OrdenGlobal=" + Conversions.ToString(intOGlobal), 1, -1, CompareMethod.Binary);
 				Controls["btnSubirOpc" + Conversions.ToString(idOpcAnterior)].Tag = Strings.Replace(Conversions.ToString(Controls["btnSubirOpc" + Conversions.ToString(idOpcAnterior)].Tag), "?OrdenGlobal=" + Conversions.ToString(intOGlobalAnterior), "?OrdenGlobal=" + Conversions.ToString(intOGlobal), 1, -1, CompareMethod.Binary);
 				Controls["btnBajarOpc" + Conversions.ToString(idOpcAnterior)].Tag = Strings.Replace(Conversions.ToString(Controls["btnBajarOpc" + Conversions.ToString(idOpcAnterior)].Tag), "?OrdenGlobal=" + Conversions.ToString(intOGlobalAnterior), "?OrdenGlobal=" + Conversions.ToString(intOGlobal), 1, -1, CompareMethod.Binary);
 				Controls["btnModOpc" + Conversions.ToString(idOpcAnterior)].Tag = Strings.Replace(Conversions.ToString(Controls["btnModOpc" + Conversions.ToString(idOpcAnterior)].Tag), "?OrdenGlobal=" + Conversions.ToString(intOGlobalAnterior), "?OrdenGlobal=" + Conversions.ToString(intOGlobal), 1, -1, CompareMethod.Binary);
@@ -748,7 +748,7 @@ public class MainClass : System.Windows.Forms.Form
 				strBarraAnterior = ObtieneValor(Conversions.ToString(Controls["chkBoxOpcion" + Conversions.ToString(idOpcAnterior)].Tag), "Padre");
 
 				Controls["chkBoxOpcion" + Conversions.ToString(idOpcAnterior)].Tag = Strings.Replace(Conversions.ToString(Controls["chkBoxOpcion" + Conversions.ToString(idOpcAnterior)].Tag), "?Padre=" + strBarraAnterior, "?Padre=" + strBarra, 1, -1, CompareMethod.Binary);
-				Controls["PictureBox" + Conversions.ToString(idOpcAnterior)].Tag = Strings.Replace(Conversions.ToString(Controls["PictureBox" + Conversions.ToString(idOpcAnterior)].Tag), "?Padre=" + strBarraAnterior, "?Padre=" + strBarra, 1, -1, CompareMethod.Binary);
+				ObtienePicture("PictureBox" + Conversions.ToString(idOpcAnterior)).Tag = Strings.Replace(Conversions.ToString(ObtienePicture("PictureBox" + Conversions.ToString(idOpcAnterior)).Tag), "?Padre=" + strBarraAnterior, "?Padre=" + strBarra, 1, -1, CompareMethod.Binary);
 				Controls["btnSubirOpc" + Conversions.ToString(idOpcAnterior)].Tag = Strings.Replace(Conversions.ToString(Controls["btnSubirOpc" + Conversions.ToString(idOpcAnterior)].Tag), "?Padre=" + strBarraAnterior, "?Padre=" + strBarra, 1, -1, CompareMethod.Binary);
 				Controls["btnBajarOpc" + Conversions.ToString(idOpcAnterior)].Tag = Strings.Replace(Conversions.ToString(Controls["btnBajarOpc" + Conversions.ToString(idOpcAnterior)].Tag), "?Padre=" + strBarraAnterior, "?Padre=" + strBarra, 1, -1, CompareMethod.Binary);
 				Controls["btnModOpc" + Conversions.ToString(idOpcAnterior)].Tag = Strings.Replace(Conversions.ToString(Controls["btnModOpc" + Conversions.ToString(idOpcAnterior)].Tag), "?Padre=" + strBarraAnterior, "?Padre=" + strBarra, 1, -1, CompareMethod.Binary);
@@ -841,7 +841,7 @@ public class MainClass : System.Windows.Forms.Form
 			
 			//MUEVE LA OPCION ACTUAL ABAJO
 			Controls["chkBoxOpcion" + strIdOpcion].Top += iFactor;
-			Controls["PictureBox" + strIdOpcion].Top += iFactor;
+			ObtienePicture("PictureBox" + strIdOpcion).Top += iFactor;
 			Controls["btnSubirOpc" + strIdOpcion].Top += iFactor;
 			Controls["btnBajarOpc" + strIdOpcion].Top += iFactor;
 			Controls["btnModOpc" + strIdOpcion].Top += iFactor;
@@ -887,7 +887,7 @@ public class MainClass : System.Windows.Forms.Form
 				
 				//MUEVE LA OPCION ACTUAL ABAJO
 				Controls["chkBoxOpcion" + strIdOpcion].Top += iFactor;
-				Controls["PictureBox" + strIdOpcion].Top += iFactor;
+				ObtienePicture("PictureBox" + strIdOpcion).Top += iFactor;
 				Controls["btnSubirOpc" + strIdOpcion].Top += iFactor;
 				Controls["btnBajarOpc" + strIdOpcion].Top += iFactor;
 				Controls["btnModOpc" + strIdOpcion].Top += iFactor;
@@ -895,14 +895,14 @@ public class MainClass : System.Windows.Forms.Form
 				
 				//CLAVES DE EDICION
 				strChkBoxOpcArriba = Conversions.ToString(Controls["chkBoxOpcion" + strIdOpcion].Tag);
-				strPictureBoxArriba = Conversions.ToString(Controls["PictureBox" + strIdOpcion].Tag);
+				strPictureBoxArriba = Conversions.ToString(ObtienePicture("PictureBox" + strIdOpcion).Tag);
 				strBtnSubirOpcArriba = Conversions.ToString(Controls["btnSubirOpc" + strIdOpcion].Tag);
 				strBtnBajarOpcArriba = Conversions.ToString(Controls["btnBajarOpc" + strIdOpcion].Tag);
 				strBtnModOpcArriba = Conversions.ToString(Controls["btnModOpc" + strIdOpcion].Tag);
 				strBtnDelOpcArriba = Conversions.ToString(Controls["btnDelOpc" + strIdOpcion].Tag);
 				
 				Controls["chkBoxOpcion" + strIdOpcion].Tag = Controls["chkBoxOpcion" + Conversions.ToString(idOpcAnterior)].Tag;
-				Controls["PictureBox" + strIdOpcion].Tag = Controls["PictureBox" + Conversions.ToString(idOpcAnterior)].Tag;
+				ObtienePicture("PictureBox" + strIdOpcion).Tag = ObtienePicture("PictureBox" + Conversions.ToString(idOpcAnterior)).Tag;
 				Controls["btnSubirOpc" + strIdOpcion].Tag = Controls["btnSubirOpc" + Conversions.ToString(idOpcAnterior)].Tag;
 				Controls["btnBajarOpc" + strIdOpcion].Tag = Controls["btnBajarOpc" + Conversions.ToString(idOpcAnterior)].Tag;
 				Controls["btnModOpc" + strIdOpcion].Tag = Controls["btnModOpc" + Conversions.ToString(idOpcAnterior)].Tag;
@@ -911,7 +911,7 @@ public class MainClass : System.Windows.Forms.Form
 				gf.ExecSQL("UPDATE opcionesBarra SET ordenTemporal = " + ObtieneValor(Conversions.ToString(Controls["chkBoxOpcion" + strIdOpcion].Tag), "OrdenOpcion") + " WHERE id = " + strIdOpcion, ConnectionString);
 				
 				Controls["chkBoxOpcion" + Conversions.ToString(idOpcAnterior)].Tag = strChkBoxOpcArriba;
-				Controls["PictureBox" + Conversions.ToString(idOpcAnterior)].Tag = strPictureBoxArriba;
+				ObtienePicture("PictureBox" + Conversions.ToString(idOpcAnterior)).Tag = strPictureBoxArriba;
 				Controls["btnSubirOpc" + Conversions.ToString(idOpcAnterior)].Tag = strBtnSubirOpcArriba;
 				Controls["btnBajarOpc" + Conversions.ToString(idOpcAnterior)].Tag = strBtnBajarOpcArriba;
 				Controls["btnModOpc" + Conversions.ToString(idOpcAnterior)].Tag = strBtnModOpcArriba;
@@ -947,7 +947,7 @@ public class MainClass : System.Windows.Forms.Form
 				
 				//CAMBIA LAS CLAVES EN LA OPCION ANTERIOR
 				Controls["chkBoxOpcion" + Conversions.ToString(idOpcAnterior)].Tag = Strings.Replace(Conversions.ToString(Controls["chkBoxOpcion" + Conversions.ToString(idOpcAnterior)].Tag), "?OrdenGlobal=" + Conversions.ToString(intOGlobalAnterior), "?OrdenGlobal=" + Conversions.ToString(intOGlobal), 1, -1, CompareMethod.Binary);
-				Controls["PictureBox" + Conversions.ToString(idOpcAnterior)].Tag = Strings.Replace(Conversions.ToString(Controls["PictureBox" + Conversions.ToString(idOpcAnterior)].Tag), "?OrdenGlobal=" + Conversions.ToString(intOGlobalAnterior), "?OrdenGlobal=" + Conversions.ToString(intOGlobal), 1, -1, CompareMethod.Binary);
+				ObtienePicture("PictureBox" + Conversions.ToString(idOpcAnterior)).Tag = Strings.Replace(Conversions.ToString(ObtienePicture("PictureBox" + Conversions.ToString(idOpcAnterior)).Tag), "?OrdenGlobal=" + Conversions.ToString(intOGlobalAnterior), "?OrdenGlobal=" + Conversions.ToString(intOGlobal), 1, -1, CompareMethod.Binary);
 				Controls["btnSubirOpc" + Conversions.ToString(idOpcAnterior)].Tag = Strings.Replace(Conversions.ToString(Controls["btnSubirOpc" + Conversions.ToString(idOpcAnterior)].Tag), "?OrdenGlobal=" + Conversions.ToString(intOGlobalAnterior), "?OrdenGlobal=" + Conversions.ToString(intOGlobal), 1, -1, CompareMethod.Binary);
 				Controls["btnBajarOpc" + Conversions.ToString(idOpcAnterior)].Tag = Strings.Replace(Conversions.ToString(Controls["btnBajarOpc" + Conversions.ToString(idOpcAnterior)].Tag), "?OrdenGlobal=" + Conversions.ToString(intOGlobalAnterior), "?OrdenGlobal=" + Conversions.ToString(intOGlobal), 1, -1, CompareMethod.Binary);
 				Controls["btnModOpc" + Conversions.ToString(idOpcAnterior)].Tag = Strings.Replace(Conversions.ToString(Controls["btnModOpc" + Conversions.ToString(idOpcAnterior)].Tag), "?OrdenGlobal=" + Conversions.ToString(intOGlobalAnterior), "?OrdenGlobal=" + Conversions.ToString(intOGlobal), 1, -1, CompareMethod.Binary);
@@ -959,7 +959,7 @@ public class MainClass : System.Windows.Forms.Form
 					strBarraAnterior = Strings.Mid(Conversions.ToString(NewLateBinding.LateGet(ObtieneControlAnterior(intOGlobal), null, "Name", new object[]{}, null, null, null)), 14);
 				
 				Controls["chkBoxOpcion" + Conversions.ToString(idOpcAnterior)].Tag = Strings.Replace(Conversions.ToString(Controls["chkBoxOpcion" + Conversions.ToString(idOpcAnterior)].Tag), "?Padre=" + strBarra, "?Padre=" + strBarraAnterior, 1, -1, CompareMethod.Binary);
-				Controls["PictureBox" + Conversions.ToString(idOpcAnterior)].Tag = Strings.Replace(Conversions.ToString(Controls["PictureBox" + Conversions.ToString(idOpcAnterior)].Tag), "?Padre=" + strBarra, "?Padre=" + strBarraAnterior, 1, -1, CompareMethod.Binary);
+				ObtienePicture("PictureBox" + Conversions.ToString(idOpcAnterior)).Tag = Strings.Replace(Conversions.ToString(ObtienePicture("PictureBox" + Conversions.ToString(idOpcAnterior)).Tag), "?Padre=" + strBarra, "?Padre=" + strBarraAnterior, 1, -1, CompareMethod.Binary);
 				Controls["btnSubirOpc" + Conversions.ToString(idOpcAnterior)].Tag = Strings.Replace(Conversions.ToString(Controls["btnSubirOpc" + Conversions.ToString(idOpcAnterior)].Tag), "?Padre=" + strBarra, "?Padre=" + strBarraAnterior, 1, -1, CompareMethod.Binary);
 				Controls["btnBajarOpc" + Conversions.ToString(idOpcAnterior)].Tag = Strings.Replace(Conversions.ToString(Controls["btnBajarOpc" + Conversions.ToString(idOpcAnterior)].Tag), "?Padre=" + strBarra, "?Padre=" + strBarraAnterior, 1, -1, CompareMethod.Binary);
 				Controls["btnModOpc" + Conversions.ToString(idOpcAnterior)].Tag = Strings.Replace(Conversions.ToString(Controls["btnModOpc" + Conversions.ToString(idOpcAnterior)].Tag), "?Padre=" + strBarra, "?Padre=" + strBarraAnterior, 1, -1, CompareMethod.Binary);
@@ -1354,9 +1354,9 @@ public class MainClass : System.Windows.Forms.Form
 							if (Conversion.Val(dts1.Rows[I]["activa"].ToString()) != 0)
 								chkBoxBarra.Checked = true;
 							
-							// OrdenOpcion is still taken from the saved orden column, not
-							// ordenTemporal.
-							chkBoxBarra.Tag = "?OrdenOpcion=" + dts1.Rows[I]["orden"].ToString() + "?OrdenGlobal=" + Conversions.ToString(iOrdenGlobal) + "?Padre=" + dts1.Rows[I]["barraTemporal"].ToString();
+							// OrdenOpcion is taken from the temporary ordenTemporal column, like
+							// Padre from barraTemporal.
+							chkBoxBarra.Tag = "?OrdenOpcion=" + dts1.Rows[I]["ordenTemporal"].ToString() + "?OrdenGlobal=" + Conversions.ToString(iOrdenGlobal) + "?Padre=" + dts1.Rows[I]["barraTemporal"].ToString();
 							Controls.Add(chkBoxBarra);
 							chkBoxBarra.CheckedChanged += Checked_Changed;
 							
@@ -1910,6 +1910,14 @@ public class MainClass : System.Windows.Forms.Form
 		if (strValor == null)
 			return strValor;
 		return strValor.Replace("'", "''");
+	}
+
+	/// <summary>
+	/// Returns the named PictureBox, or a detached stand-in when the option has no image.
+	/// </summary>
+	private Control ObtienePicture(string strNombre)
+	{
+		return Controls[strNombre] ?? new PictureBox();
 	}
 
 	
