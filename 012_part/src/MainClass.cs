@@ -631,8 +631,9 @@ public class MainClass : Form
 		{
 			// Every listed terminal is tested, checked or not, and the terminals run in parallel
 			// on the worker thread. The message box appears only after all of them finish.
-			Parallel.For(0, lsADN.Items.Count, Index => {
-				analizaSucursal(lsADN.Items[Index]);
+			ListViewItem[] items = LeeUI(() => lsADN.Items.Cast<ListViewItem>().ToArray());
+			Parallel.For(0, items.Length, Index => {
+				analizaSucursal(items[Index]);
 			});
 			Interaction.MsgBox("Proceso completo!!", MsgBoxStyle.OkOnly);
 		}
@@ -650,8 +651,8 @@ public class MainClass : Form
 			// literal.
 			DataTable dtLocal = sql.SQLTable("SELECT * FROM terminales WHERE terminal = '" + r.Text.Replace("'", "''") + "'");
 			if (dtLocal.Rows.Count == 0) {
-				r.SubItems[2].Text = "Esta terminal no esta configurada";
-				r.BackColor = Color.Red;
+				EnUI(() => r.SubItems[2].Text = "Esta terminal no esta configurada");
+				EnUI(() => r.BackColor = Color.Red);
 				return;
 			}
 
@@ -667,11 +668,11 @@ public class MainClass : Form
 			    cn.Dispose();
 			}
 
-			r.SubItems[2].Text = "Ok.";
-			r.BackColor = Color.LightGreen;
+			EnUI(() => r.SubItems[2].Text = "Ok.");
+			EnUI(() => r.BackColor = Color.LightGreen);
 			dtLocal = null;
 		} catch (Exception ex) {
-		    r.BackColor = Color.Red;
+		    EnUI(() => r.BackColor = Color.Red);
 
 			string msg = ex.ToString();
 			// Any exception whose text contains this code is shown as a communication problem
@@ -679,7 +680,7 @@ public class MainClass : Form
 			// output.
 			if (msg.IndexOf("0x80131904") >= 0) msg = "Problema de comunicación (VPN)";
 
-			r.SubItems[2].Text = msg;
+			EnUI(() => r.SubItems[2].Text = msg);
 
 			logErrorFile("Error en la terminal " + r.Text + ": " + msg);
 		}
@@ -760,6 +761,7 @@ public class MainClass : Form
 				}
 				txtFormato.Text = cNull(dt.Rows[0]["forma"]);
 				txtNombre.Text = cNull(dt.Rows[0]["descrip"]);
+				Tipo_F = "formas";
 			} else {
 				DataTable dt;
 
@@ -771,6 +773,7 @@ public class MainClass : Form
 				}
 				txtFormato.Text = cNull(dt.Rows[0]["formato"]);
 				txtNombre.Text = cNull(dt.Rows[0]["descrip"]);
+				Tipo_F = "formatos";
 			}
 		}
 		catch (Exception ex)
@@ -815,17 +818,18 @@ public class MainClass : Form
 	private void IniciaGuardado()
 	{
 		// With no queued rows, nothing is written and no message is shown.
-		if (dgvFormato.Rows.Count == 0) {
+		if (LeeUI(() => dgvFormato.Rows.Count) == 0) {
 		    return;
 		}
 
 		// Guardar skips unchecked terminals. The grid is cleared only after every terminal has
 		// finished.
-		Parallel.For(0, lsADN.Items.Count, Index => {
-			Guardar(lsADN.Items[Index]);
+		ListViewItem[] items = LeeUI(() => lsADN.Items.Cast<ListViewItem>().ToArray());
+		Parallel.For(0, items.Length, Index => {
+			Guardar(items[Index]);
 		});
 
-		dgvFormato.Rows.Clear();
+		EnUI(() => dgvFormato.Rows.Clear());
 
 		Interaction.MsgBox("Proceso completo!!", MsgBoxStyle.OkOnly);
 	}
@@ -838,6 +842,10 @@ public class MainClass : Form
 			if (!r.Checked) {
 				return;
 			}
+
+			// Each call builds its inserts on its own instance, because terminals run in parallel.
+			var sql = new SQLServerTools();
+			sql.SetConnection(ConnectionString);
 
 			foreach (DataGridViewRow rw in dgvFormato.Rows) {
 				Console.WriteLine(r.Text);
@@ -1038,6 +1046,16 @@ public class MainClass : Form
 		{
 			return "";
 		}
+	}
+
+	private void EnUI(Action accion)
+	{
+		if (InvokeRequired) Invoke(accion); else accion();
+	}
+
+	private T LeeUI<T>(Func<T> lectura)
+	{
+		return InvokeRequired ? (T)Invoke(lectura) : lectura();
 	}
 
 	public void logErrorFile(string sData)
