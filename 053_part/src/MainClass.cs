@@ -55,9 +55,8 @@ public class MainClass {
             // No space separates this clause from the end of the previous string, which ends in
             // "cierre = 0".
             sSQL += @"GROUP BY CONCAT(MONTH(f_emision),' ', LEFT(DATENAME(MONTH,f_emision),3))";
-            // The key is text such as "10 oct", so it sorts as a string and month 10 comes before
-            // month 2.
-            sSQL += @"ORDER BY CONCAT(MONTH(f_emision),' ', LEFT(DATENAME(MONTH,f_emision),3))";
+            // The key is text such as "10 oct", so rows are ordered by the month number instead.
+            sSQL += @"ORDER BY MIN(MONTH(f_emision))";
 
 
             DataTable rstData = sql.SQLTable("" + sSQL, ConnectionString);
@@ -186,16 +185,16 @@ public class MainClass {
 
                 string strReporte = reporte.GeneraReporte();
 
-                // A failed upload sets "Error.", but the next statement overwrites it with "Ok.".
+                // A failed upload sets "Error."; "Ok." is set only after the upload succeeds.
                 try {
                     // The business area from cfd_datos is appended so each area gets its own blob.
                     enviaHTML("WR_VENTAS_VENTASXMES" + t.Rows[0]["areadenegocio"] + ".html", strReporte);
+                    ReturnValue = "Ok.";
                 } catch (Exception ex) {
                     ReturnValue = "Error.";
                     log("Error: " + ex.ToString());
                 }
 
-                ReturnValue = "Ok.";
                 log("Terminado!!!");
             }
         }
