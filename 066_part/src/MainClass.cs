@@ -67,6 +67,12 @@ public class MainClass
             args, null, null, copyBack);
         if (copyBack[1]) ConnectionString = Conversions.ToString(args[1]);
         DataTable ds=((DataTable)dsTemp);
+        if (ds == null || ds.Rows.Count == 0)
+        {
+            EjecutaNetScript("MENSAJE", "", sUsuario, sEstacion, true,
+                "?Mensaje=Error, no se puede mostrar el reporte?Imagen=4?Titulo=FenriBex POS");
+            return;
+        }
 
 
         NewLateBinding.LateCall(
