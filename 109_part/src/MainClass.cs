@@ -292,7 +292,7 @@ public class MainClass : Form
 			chkFreeCommerce.Focus();
 		}
 		Keys keyData = e.KeyData;
-		if (keyData == Keys.Down)
+		if (keyData == Keys.Down && !txtEstacion.ReadOnly)
 		{
 			// "%" is stripped and quotes are doubled, so the typed text is used only as a plain
 			// substring match.
