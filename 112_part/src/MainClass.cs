@@ -1124,10 +1124,12 @@ public class MainClass : Form
         var exception = default(Exception);
         try
         {
-            // With no dishes the buttons are left as they are. Callers that switch
-            // subclassification hide the dish buttons themselves before calling this.
+            // With no dishes every dish button is hidden. Callers that switch
+            // subclassification also hide the dish buttons themselves before calling this.
             if (dtPlatillos.Rows.Count == 0)
             {
+                for (int countH = 1; countH <= 10; countH++)
+                    this.Controls["btnPlatillo" + Conversions.ToString(countH)].Visible = false;
                 return;
             }
 
@@ -1512,7 +1514,7 @@ public class MainClass : Form
     }
 
     /// <summary>
-    /// Rows are matched on the subclassification name only, not together with the classification.
+    /// Rows are matched on the subclassification name together with the classification.
     /// Dishes are removed first, then the subclassification. All slots are then hidden and the list
     /// is redrawn from the database.
     /// </summary>
@@ -1526,8 +1528,8 @@ public class MainClass : Form
         {
             if (MessageBox.Show("¿Eliminar la subclasificación '" + txtSubClasificacion.Text.Trim() + "'?", "Pregunta", MessageBoxButtons.YesNo, MessageBoxIcon.Question) == System.Windows.Forms.DialogResult.Yes)
             {
-                Console.WriteLine("Eliminado" + sql.SQLExec("DELETE FROM r_menu WHERE subclasificacion = '" + sqlTexto(txtSubClasificacion.Text) + "'"));
-                sql.SQLExec("DELETE FROM r_subclasificacion WHERE subclasificacion = '" + sqlTexto(txtSubClasificacion.Text) + "'");
+                Console.WriteLine("Eliminado" + sql.SQLExec("DELETE FROM r_menu WHERE clasificacion = '" + sqlTexto(txtClasificacion.Text) + "' AND subclasificacion = '" + sqlTexto(txtSubClasificacion.Text) + "'"));
+                sql.SQLExec("DELETE FROM r_subclasificacion WHERE clasificacion = '" + sqlTexto(txtClasificacion.Text) + "' AND subclasificacion = '" + sqlTexto(txtSubClasificacion.Text) + "'");
 
                 int countI = 1;
                 do
