@@ -41,7 +41,8 @@ Public Class MainClass
         ' The closing parenthesis separates the GROUP BY expression from ORDER BY, so no space is
         ' needed between them.
         sSQL += "GROUP BY CONCAT(MONTH(f_emision),' ', LEFT(DATENAME(MONTH,f_emision),3))"
-        sSQL += "ORDER BY CONCAT(MONTH(f_emision),' ', LEFT(DATENAME(MONTH,f_emision),3))"
+        ' The key is text such as "10 oct", so rows are ordered by the month number instead.
+        sSQL += "ORDER BY MIN(MONTH(f_emision))"
         oResult = sql.SQLTable("" & sSQL, ConnectionString)
         If oResult.Rows.Count = 0 Then
             ReturnValue = "Sin datos."

@@ -35,7 +35,7 @@ Public Class MainClass
         sSQL &= ""
         sSQL &= "SELECT "
         ' The month label is the unpadded month number plus a three-letter name, such as "3 Mar".
-        ' The ORDER BY sorts on this string.
+        ' The ORDER BY sorts by year and month, not on this string.
         sSQL &= "CONCAT(MONTH(f_emision),' ',LEFT(DATENAME(MONTH,f_emision),3)) AS 'Mes', "
         sSQL &= "proveed.nombre As Proveedor, "
         sSQL &= "prods.descrip As 'Descripción', "
@@ -52,7 +52,7 @@ Public Class MainClass
         ' This is a rolling window back from the current date and time, not from the start of a
         ' month.
         sSQL &= " AND f_emision >= DATEADD(MONTH,-3,  GETDATE()) "
-        sSQL &= "ORDER BY CONCAT(MONTH(f_emision),' ', LEFT(DATENAME(MONTH,f_emision),3)), proveed.nombre, prods.descrip "
+        sSQL &= "ORDER BY YEAR(f_emision), MONTH(f_emision), proveed.nombre, prods.descrip "
         rr = sql.SQLTable("" & sSQL, ConnectionString)
 
         ' When there are no rows, no report is generated or uploaded.
