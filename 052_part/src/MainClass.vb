@@ -134,6 +134,7 @@ Public Class MainClass
         Catch ex As Exception
             ReturnValue = "Error."
             Call log("Error: " & ex.ToString)
+            Exit Sub
         End Try
 
         ReturnValue = "Ok."

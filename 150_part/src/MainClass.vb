@@ -151,7 +151,7 @@ Public Class MainClass
         Catch ex As Exception
             Me.ReturnValue = "Error."
             log("Error: " & ex.ToString())
-            Exit Try
+            Exit Sub
         End Try
         Me.ReturnValue = "Ok."
         log("Terminado!!!")

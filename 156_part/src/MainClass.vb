@@ -131,6 +131,7 @@ Public Class MainClass
             Catch ex As Exception
                 ReturnValue = "Error."
                 log("Error: " & ex.ToString)
+                Exit Sub
             End Try
             ReturnValue = "Ok."
             log("Terminado!!!")
