@@ -27,7 +27,11 @@ Public Class Part118Tests
 
     <Fact>
     Public Sub An_unknown_order_is_an_error_and_prints_nothing()
-        Assert.Contains("There is no row at position 0", RunScript("118_part", "?Usuario=SUP?PorPantalla=0?Impresora=P118IMP?IdDocumento=99118"))
+        Dim mensajes As New List(Of String)
+        Using CierraMensajes(mensajes)
+            RunScript("118_part", "?Usuario=SUP?PorPantalla=0?Impresora=P118IMP?IdDocumento=99118")
+        End Using
+        Assert.Equal({"FenriBex POS: Error, no se puede mostrar el reporte"}, mensajes)
         Assert.False(File.Exists(Impreso))
     End Sub
 End Class

@@ -35,4 +35,14 @@ Public Class Part145Tests
         Assert.StartsWith("%PDF", File.ReadAllText(pdf))
         File.Delete(pdf)
     End Sub
+
+    <Fact>
+    Public Sub An_unknown_sale_is_an_error_and_prints_nothing()
+        Dim mensajes As New List(Of String)
+        Using CierraMensajes(mensajes)
+            RunScript("145_part", "?Impresora=P145IMP?PorPantalla=0?IdDocumento=" & (Venta + 1))
+        End Using
+        Assert.Equal({"FenriBex POS: Error, no se puede mostrar el reporte"}, mensajes)
+        Assert.False(File.Exists(Impreso))
+    End Sub
 End Class

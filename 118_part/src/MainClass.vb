@@ -38,6 +38,10 @@ Public Class MainClass
         Rpt.LoadReport(AppPath & "\mrt\PedidosV24.mrt")
         ' Val takes only the leading number, so "15abc" gives 15 and an empty id gives 0.
         ok = gf.SQLTable("SELECT * FROM pedidos WHERE pedido = " & Val(sIdDocumento), ConnectionString)
+        If ok Is Nothing OrElse ok.Rows.Count = 0 Then
+            EjecutaNetScript("MENSAJE", "", sUsuario, sEstacion, True, "?Mensaje=Error, no se puede mostrar el reporte?Imagen=4?Titulo=FenriBex POS")
+            Exit Sub
+        End If
 
         Rpt.limpiaDatos()
 

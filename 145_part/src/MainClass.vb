@@ -44,6 +44,10 @@ Public Class MainClass
         Reporte.LoadReport(AppPath & "\mrt\RemisionesV24.mrt")
         '
         ds = gf.SQLTable("SELECT * FROM ventas WHERE venta = " & Val(sIdDocumento), ConnectionString)
+        If ds Is Nothing OrElse ds.Rows.Count = 0 Then
+            EjecutaNetScript("MENSAJE", "", sUsuario, sEstacion, True, "?Mensaje=Error, no se puede mostrar el reporte?Imagen=4?Titulo=FenriBex POS")
+            Exit Sub
+        End If
         dp = gf.SQLTable("SELECT * FROM partvta WHERE venta = " & Val(sIdDocumento), ConnectionString)
         If dp.Rows.Count > 0 Then sArticulo = dp.Rows(0).Item("articulo").ToString
         ' Serial numbers are looked up only for the article of the first line item, and only for
@@ -63,7 +67,6 @@ Public Class MainClass
         End While
         '
         Reporte.limpiaDatos()
-        ' Expects the sale to exist, because Rows(0) throws when ds has no rows.
         dummy = Reporte.ReportQuery("encabezado", "SELECT * FROM ventas INNER JOIN clients ON clients.cliente = ventas.cliente WHERE venta = " & ds.Rows(0).Item("venta").ToString.Trim, ConnectionString)
         dummy = Reporte.ReportQuery("clientes", "SELECT * FROM ventas INNER JOIN clients ON clients.cliente = ventas.cliente WHERE venta = " & ds.Rows(0).Item("venta").ToString.Trim, ConnectionString)
         dummy = Reporte.ReportQuery("partidas", "SELECT partvta.* FROM partvta INNER JOIN ventas ON ventas.venta = partvta.venta WHERE ventas.venta = " & ds.Rows(0).Item("venta").ToString.Trim, ConnectionString)
