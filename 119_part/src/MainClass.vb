@@ -144,6 +144,8 @@ Public Class MainClass
                 txtDescripcionOpcion.Focus()
             End If
         End If
+        ' A bar given by the caller stays locked: no lookup replaces it.
+        If txtBarra.ReadOnly Then Exit Sub
 
         Select Case e.KeyData
             Case Keys.Down
