@@ -55,23 +55,23 @@ Public Class MainClass
     End Sub
 
     Public Sub AjustaControlesForm(ByVal Formulario As Form, ByVal AntHeight As Single, ByVal AntWidth As Single)
-        Dim ControlaX As Double
-        Dim ControlaY As Double
+        Dim porcAlto As Double
+        Dim porcAncho As Double
         Dim ctl As Control
         Dim ctlfont As Single
         If Formulario.Height <> AntHeight Or Formulario.Width <> AntWidth Then
             'Cambio el tamaño y ubicación de los controles
-            ControlaX = (Formulario.Height - AntHeight) * 100 / AntHeight
-            ControlaY = (Formulario.Width - AntWidth) * 100 / AntWidth
+            porcAlto = (Formulario.Height - AntHeight) * 100 / AntHeight
+            porcAncho = (Formulario.Width - AntWidth) * 100 / AntWidth
             'Cambio el tamaño de la letra
             For Each ctl In Formulario.Controls
-                ctl.Top = ctl.Top + (ControlaX * ctl.Top) / 100
-                ctl.Left = ctl.Left + (ControlaY * ctl.Left) / 100
-                ctl.Width = ctl.Width + (ControlaY * ctl.Width) / 100
-                ctl.Height = ctl.Height + (ControlaX * ctl.Height) / 100
+                ctl.Top = ctl.Top + (porcAlto * ctl.Top) / 100
+                ctl.Left = ctl.Left + (porcAncho * ctl.Left) / 100
+                ctl.Width = ctl.Width + (porcAncho * ctl.Width) / 100
+                ctl.Height = ctl.Height + (porcAlto * ctl.Height) / 100
                 ' The font follows only the width change, damped to 80%. For example, a width
                 ' going from 600 to 720 gives 20, so a 12 pt font becomes 13.92 pt.
-                ctlfont = ctl.Font.Size + (ControlaY * 0.8 * ctl.Font.Size) / 100
+                ctlfont = ctl.Font.Size + (porcAncho * 0.8 * ctl.Font.Size) / 100
                 ctl.Font = New Font(ctl.Font.FontFamily, ctlfont, ctl.Font.Style)
             Next
         End If

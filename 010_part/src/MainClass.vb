@@ -95,30 +95,30 @@ Partial Public Class MainClass
     End Sub
 
     Private Sub btnAceptar_Click(sender As Object, e As EventArgs) Handles btnAceptar.Click
-        Dim comandoDatos As Object
+        Dim dtCfdDatos As Object
         Dim userAzure As String
         Dim passAzure As String
         Dim mensajeError As String
         Dim dr As DataRow
         Dim Server As SQLServerTools
         Dim strCuerpo As String
-        Dim dtClients As Object
+        Dim dtEconfig As Object
 
         ' The button stays disabled for the whole send so a second click cannot start a second
         ' message. Every exit that keeps the form open re-enables it, while a successful send
         ' closes the form instead.
         btnAceptar.Enabled = False
-        comandoDatos = gf.SQLTable("SELECT * FROM cfd_datos", ConnectionString)
+        dtCfdDatos = gf.SQLTable("SELECT * FROM cfd_datos", ConnectionString)
         ' Without a cfd_datos row there are no SQLCloud credentials, so the click ends silently
         ' with the button enabled again.
-        If comandoDatos.Rows.Count = 0 Then
+        If dtCfdDatos.Rows.Count = 0 Then
             btnAceptar.Enabled = True
             Exit Sub
         End If
         ' Only the first cfd_datos row is used. The user name is trimmed, but the password is
         ' passed exactly as stored, so any spaces in it count.
-        userAzure = comandoDatos.Rows(0)("usuarioAzure").ToString().Trim
-        passAzure = comandoDatos.Rows(0)("passwordazure").ToString()
+        userAzure = dtCfdDatos.Rows(0)("usuarioAzure").ToString().Trim
+        passAzure = dtCfdDatos.Rows(0)("passwordazure").ToString()
 
         ' SQLCloud must already reference an instance. Start-up failures are read from
         ' errorMensaje, and a non-empty message ends the click without being shown.
@@ -135,10 +135,10 @@ Partial Public Class MainClass
         Server.SetConnection(ConnectionString)
 
 
-        dtClients = Server.SQLTable("SELECT * FROM econfig", ConnectionString)
+        dtEconfig = Server.SQLTable("SELECT * FROM econfig", ConnectionString)
         ' econfig must hold at least one row, and only the first row is read. Its EMPRESA value
         ' goes into the headline and is also passed to enviaCorreo.
-        dr = dtClients.Rows(0)
+        dr = dtEconfig.Rows(0)
         ' Layout is carried by the width, bgcolor and align attributes on the tables as well as by
         ' the style block, because many mail clients drop head styles.
         strCuerpo = "<!DOCTYPE HTML PUBLIC " & Chr(34) & "-//W3C//DTD XHTML 1.0 Transitional //EN" & Chr(34) & " " & Chr(34) & "http://www.w3.org/TR/xhtml1/DTD/xhtml1-transitional.dtd" & Chr(34) & ">"
@@ -392,7 +392,7 @@ Partial Public Class MainClass
         ' Replace changes every occurrence, so the placeholder in both the href and the link text
         ' becomes the same URL. The rfcazure value is trimmed and upper-cased, so " abc1 " becomes
         ' "ABC1", and sGUID is appended as read from the parameters.
-        strCuerpo = Replace(strCuerpo, "AQUI VA EL LINK", "https://cydaro.posvendor.example/autofactura.aspx?rfc=" & comandoDatos.Rows(0)("rfcazure").ToString().Trim().ToUpper() & "&cuid=" & sGUID)
+        strCuerpo = Replace(strCuerpo, "AQUI VA EL LINK", "https://cydaro.posvendor.example/autofactura.aspx?rfc=" & dtCfdDatos.Rows(0)("rfcazure").ToString().Trim().ToUpper() & "&cuid=" & sGUID)
 
         ' enviaCorreo signals success with exactly "Ok.", and any other return counts as a
         ' failure. The address is not checked here, so an empty or malformed one is judged only by
@@ -579,10 +579,10 @@ Partial Public Class MainClass
         ) As String
 
         Dim _dtCodigo As DataTable
-        Dim _sp1 As SQLCloudTools
+        Dim cloudTools As SQLCloudTools
 
         Try
-            _sp1 = New SQLCloudV24.SQLCloudTools
+            cloudTools = New SQLCloudV24.SQLCloudTools
             ' Scripts are read from the database at scriptsConnectionString, while the script
             ' itself is given ConnectionString for its data.
             _dtCodigo = gf.SQLTable("SELECT codigo, usufecha, referencias FROM formatosdelta WHERE formato = '" & Replace(Procedimiento, "'", "''") & "'", scriptsConnectionString)
@@ -601,13 +601,13 @@ Partial Public Class MainClass
             ' RunAssembly's own result is only written to the console, and the value returned to
             ' the caller comes from getReturnValue. Inside this function MyParameters is the
             ' argument, not the form's field of the same name.
-            Console.WriteLine(_sp1.RunAssembly(
+            Console.WriteLine(cloudTools.RunAssembly(
                             _dtCodigo.Rows(0)("codigo").ToString(),
                             Procedimiento,
                             _dtCodigo.Rows(0)("usufecha").ToString(),
                             Referencias, Uid, Estacion, AppPath, ConnectionString, CompileOnMemory, MyParameters, Nothing, "", scriptsConnectionString))
 
-            Return _sp1.getReturnValue()
+            Return cloudTools.getReturnValue()
         Catch ex As Exception
             Return "Error: " & ex.Message & vbCrLf & vbCrLf & "Verifique que cuenta con la versión correcta de SQLCloud"
         End Try

@@ -56,13 +56,13 @@ Public Class MainClass
 
     Public Sub iniciaImportacionSucursales()
         logFile("Inicia proceso de importación...")
-        Dim tr As Integer
+        Dim nPagina As Integer
         Dim sql As New SQLServerTools
         sql.SetConnection(ConnectionString)
 
         Dim rssucursal As DataTable
         Dim sucursal As New sucursales(sc, sc.getAccount, "")
-        tr = 0
+        nPagina = 0
         ' MAX works on the text column, relying on the fixed timestamp format written in
         ' procesaSucursal.
         rssucursal = sql.SQLTable("SELECT MAX(timestampAzure) As timestamp FROM sucursal", sql.ConnectionString)
@@ -75,15 +75,15 @@ Public Class MainClass
             Else
                 res = sucursal.obtenersucursales(sc, rssucursal.Rows(0).Item("timestamp").ToString)
             End If
-            tr = tr + 1
+            nPagina = nPagina + 1
 
-            logFile("Registros encontrados SUCURSAL: " & CStr(tr) & "--" & res.Count.ToString)
+            logFile("Registros encontrados SUCURSAL: " & CStr(nPagina) & "--" & res.Count.ToString)
             For Each r As sucursales In res
-                Dim ts As String = procesaSucursal(r)
+                Dim sResultado As String = procesaSucursal(r)
                 ' The first failed save stops the whole import; branches already saved stay
                 ' written.
-                If ts <> "Ok." Then
-                    logErrorFile("Error al salvar SUCURSAL: " & ts)
+                If sResultado <> "Ok." Then
+                    logErrorFile("Error al salvar SUCURSAL: " & sResultado)
                     Exit Sub
                 End If
             Next

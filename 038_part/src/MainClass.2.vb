@@ -11,7 +11,7 @@ Partial Public Class MainClass
 
         Dim sSql As String
         sSql = ""
-        Dim rsClientes As DataTable
+        Dim rsPartidas As DataTable
 
         Dim sWhere, sIDRH As String
         Dim nImporte, nImporteOri, nImporteOriPartida As Decimal
@@ -44,8 +44,8 @@ Partial Public Class MainClass
             Exit Sub
         End If
 
-        rsClientes = sql.SQLTable("SELECT partvta.*, ISNULL(prods.iepslitro2, 0) As 'iepslitro2' FROM partvta LEFT JOIN prods ON partvta.articulo = prods.articulo WHERE partvta.venta = " & sVenta, ConnectionString)
-        For Each row As DataRow In rsClientes.Rows
+        rsPartidas = sql.SQLTable("SELECT partvta.*, ISNULL(prods.iepslitro2, 0) As 'iepslitro2' FROM partvta LEFT JOIN prods ON partvta.articulo = prods.articulo WHERE partvta.venta = " & sVenta, ConnectionString)
+        For Each row As DataRow In rsPartidas.Rows
             If sSql <> "" Then sSql = sSql & " UNION " & vbCrLf
             sSql = sSql & "SELECT " & vbCrLf
             sSql = sSql & row("VENTA") & " As VENTA,  " & vbCrLf

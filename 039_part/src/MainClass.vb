@@ -74,19 +74,19 @@ Public Class MainClass
     Private Sub btnBusqueda3_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnBusqueda3.Click
         Dim strSql As String
         Dim cCampos As String
-        Dim cClientes As String = ""
+        Dim sConsultaGrupos As String = ""
 
         strSql = ""
         cCampos = ""
         If String.IsNullOrEmpty(txtGrupo.Text) Then
-            cClientes = "SELECT DISTINCT grupo, comando, descripcion FROM configuracionmenuayuda WHERE esgrupo = 1 ORDER BY grupo"
+            sConsultaGrupos = "SELECT DISTINCT grupo, comando, descripcion FROM configuracionmenuayuda WHERE esgrupo = 1 ORDER BY grupo"
         Else
-            cClientes = "SELECT DISTINCT grupo, comando, descripcion FROM configuracionmenuayuda WHERE esgrupo = 1  AND grupo like '%" & txtGrupo.Text.Replace("'", "''") & "%' ORDER BY grupo"
+            sConsultaGrupos = "SELECT DISTINCT grupo, comando, descripcion FROM configuracionmenuayuda WHERE esgrupo = 1  AND grupo like '%" & txtGrupo.Text.Replace("'", "''") & "%' ORDER BY grupo"
         End If
         Dim resultado As String = ""
         ' Parameters travel as "?Name=value" pairs in one string, the same form ObtieneParametro
         ' reads.
-        resultado = sqlTools.RunFromDatabase("BUSQUEDA", ConnectionString, "?ConsultaSQL=" & cClientes & "?Titulo=Tipos de procedimientos" & "?ColumnaADevolver=1", uid, Estacion, AppPath, Nothing, "")
+        resultado = sqlTools.RunFromDatabase("BUSQUEDA", ConnectionString, "?ConsultaSQL=" & sConsultaGrupos & "?Titulo=Tipos de procedimientos" & "?ColumnaADevolver=1", uid, Estacion, AppPath, Nothing, "")
         ' Whatever the lookup returns replaces txtGrupo, so text typed as a filter is overwritten.
         txtGrupo.Text = resultado
 
@@ -99,7 +99,7 @@ Public Class MainClass
     ''' appear together in menu order.
     ''' </summary>
     Sub LlenaDatos()
-        Dim strSQL As String = "", i As Integer, dtOperacionesSalida As DataTable, item As ListViewItem
+        Dim strSQL As String = "", i As Integer, dtMenu As DataTable, item As ListViewItem
         Try
             ListView1.Clear()
             ImageList1.Images.Clear()
@@ -108,7 +108,7 @@ Public Class MainClass
             strSQL &= "configuracionmenuayuda.orden, configuracionmenuayuda.grupo, configuracionmenuayuda.imagen, configuracionmenuayuda.esgrupo, configuracionmenuayuda.descripcion "
             strSQL &= "FROM configuracionmenuayuda "
             strSQL &= "ORDER BY configuracionmenuayuda.grupo, configuracionmenuayuda.orden "
-            dtOperacionesSalida = sqlLocal.SQLTable(strSQL, ConnectionString)
+            dtMenu = sqlLocal.SQLTable(strSQL, ConnectionString)
             ImageList1.ImageSize = New Size(8, 32)
             ImageList1.TransparentColor = System.Drawing.Color.White
 
@@ -124,28 +124,28 @@ Public Class MainClass
             ListView1.Columns.Add("Grupo", 75, HorizontalAlignment.Center)
             ListView1.Columns.Add("Imagen", 200, HorizontalAlignment.Center)
 
-            For i = 0 To dtOperacionesSalida.Rows.Count - 1
-                item = ListView1.Items.Add(dtOperacionesSalida.Rows(i).Item("id").ToString(), i)
+            For i = 0 To dtMenu.Rows.Count - 1
+                item = ListView1.Items.Add(dtMenu.Rows(i).Item("id").ToString(), i)
                 With item
-                    .SubItems.Add(dtOperacionesSalida.Rows(i).Item("comando").ToString.Trim())
-                    .SubItems.Add(dtOperacionesSalida.Rows(i).Item("descripcion").ToString.Trim())
-                    If gf.Val2(dtOperacionesSalida.Rows(i).Item("esgrupo").ToString.Trim()) = 1 Then
+                    .SubItems.Add(dtMenu.Rows(i).Item("comando").ToString.Trim())
+                    .SubItems.Add(dtMenu.Rows(i).Item("descripcion").ToString.Trim())
+                    If gf.Val2(dtMenu.Rows(i).Item("esgrupo").ToString.Trim()) = 1 Then
                         .SubItems.Add("SI")
                     Else
                         .SubItems.Add("NO")
                     End If
 
-                    .SubItems.Add(dtOperacionesSalida.Rows(i).Item("tipo").ToString.Trim())
-                    .SubItems.Add(dtOperacionesSalida.Rows(i).Item("proceso").ToString.Trim())
-                    .SubItems.Add(dtOperacionesSalida.Rows(i).Item("orden").ToString.Trim())
+                    .SubItems.Add(dtMenu.Rows(i).Item("tipo").ToString.Trim())
+                    .SubItems.Add(dtMenu.Rows(i).Item("proceso").ToString.Trim())
+                    .SubItems.Add(dtMenu.Rows(i).Item("orden").ToString.Trim())
                     ' DataRow lookup by column name falls back to a case-insensitive match, so
                     ' "Grupo" reads the grupo column.
-                    .SubItems.Add(dtOperacionesSalida.Rows(i).Item("Grupo").ToString.Trim())
-                    .SubItems.Add(dtOperacionesSalida.Rows(i).Item("imagen").ToString.Trim())
+                    .SubItems.Add(dtMenu.Rows(i).Item("Grupo").ToString.Trim())
+                    .SubItems.Add(dtMenu.Rows(i).Item("imagen").ToString.Trim())
                 End With
             Next
-            dtOperacionesSalida.Dispose()
-            dtOperacionesSalida = Nothing
+            dtMenu.Dispose()
+            dtMenu = Nothing
 
         Catch err As Exception
             ' After an error the list may be left partly filled.
@@ -160,7 +160,7 @@ Public Class MainClass
     ''' </summary>
     Private Sub ListView1_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles ListView1.Click
         Dim sLista As ListView.SelectedListViewItemCollection = ListView1.SelectedItems, strSql As String
-        Dim dtDevoluciones As DataTable
+        Dim dtRegistro As DataTable
 
         Dim lvi As ListViewItem
         Dim nId As Integer = 0
@@ -177,21 +177,21 @@ Public Class MainClass
             strSql &= "configuracionmenuayuda.orden, configuracionmenuayuda.grupo, configuracionmenuayuda.imagen, configuracionmenuayuda.esgrupo, configuracionmenuayuda.descripcion "
             strSql &= "FROM configuracionmenuayuda "
             strSql &= "WHERE id = " & gf.Val2(nId)
-            dtDevoluciones = sqlLocal.SQLTable(strSql, ConnectionString)
+            dtRegistro = sqlLocal.SQLTable(strSql, ConnectionString)
 
-            If gf.Val2(dtDevoluciones.Rows.Count) = 0 Then
+            If gf.Val2(dtRegistro.Rows.Count) = 0 Then
                 Exit Sub
             End If
 
             ' comando and grupo are nchar(30) and come back space-padded. MaxLength does not limit
             ' text set from code. SQL Server ignores trailing spaces in = comparisons, so the
             ' padded values still match when saved.
-            txtDescrip.Text = dtDevoluciones.Rows(0).Item("descripcion").ToString()
-            txtOrden.Text = dtDevoluciones.Rows(0).Item("orden").ToString()
-            txtComando.Text = dtDevoluciones.Rows(0).Item("comando").ToString()
-            txtGrupo.Text = dtDevoluciones.Rows(0).Item("Grupo").ToString()
-            txtImagen.Text = dtDevoluciones.Rows(0).Item("Imagen").ToString()
-            If gf.Val2(dtDevoluciones.Rows(0).Item("esgrupo").ToString()) = 1 Then
+            txtDescrip.Text = dtRegistro.Rows(0).Item("descripcion").ToString()
+            txtOrden.Text = dtRegistro.Rows(0).Item("orden").ToString()
+            txtComando.Text = dtRegistro.Rows(0).Item("comando").ToString()
+            txtGrupo.Text = dtRegistro.Rows(0).Item("Grupo").ToString()
+            txtImagen.Text = dtRegistro.Rows(0).Item("Imagen").ToString()
+            If gf.Val2(dtRegistro.Rows(0).Item("esgrupo").ToString()) = 1 Then
                 CheckBox2.Checked = True
             Else
                 CheckBox2.Checked = False
@@ -737,14 +737,14 @@ Public Class MainClass
                 MsgBox("Ocurrio un error al crear la tabla configuracionmenuayuda " & strRet)
             End If
 
-            Dim dtClientes As DataTable
-            dtClientes = sqlLocal.SQLTable("SELECT * FROM configuracionmenuayuda", ConnectionString)
+            Dim dtExistentes As DataTable
+            dtExistentes = sqlLocal.SQLTable("SELECT * FROM configuracionmenuayuda", ConnectionString)
             ' The seed keeps the rules the rest of the form relies on. Each group row has esgrupo
             ' 1 and grupo equal to its own comando (G001, G002, G003). Each command row points to
             ' its group through grupo. Orden is unique among the command rows of a group, so
             ' ValidaDatos accepts re-saving any of them unchanged. Rows are inserted out of group
             ' order because the list sorts by grupo and orden anyway.
-            If dtClientes.Rows.Count = 0 Then
+            If dtExistentes.Rows.Count = 0 Then
                 ' Image paths are stored with the {AppPath} token, the same form btnImagen_Click
                 ' writes. Orden and esgrupo are passed as quoted text, and SQL Server converts
                 ' them to the int and smallint columns.

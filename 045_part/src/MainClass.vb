@@ -163,20 +163,20 @@ Public Class MainClass
                     ' x AND seleccion <> '').
                     tNotas = sql.SQLTable("SELECT * FROM r_seleccioncomensal WHERE idcomanda2 = " & gf.Val2(id(indice)) & " OR id_comanda = " & gf.Val2(id(indice)) & " AND (seleccion <> '') ")
 
-                    Dim nComensal As String
+                    Dim sNota As String
                     For Each ComensalF As DataRow In tNotas.Rows
 
-                        nComensal = ""
+                        sNota = ""
 
                         ' The stored value "Notas" is treated as "no note entered" and printed as
                         ' "Sin notas".
                         If ComensalF("notas") <> "Notas" Then
-                            nComensal = " : " & ComensalF("notas")
+                            sNota = " : " & ComensalF("notas")
                         Else
-                            nComensal = " : Sin notas"
+                            sNota = " : Sin notas"
                         End If
 
-                        staxt = staxt & ComensalF("seleccion") & nComensal & vbCrLf
+                        staxt = staxt & ComensalF("seleccion") & sNota & vbCrLf
                     Next
 
                     indice += 1

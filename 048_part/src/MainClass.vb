@@ -72,9 +72,9 @@ Public Class MainClass
             oReporte.Titulo2 = "Compras Vs CXP "
 
             ' SUM returns DBNull when every value is null, hence the fallback text.
-            Dim totalVentas = rstCompras.Compute("SUM(Total)", String.Empty)
-            If Not totalVentas.Equals(DBNull.Value) Then
-                oReporte.AddStat("Total $", Decimal.Parse(totalVentas).ToString("C2"))
+            Dim totalCompras = rstCompras.Compute("SUM(Total)", String.Empty)
+            If Not totalCompras.Equals(DBNull.Value) Then
+                oReporte.AddStat("Total $", Decimal.Parse(totalCompras).ToString("C2"))
             Else
                 oReporte.AddStat("Total $", "$0.00")
             End If

@@ -74,10 +74,10 @@ Public Class MainClass
 
             Dim i As Integer
             Dim sFail As String
-            Dim iFail As Integer
+            Dim j As Integer
 
             Dim sFail1 As String
-            Dim iFail1 As Integer
+            Dim k As Integer
 
             Dim sFail2 As String
 
@@ -125,17 +125,17 @@ Public Class MainClass
             Next
 
             dt = sql.SQLTable("SELECT * FROM RV_reportes  WHERE nube = 0")
-            For iFail = 0 To dt.Rows.Count - 1
+            For j = 0 To dt.Rows.Count - 1
                 sq.Reset()
                 sq.CreateInsert("RV_reportes")
-                sq.AddField("usuario", cNull(dt.Rows(iFail)("usuario")))
-                sq.AddField("reporte", cNull(dt.Rows(iFail)("reporte")))
-                sq.AddField("activareporte", dt.Rows(iFail)("activareporte"))
-                sq.AddField("usuario1", cNull(dt.Rows(iFail)("usuario1")))
-                sq.AddField("usufecha", dt.Rows(iFail)("usufecha"))
-                sq.AddField("usuhora", cNull(dt.Rows(iFail)("usuhora")))
+                sq.AddField("usuario", cNull(dt.Rows(j)("usuario")))
+                sq.AddField("reporte", cNull(dt.Rows(j)("reporte")))
+                sq.AddField("activareporte", dt.Rows(j)("activareporte"))
+                sq.AddField("usuario1", cNull(dt.Rows(j)("usuario1")))
+                sq.AddField("usufecha", dt.Rows(j)("usufecha"))
+                sq.AddField("usuhora", cNull(dt.Rows(j)("usuhora")))
                 sq.AddField("adn", adn)
-                sq.AddField("UIDD", cNull(dt.Rows(iFail)("UIDD")))
+                sq.AddField("UIDD", cNull(dt.Rows(j)("UIDD")))
                 sFail1 = sq.Exec
 
                 If sFail1 <> "Ok." Then
@@ -143,23 +143,23 @@ Public Class MainClass
                     Exit Sub
                 End If
 
-                sql.SQLExec("UPDATE RV_reportes SET nube = 1 WHERE  UIDD = '" & Replace(cNull(dt.Rows(iFail)("UIDD")), "'", "''") & "'")
+                sql.SQLExec("UPDATE RV_reportes SET nube = 1 WHERE  UIDD = '" & Replace(cNull(dt.Rows(j)("UIDD")), "'", "''") & "'")
             Next
 
             dt = sql.SQLTable("SELECT * FROM RV_image WHERE nube = 0")
-            For iFail1 = 0 To dt.Rows.Count - 1
+            For k = 0 To dt.Rows.Count - 1
                 sq.Reset()
                 ' The user's existing cloud picture is deleted first, so each send replaces the
                 ' picture instead of adding another.
-                sq.SQLExec("DELETE FROM RV_image WHERE usuario = '" & Replace(cNull(dt.Rows(iFail1)("usuario")), "'", "''") & "'")
+                sq.SQLExec("DELETE FROM RV_image WHERE usuario = '" & Replace(cNull(dt.Rows(k)("usuario")), "'", "''") & "'")
                 sq.Reset()
                 sq.CreateInsert("RV_image")
-                sq.AddField("usuario", cNull(dt.Rows(iFail1)("usuario")))
+                sq.AddField("usuario", cNull(dt.Rows(k)("usuario")))
                 ' The local column imagen is stored in the cloud column image.
-                sq.AddField("image", cNull(dt.Rows(iFail1)("imagen")))
-                sq.AddField("usufecha", dt.Rows(iFail1)("usufecha"))
-                sq.AddField("usuhora", cNull(dt.Rows(iFail1)("usuhora")))
-                sq.AddField("UIDD", cNull(dt.Rows(iFail1)("UIDD")))
+                sq.AddField("image", cNull(dt.Rows(k)("imagen")))
+                sq.AddField("usufecha", dt.Rows(k)("usufecha"))
+                sq.AddField("usuhora", cNull(dt.Rows(k)("usuhora")))
+                sq.AddField("UIDD", cNull(dt.Rows(k)("UIDD")))
                 Console.WriteLine(sq.CreateQuery)
                 sFail2 = sq.Exec
 
@@ -168,7 +168,7 @@ Public Class MainClass
                     Exit Sub
                 End If
 
-                sql.SQLExec("UPDATE RV_image SET nube = 1 WHERE  UIDD = '" & Replace(cNull(dt.Rows(iFail1)("UIDD")), "'", "''") & "'")
+                sql.SQLExec("UPDATE RV_image SET nube = 1 WHERE  UIDD = '" & Replace(cNull(dt.Rows(k)("UIDD")), "'", "''") & "'")
             Next
 
         Catch ex As Exception

@@ -92,9 +92,9 @@ Public Class MainClass
         Dim sResultado As String
 
         ' The sum covers every row, CXC included. It yields DBNull only when every Total is NULL.
-        Dim promedio As Object = rstData.Compute("SUM(Total)", String.Empty)
-        If Not promedio.Equals(System.DBNull.Value) Then
-            Obj.AddStat("Total $", Decimal.Parse(promedio).ToString("C2"), "")
+        Dim total As Object = rstData.Compute("SUM(Total)", String.Empty)
+        If Not total.Equals(System.DBNull.Value) Then
+            Obj.AddStat("Total $", Decimal.Parse(total).ToString("C2"), "")
         Else
             Obj.AddStat("Total $", "$0.00", "")
 

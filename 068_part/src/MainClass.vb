@@ -623,10 +623,10 @@ Public Class MainClass
         Const cCarac As String = "?" 'this should NOT be the characters given by chr(), becasuse this functions is called by 4Sale.exe
         Dim str, sDato As String
         Dim i, ii As Integer
-        Dim salir As Boolean
+        Dim seguir As Boolean
         str = MyParameters
 
-        salir = True
+        seguir = True
         If MyParameters = "" Then
             ObtieneParametro = ""
         Else
@@ -634,7 +634,7 @@ Public Class MainClass
             ' the second pass matches and returns "2". Names match case-insensitively and the
             ' first match wins. The value runs to the next ? and is not trimmed. A missing name
             ' returns "".
-            Do While salir = True
+            Do While seguir = True
                 i = str.IndexOf(cCarac)  ' Busca el signo ?
                 ii = str.IndexOf("=") ' Busca el signo = almenos el primero
                 If i >= 0 And ii >= 0 Then
@@ -643,7 +643,7 @@ Public Class MainClass
                     ' therefore start with ? and hold ?Name=value pairs.
                     sDato = Mid(str, i + 2, ii - 1)
                     If UCase(sDato) = UCase(strParametro) Then  'Es parametro buscado
-                        salir = False
+                        seguir = False
                         i = ii + 2
                         str = Mid(str, i)
                         ii = str.IndexOf(cCarac)
@@ -660,7 +660,7 @@ Public Class MainClass
                         If i >= 0 And ii >= 0 Then
                             str = Mid(str, i + 1)
                         Else
-                            salir = False
+                            seguir = False
                             str = ""
                         End If
                     End If
@@ -690,7 +690,7 @@ Public Class MainClass
         ' same name. Returns "" when the formato has no row, and returns an "Error: " text instead
         ' of throwing on any exception.
         Try
-            Dim oEncryptac As New SQLCloudV24.SQLCloudTools
+            Dim tools As New SQLCloudV24.SQLCloudTools
             dt = gf.SQLTable("SELECT codigo, usufecha, referencias FROM formatosdelta WHERE formato = '" & SqlTexto(Procedimiento) & "'", scriptsConnectionString)
             If dt Is Nothing Or dt.Rows.Count = 0 Then Return ""
 
@@ -702,8 +702,8 @@ Public Class MainClass
                 Referencias = "" & Replace(dt.Rows(0)("referencias").ToString, "{app}", AppPath)
             End If
 
-            Console.WriteLine(oEncryptac.RunAssembly(dt.Rows(0)("codigo").ToString, Procedimiento, CDate(dt.Rows(0)("usufecha").ToString), Referencias, Uid, Estacion, AppPath, ConnectionString, CompileOnMemory, MyParameters, Nothing, "", scriptsConnectionString))
-            Return oEncryptac.getReturnValue
+            Console.WriteLine(tools.RunAssembly(dt.Rows(0)("codigo").ToString, Procedimiento, CDate(dt.Rows(0)("usufecha").ToString), Referencias, Uid, Estacion, AppPath, ConnectionString, CompileOnMemory, MyParameters, Nothing, "", scriptsConnectionString))
+            Return tools.getReturnValue
         Catch ex As Exception
             Return "Error: " & ex.Message & vbNewLine & vbNewLine & "Verifique que cuenta con la versión correcta de SQLCloud"
         End Try

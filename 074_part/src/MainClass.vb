@@ -69,31 +69,31 @@ Public Class MainClass
             'crea trigger para evitar que cuando se actualize un record; el campo de control de cambios tambien se actualice y quede como modificado
             sqlFuente.SQLExec("DROP TRIGGER Tr_" & tablaOrigen & " ON " & tablaOrigen)
 
-            Dim truncSQL As New StringBuilder
-            truncSQL.AppendLine("CREATE TRIGGER Tr_" & tablaOrigen & " ON " & tablaOrigen)
-            truncSQL.AppendLine("AFTER UPDATE AS ")
-            truncSQL.AppendLine("BEGIN ")
+            Dim triggerSQL As New StringBuilder
+            triggerSQL.AppendLine("CREATE TRIGGER Tr_" & tablaOrigen & " ON " & tablaOrigen)
+            triggerSQL.AppendLine("AFTER UPDATE AS ")
+            triggerSQL.AppendLine("BEGIN ")
             ' The copy step's own UPDATE sets sincronizado1, so UPDATE(sincronizado1) is true and
             ' the row keeps its mark. Any other update clears the mark so the row is copied again
             ' on the next run.
-            truncSQL.AppendLine(" IF NOT UPDATE( sincronizado1 ) ")
-            truncSQL.AppendLine("    BEGIN ")
+            triggerSQL.AppendLine(" IF NOT UPDATE( sincronizado1 ) ")
+            triggerSQL.AppendLine("    BEGIN ")
             ' Only single-row updates clear the mark; an UPDATE touching several rows leaves
             ' sincronizado1 as it was.
-            truncSQL.AppendLine("  " & vbTab & "    IF (SELECT COUNT(*) FROM inserted) = 1 ")
-            truncSQL.AppendLine("  " & vbTab & "       BEGIN")
+            triggerSQL.AppendLine("  " & vbTab & "    IF (SELECT COUNT(*) FROM inserted) = 1 ")
+            triggerSQL.AppendLine("  " & vbTab & "       BEGIN")
 
             If String.IsNullOrEmpty(llavePrimaria2) Then
-                truncSQL.AppendLine("             UPDATE " & tablaOrigen & " SET sincronizado1 = NULL WHERE " & llavePrimaria & " = (SELECT " & llavePrimaria & " FROM inserted); ")
+                triggerSQL.AppendLine("             UPDATE " & tablaOrigen & " SET sincronizado1 = NULL WHERE " & llavePrimaria & " = (SELECT " & llavePrimaria & " FROM inserted); ")
             Else
-                truncSQL.AppendLine("             UPDATE " & tablaOrigen & " SET sincronizado1 = NULL WHERE " & llavePrimaria & " = (SELECT " & llavePrimaria & " FROM inserted) AND " & llavePrimaria2 & " = (SELECT " & llavePrimaria2 & " FROM inserted); ")
+                triggerSQL.AppendLine("             UPDATE " & tablaOrigen & " SET sincronizado1 = NULL WHERE " & llavePrimaria & " = (SELECT " & llavePrimaria & " FROM inserted) AND " & llavePrimaria2 & " = (SELECT " & llavePrimaria2 & " FROM inserted); ")
             End If
 
-            truncSQL.AppendLine("  " & vbTab & "       END;")
-            truncSQL.AppendLine("    END;")
-            truncSQL.AppendLine("END;")
+            triggerSQL.AppendLine("  " & vbTab & "       END;")
+            triggerSQL.AppendLine("    END;")
+            triggerSQL.AppendLine("END;")
 
-            sqlFuente.SQLExec(truncSQL.ToString)
+            sqlFuente.SQLExec(triggerSQL.ToString)
 
         End If
 

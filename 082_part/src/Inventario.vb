@@ -360,12 +360,12 @@ Public Class Inventario
                     nCostoCompo = 0
                     cArticuloActual = cNull(dr("componente"))
 
-                    Dim nCostoCom As DataTable = sql.SQLTable("SELECT partvtaopciones.articulo, prods.descrip FROM partvtaopciones INNER JOIN prods ON " &
+                    Dim dtOpcion As DataTable = sql.SQLTable("SELECT partvtaopciones.articulo, prods.descrip FROM partvtaopciones INNER JOIN prods ON " &
                                         "partvtaopciones.articulo = prods.articulo WHERE partvtaopciones.original = '" & SqlTexto(cNull(dr("componente"))) &
                                         "' AND id_salida = " & id_salida)
 
-                    If nCostoCom.Rows.Count > 0 Then
-                        cArticuloActual = cNull(nCostoCom.Rows(0).Item("articulo"))
+                    If dtOpcion.Rows.Count > 0 Then
+                        cArticuloActual = cNull(dtOpcion.Rows(0).Item("articulo"))
                     End If
 
                     Dim tcv As DataTable = sql.SQLTable("SELECT costo FROM prods WHERE articulo = '" & SqlTexto(cArticuloActual) & "'")
@@ -453,7 +453,7 @@ Public Class Inventario
                     tcv = Nothing
                     dtCantidad = Nothing
                     dtCV = Nothing
-                    nCostoCom = Nothing
+                    dtOpcion = Nothing
                 End If
 
             Next

@@ -24,27 +24,27 @@ Public Class MainClass
 
     Public Sub Main()
         Try
-            Dim dtDatosDqu As Object
+            Dim dtCfdDatos As Object
 
-            dtDatosDqu = gf.SQLTable("SELECT * FROM cfd_datos", ConnectionString)
+            dtCfdDatos = gf.SQLTable("SELECT * FROM cfd_datos", ConnectionString)
 
             ' With no cfd_datos row there are no credentials or device, so nothing is sent and
             ' ReturnValue stays empty.
-            If dtDatosDqu.Rows.Count = 0 Then
+            If dtCfdDatos.Rows.Count = 0 Then
                 Exit Sub
             End If
 
-            idDispositivo = dtDatosDqu.Rows(0)("iddispositivo").ToString
+            idDispositivo = dtCfdDatos.Rows(0)("iddispositivo").ToString
 
             'Se hace conexión a SQLLite
-            sqlite.StartSQLCloud(dtDatosDqu.Rows(0)("usuarioAzure").ToString.Trim, dtDatosDqu.Rows(0)("passwordazure").ToString)
+            sqlite.StartSQLCloud(dtCfdDatos.Rows(0)("usuarioAzure").ToString.Trim, dtCfdDatos.Rows(0)("passwordazure").ToString)
             If Not String.IsNullOrEmpty(sqlite.errorMensaje) Then
                 logErrorFile("Error en ENVIASALIDAS: " & sqlite.errorMensaje)
                 Exit Sub
             End If
 
             'Se obtiene el token
-            Dim strJSON As Object = sqlite.obtenerDispostivo(dtDatosDqu.Rows(0)("rfcAzure").ToString, dtDatosDqu.Rows(0)("iddispositivo").ToString)
+            Dim strJSON As Object = sqlite.obtenerDispostivo(dtCfdDatos.Rows(0)("rfcAzure").ToString, dtCfdDatos.Rows(0)("iddispositivo").ToString)
 
             ' obtenerDispostivo reports failure inside its returned text rather than by throwing,
             ' so the text is searched for "Error:".
@@ -57,7 +57,7 @@ Public Class MainClass
             ' statusazure and guid. ReturnValue becomes "Ok." whenever this step succeeds,
             ' whatever EnviaSalidasALaNube returns. Upload failures appear only in the log.
             If ActualizaBasesDeDatos() Then
-                EnviaSalidasALaNube(cNull(dtDatosDqu.Rows(0)("rfcAzure").ToString), idDispositivo)
+                EnviaSalidasALaNube(cNull(dtCfdDatos.Rows(0)("rfcAzure").ToString), idDispositivo)
                 ReturnValue = "Ok."
             Else
                 ReturnValue = "Error, no se pudo actualizar la base de datos"

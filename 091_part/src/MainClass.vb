@@ -994,12 +994,12 @@ Partial Public Class MainClass
     ''' </summary>
     Public Sub cobraVenta()
         Dim tabla, tabla2
-        Dim myEmpresa, myMostrador As DataRow
+        Dim myEstacion, myEmpresa As DataRow
         Dim myComprobante As Object
 
         Dim pagos() As String, pago As String
         Dim opagos() As String
-        Dim pino As Integer
+        Dim numPago As Integer
 
         Try
             tabla = sql.SQLTable("SELECT * FROM estaciones WHERE estacion = '" & Replace(Estacion, "'", "''") & "'", ConnectionString)
@@ -1038,12 +1038,12 @@ Partial Public Class MainClass
             'Cobrando la cantidad
             If cantidad.ToUpper <> "CREDITO" Then
                 pagos = cantidad.Split(";")
-                pino = 0
+                numPago = 0
                 For Each pago In pagos
                     opagos = pago.Split(",")
-                    pino = pino + 1
-                    sql.AddField("pago" & pino, Convert.ToDecimal(opagos(1)))
-                    sql.AddField("concepto" & pino, opagos(0))
+                    numPago = numPago + 1
+                    sql.AddField("pago" & numPago, Convert.ToDecimal(opagos(1)))
+                    sql.AddField("concepto" & numPago, opagos(0))
 
                 Next
 
@@ -1053,7 +1053,7 @@ Partial Public Class MainClass
 
                 For Each pago In pagos
                     opagos = pago.Split(",")
-                    pino = pino + 1
+                    numPago = numPago + 1
 
                     ' CAM entries are written to flujo as outflows (ing_eg "E"); all others are
                     ' written as inflows under their own concept. Example: "A,200;CAM,50" writes
@@ -1117,12 +1117,12 @@ Partial Public Class MainClass
                 Console.WriteLine(sql.Exec)
             End If
 
-            myEmpresa = tabla.Rows(0)
-            myMostrador = tabla2.Rows(0)
+            myEstacion = tabla.Rows(0)
+            myEmpresa = tabla2.Rows(0)
 
             ' The ticket printer is the station's pticket and the company comes from econfig.
             ' PorPantalla is fixed at 0 here.
-            myComprobante = "?Empresa=" & myMostrador("empresa") & "?PorPantalla=0?Impresora=" & myEmpresa("pticket") & "?Venta=" & Me.Venta & "?TotalConLetra=?DiseniandoMe=NO?DesglosarImpuesto=SI"
+            myComprobante = "?Empresa=" & myEmpresa("empresa") & "?PorPantalla=0?Impresora=" & myEstacion("pticket") & "?Venta=" & Me.Venta & "?TotalConLetra=?DiseniandoMe=NO?DesglosarImpuesto=SI"
             Console.WriteLine("Printing Ticket... " & Me.tools.RunFromDatabase("TICKETTOUCH", ConnectionString, myComprobante, Uid, Estacion, AppPath, vbNullString, ""))
 
             ' The sale is cleared only after the ticket call has returned.

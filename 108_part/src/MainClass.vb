@@ -141,13 +141,13 @@ Public Class MainClass
             If tipo <> "Componente" Or tipo <> "Opción" Then
                 ' Only the part before the first ":" is used, trimmed and prefixed with "P". For
                 ' "000042 : Sopa" this looks up articulo 'P000042'.
-                Dim jsonStr() As String = Split(tipo, ":")
-                Dim judt = sql.SQLTable("SELECT * FROM r_menu WHERE articulo = 'P" & Replace(jsonStr(0).Trim, "'", "''") & "' ")
-                If judt.Rows.Count > 0 Then
-                    txtClasificacion.Text = judt.Rows(0)("clasificacion")
-                    txtSubClasificacion.Text = judt.Rows(0)("subclasificacion")
-                    txtPlatillo.Text = judt.Rows(0)("descripcion1")
-                    Me.Text = judt.Rows(0)("descripcion1")
+                Dim partes() As String = Split(tipo, ":")
+                Dim dtMenu = sql.SQLTable("SELECT * FROM r_menu WHERE articulo = 'P" & Replace(partes(0).Trim, "'", "''") & "' ")
+                If dtMenu.Rows.Count > 0 Then
+                    txtClasificacion.Text = dtMenu.Rows(0)("clasificacion")
+                    txtSubClasificacion.Text = dtMenu.Rows(0)("subclasificacion")
+                    txtPlatillo.Text = dtMenu.Rows(0)("descripcion1")
+                    Me.Text = dtMenu.Rows(0)("descripcion1")
                 End If
             End If
 

@@ -22,7 +22,7 @@ Public Class MainClass
 
     ' Estructura medular para ejecutar los scripts
     Sub Main()
-        Dim ok As DataTable
+        Dim dtPedido As DataTable
         Dim sMensaje As Object
         Dim Rpt As Object = New SQLCloudV24.ReportesCLOUD
 
@@ -37,19 +37,19 @@ Public Class MainClass
 
         Rpt.LoadReport(AppPath & "\mrt\PedidosV24.mrt")
         ' Val takes only the leading number, so "15abc" gives 15 and an empty id gives 0.
-        ok = gf.SQLTable("SELECT * FROM pedidos WHERE pedido = " & Val(sIdDocumento), ConnectionString)
-        If ok Is Nothing OrElse ok.Rows.Count = 0 Then
+        dtPedido = gf.SQLTable("SELECT * FROM pedidos WHERE pedido = " & Val(sIdDocumento), ConnectionString)
+        If dtPedido Is Nothing OrElse dtPedido.Rows.Count = 0 Then
             EjecutaNetScript("MENSAJE", "", sUsuario, sEstacion, True, "?Mensaje=Error, no se puede mostrar el reporte?Imagen=4?Titulo=FenriBex POS")
             Exit Sub
         End If
 
         Rpt.limpiaDatos()
 
-        sMensaje = Rpt.ReportQuery("encabezado", "SELECT * FROM pedidos WHERE pedido = " & ok.Rows(0).Item("pedido").ToString.Trim, ConnectionString)
-        sMensaje = Rpt.ReportQuery("partidas", "SELECT p.*, pr.unidad FROM pedpar p INNER JOIN prods pr ON pr.articulo = p.articulo WHERE p.pedido = " & ok.Rows(0).Item("pedido").ToString.Trim, ConnectionString)
+        sMensaje = Rpt.ReportQuery("encabezado", "SELECT * FROM pedidos WHERE pedido = " & dtPedido.Rows(0).Item("pedido").ToString.Trim, ConnectionString)
+        sMensaje = Rpt.ReportQuery("partidas", "SELECT p.*, pr.unidad FROM pedpar p INNER JOIN prods pr ON pr.articulo = p.articulo WHERE p.pedido = " & dtPedido.Rows(0).Item("pedido").ToString.Trim, ConnectionString)
         ' Doubling single quotes keeps a customer code containing "'" inside the SQL string
         ' literal.
-        sMensaje = Rpt.ReportQuery("cliente", "SELECT * FROM clients WHERE cliente = '" & Replace(ok.Rows(0).Item("cliente").ToString.Trim, "'", "''") & "'", ConnectionString)
+        sMensaje = Rpt.ReportQuery("cliente", "SELECT * FROM clients WHERE cliente = '" & Replace(dtPedido.Rows(0).Item("cliente").ToString.Trim, "'", "''") & "'", ConnectionString)
         sMensaje = Rpt.ReportQuery("DatosEmpresa", "SELECT direccion1, telefonos, cp, web, email FROM econfig", ConnectionString)
 
         Rpt.SincronizaDatos()

@@ -364,7 +364,7 @@ Public Class MainClass
         'como variables globales en los scripts
         '
         Dim iPos, iCont As Integer
-        Dim iPos2 As String
+        Dim sNombre As String
         Dim Temp As String
         Dim bEncontro As Boolean
 
@@ -382,8 +382,8 @@ Public Class MainClass
             If (iCont >= 0) And (iPos >= 0) Then
                 ' Each pass keeps Temp starting at a "?", so the name is the text between it and
                 ' the first "="; Mid is 1-based and IndexOf 0-based, hence the +1 and +2 offsets.
-                iPos2 = Mid(Temp, iCont + 2, iPos - 1)
-                If UCase(iPos2) = UCase(strParametro) Then
+                sNombre = Mid(Temp, iCont + 2, iPos - 1)
+                If UCase(sNombre) = UCase(strParametro) Then
                     bEncontro = False
                     iCont = iPos + 2
                     Temp = Mid(Temp, iCont)
@@ -477,7 +477,7 @@ Public Class MainClass
         'la funcion en pantalla
         Try
 
-            Dim dt As New SQLCloudV24.SQLCloudTools
+            Dim cloudTools As New SQLCloudV24.SQLCloudTools
 
             Dim TempTable As DataTable
             'Recuperar el procedimiento de C# de la tabla formatosdelta
@@ -494,8 +494,8 @@ Public Class MainClass
                 Else
                     Referencias = "" + Strings.Replace(TempTable.Rows(0).Item("referencias").ToString, "{app}", AppPath)
                 End If
-                Console.WriteLine(dt.RunAssembly(TempTable.Rows(0).Item("codigo").ToString, Procedimiento, TempTable.Rows(0).Item("usufecha").ToString, Referencias, Uid, Estacion, AppPath, ConnectionString, CompileOnMemory, MyParameters, Nothing, "", scriptsConnectionString))
-                Return dt.getReturnValue
+                Console.WriteLine(cloudTools.RunAssembly(TempTable.Rows(0).Item("codigo").ToString, Procedimiento, TempTable.Rows(0).Item("usufecha").ToString, Referencias, Uid, Estacion, AppPath, ConnectionString, CompileOnMemory, MyParameters, Nothing, "", scriptsConnectionString))
+                Return cloudTools.getReturnValue
             End If
         Catch e As Exception
             ' Returns text instead of throwing, so callers that only test for an empty string will

@@ -22,7 +22,7 @@ Public Class MainClass
         ' Must run before the econfig query, which passes no connection string.
         sql.SetConnection(ConnectionString)
 
-        Dim dTemp As Object, dChart As Object, sHTML As String
+        Dim dTemp As Object, dPorVencer As Object, sHTML As String
         Dim sTemp As String = ""
         sTemp += ""
         sTemp += "SELECT "
@@ -60,9 +60,9 @@ Public Class MainClass
         End If
         Reporte.Titulo2 = "Vencimientos de Saldos CXP "
         ' SUM skips nulls and returns DBNull when no row has a value.
-        dChart = dTemp.Compute("SUM([Por Vencer])", String.Empty)
-        If Not dChart.Equals(DBNull.Value) Then ' there really are items...
-            Reporte.AddStat("Por Vencer", Decimal.Parse(dChart).ToString("C2"), "Total $")
+        dPorVencer = dTemp.Compute("SUM([Por Vencer])", String.Empty)
+        If Not dPorVencer.Equals(DBNull.Value) Then ' there really are items...
+            Reporte.AddStat("Por Vencer", Decimal.Parse(dPorVencer).ToString("C2"), "Total $")
         Else
             Reporte.AddStat("Por Vencer", "$0.00", "Total $")
         End If

@@ -140,7 +140,7 @@ Public Class MainClass
     Public Function EjecutaNetScript(ByVal Procedimiento As String, ByVal Referencias As String, ByVal Uid As String, ByVal Estacion As String, ByVal CompileOnMemory As Boolean, ByVal MyParameters As String, Optional NetObject As Object = Nothing) As String
         Dim rc As String
         Try
-            Dim setfiltro As New SQLCloudV24.SQLCloudTools
+            Dim cloudTools As New SQLCloudV24.SQLCloudTools
             ' Single quotes are doubled so the procedure name stays inside the SQL literal.
             Dim Tabla As DataTable = gf.SQLTable("SELECT codigo, usufecha, referencias FROM formatosdelta WHERE formato = '" + Replace(Procedimiento, "'", "''") + "'", scriptsConnectionString)
             If Tabla Is Nothing Or Tabla.Rows.Count = 0 Then
@@ -155,9 +155,9 @@ Public Class MainClass
                     Referencias = "" + Replace(Tabla.Rows(0)("referencias").ToString, "{app}", AppPath)
                 End If
                 'En este punto se esta mandando ejecutar el metodo correspondiente
-                Console.WriteLine(setfiltro.RunAssembly(Tabla.Rows(0)("codigo").ToString, Procedimiento, CDate(Tabla.Rows(0)("usufecha").ToString), Referencias, Uid, Estacion, AppPath, ConnectionString, CompileOnMemory, MyParameters, Nothing, "", scriptsConnectionString))
+                Console.WriteLine(cloudTools.RunAssembly(Tabla.Rows(0)("codigo").ToString, Procedimiento, CDate(Tabla.Rows(0)("usufecha").ToString), Referencias, Uid, Estacion, AppPath, ConnectionString, CompileOnMemory, MyParameters, Nothing, "", scriptsConnectionString))
                 'Aqui preguntas si tiene un error, de lo contrario, el ensambaldo trae un resultado. 
-                rc = setfiltro.getReturnValue()
+                rc = cloudTools.getReturnValue()
             End If
         Catch ex As Exception
             ' Failures come back as text instead of being thrown, so Main never sees an exception

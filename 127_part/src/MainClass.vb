@@ -151,7 +151,7 @@ Public Class MainClass
             Dim part As DataTable = sql.SQLTable("SELECT partvta.*, prods.costo as costopromedio, prods.costo_u as costoUltimo, prods.impuesto as cimpuesto, prods.unidad as unidad, prods.claveprodserv, prods.claveunidad FROM partvta INNER JOIN prods ON partvta.articulo = prods.articulo WHERE partvta.venta = " & rw.Item("venta"), ConnectionString)
 
             Dim subtotal As Decimal = 0
-            Dim subtotal_mas_impuesto As Decimal = 0
+            Dim impuestoPartida As Decimal = 0
             For Each rp As DataRow In part.Rows
                 xml &= "<partida " & vbCrLf
                 xml &= " id='" & rp.Item("id_salida") & "'" & vbCrLf
@@ -183,13 +183,12 @@ Public Class MainClass
                 xml &= " almacen='" & rp.Item("almacen") & "'" & vbCrLf
 
 
-                ' Despite its name, this holds only the tax of the line, as a percentage of price
-                ' times quantity, less the percentage discount: for example, 100 * 2 * (16 / 100)
-                ' * (1 - 10 / 100) = 28.8.
-                subtotal_mas_impuesto = ((rp.Item("precio") * rp.Item("cantidad")) * (rp.Item("impuesto") / 100)) * (1 - (rp.Item("descuento") / 100))
+                ' The tax of the line, as a percentage of price times quantity, less the percentage
+                ' discount: for example, 100 * 2 * (16 / 100) * (1 - 10 / 100) = 28.8.
+                impuestoPartida = ((rp.Item("precio") * rp.Item("cantidad")) * (rp.Item("impuesto") / 100)) * (1 - (rp.Item("descuento") / 100))
 
-                subtotal = subtotal + subtotal_mas_impuesto
-                xml &= " importeImpuesto='" & tools.FormatoDecimal(subtotal_mas_impuesto) & "'" & vbCrLf
+                subtotal = subtotal + impuestoPartida
+                xml &= " importeImpuesto='" & tools.FormatoDecimal(impuestoPartida) & "'" & vbCrLf
                 xml &= " ClaveProdServ='" & rp.Item("claveprodserv") & "'" & vbCrLf
 
                 xml &= " claveUnidadSAT='" & rp.Item("claveunidad") & "'" & vbCrLf
@@ -203,7 +202,7 @@ Public Class MainClass
                 xml &= " porcentajeImpuesto='" & xmlCodes(rp.Item("impuesto")) & "'" & vbCrLf
                 xml &= " tipoImpuesto='traslado'" & vbCrLf
                 xml &= " ambito='federal'" & vbCrLf
-                xml &= " importeImpuesto='" & tools.FormatoDecimal(subtotal_mas_impuesto) & "'" & vbCrLf
+                xml &= " importeImpuesto='" & tools.FormatoDecimal(impuestoPartida) & "'" & vbCrLf
                 xml &= " >"
                 xml &= " </impuesto>"
                 xml &= "</impuestos>"

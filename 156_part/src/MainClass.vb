@@ -140,9 +140,9 @@ Public Class MainClass
 
     End Sub
     Sub enviaHTML(ByVal strName As String, ByVal strHTML As String)
-        Dim redis As String
-        redis = sq.SetDescriptionCloudBlob("" & strName, "" & strHTML, "Ventas por concepto de pago")
-        log("SetBlob: " & redis.ToString)
+        Dim sResultado As String
+        sResultado = sq.SetDescriptionCloudBlob("" & strName, "" & strHTML, "Ventas por concepto de pago")
+        log("SetBlob: " & sResultado.ToString)
     End Sub
     Sub log(ByVal sData As String)
         Dim strF As String = ""

@@ -28,8 +28,8 @@ Public Class MainClass
 
     Dim anchoMinimo As Single
     Dim altoMinimo As Single
-    Dim ci As Single
-    Dim cw As Single
+    Dim altoAnterior As Single
+    Dim anchoAnterior As Single
     'esta rutina debe alimentarse desde el procedimiento Form_Resize del formulario
     'mandando el nombre de la forma y los valores height y width iniciales
     Private Sub frmReemplazo_Load(sender As Object, e As EventArgs) Handles Me.Load
@@ -38,42 +38,43 @@ Public Class MainClass
     Private Sub Form_Resize(sender As Object, e As EventArgs) Handles Me.Resize
 
         'validar los valores iniciales
-        If cw = 0 Then
+        If anchoAnterior = 0 Then
             ' Zero means no resize has been seen yet, so the current size becomes the baseline and
-            ' 80% of it the minimum; altoMinimo is taken from Width and anchoMinimo from Height.
-            cw = Me.Width
-            altoMinimo = Me.Width * 0.8
+            ' 80% of it the minimum; anchoMinimo is taken from Width and altoMinimo from Height.
+            anchoAnterior = Me.Width
+            anchoMinimo = Me.Width * 0.8
         End If
-        If ci = 0 Then
+        If altoAnterior = 0 Then
             ' The height baseline starts 20 below the real height, so the first
             ' AjustaControlesForm call grows tops and heights once; a 400-high form gives
             ' (400-380)*100/380, about 5.3%.
-            ci = Me.Height - 20
-            anchoMinimo = Me.Height * 0.8
+            altoAnterior = Me.Height - 20
+            altoMinimo = Me.Height * 0.8
         End If
 
-        If Me.Height < anchoMinimo Then
-            Me.Height = anchoMinimo
+        If Me.Height < altoMinimo Then
+            Me.Height = altoMinimo
         End If
-        If Me.Width < altoMinimo Then
-            Me.Width = altoMinimo
+        If Me.Width < anchoMinimo Then
+            Me.Width = anchoMinimo
         End If
 
         '** el alto el ancho tambien
         If Me.WindowState <> FormWindowState.Maximized Then
-            If Me.Height < anchoMinimo Then
-                Me.Height = anchoMinimo - 100
+            If Me.Height < altoMinimo Then
+                Me.Height = altoMinimo - 100
             End If
-            If Me.Width < altoMinimo Then
-                Me.Width = altoMinimo - 100
+            If Me.Width < anchoMinimo Then
+                Me.Width = anchoMinimo - 100
             End If
         End If
-        ' ci and cw are nonzero by now, which keeps the divisions in AjustaControlesForm defined.
-        AjustaControlesForm(Me, ci, cw)
+        ' altoAnterior and anchoAnterior are nonzero by now, which keeps the divisions in
+        ' AjustaControlesForm defined.
+        AjustaControlesForm(Me, altoAnterior, anchoAnterior)
         ' The new size becomes the baseline, so each resize scales from the previous size rather
         ' than the original.
-        ci = Me.Height
-        cw = Me.Width
+        altoAnterior = Me.Height
+        anchoAnterior = Me.Width
     End Sub
     ''' <summary>
     ''' Scales each direct child of the form by the percentage change from the previous size; nested

@@ -165,33 +165,33 @@ Public Class UUIDS33
         Dim storageAccount As CloudStorageAccount = CloudStorageAccount.DevelopmentStorageAccount
 
         Dim tClient As CloudTableClient = storageAccount.CreateCloudTableClient()
-        Dim tAlbum As CloudTable = tClient.GetTableReference("UUIDS33")
+        Dim tUUIDS As CloudTable = tClient.GetTableReference("UUIDS33")
 
         Dim continuationToken As TableContinuationToken = Nothing
 
-        Dim canciones As TableQuerySegment(Of UUIDS33) = tAlbum.ExecuteQuerySegmented(Of UUIDS33)(Nothing, continuationToken, Nothing, Nothing)
-        continuationToken = canciones.ContinuationToken
+        Dim segmento As TableQuerySegment(Of UUIDS33) = tUUIDS.ExecuteQuerySegmented(Of UUIDS33)(Nothing, continuationToken, Nothing, Nothing)
+        continuationToken = segmento.ContinuationToken
         If continuationToken Is Nothing Then
-            Dim listaResultadoCanciones As String = ""
+            Dim xmlUUIDS As String = ""
 
-            For Each cancion As UUIDS33 In canciones.Results
-                listaResultadoCanciones &= "<factura"
-                listaResultadoCanciones += " PartitionKey='" + cancion.PartitionKey + "'"
-                listaResultadoCanciones += " RowKey='" + cancion.RowKey + "'"
-                listaResultadoCanciones += " Timestamp='" + cancion.Timestamp.ToString("yyyy-MM-ddTHH:mm:ss.fffffffZ") + "'"
-                listaResultadoCanciones += " Correo='" + cancion.Correo + "'"
-                listaResultadoCanciones += " serie='" + cancion.Serie + "'"
-                listaResultadoCanciones += " folio='" + cancion.Folio + "'"
-                listaResultadoCanciones += " rfcReceptor='" + cancion.rfcReceptor + "'"
-                listaResultadoCanciones += " nombreReceptor='" + cancion.NombreReceptor + "'"
-                listaResultadoCanciones += " fechaTimbrado='" + cancion.fechaTimbrado + "'"
-                listaResultadoCanciones += " PAC='" + cancion.PAC + "'"
-                listaResultadoCanciones += " tipo='" + cancion.tipo + "'"
-                listaResultadoCanciones &= " />" & vbCrLf
+            For Each uuid As UUIDS33 In segmento.Results
+                xmlUUIDS &= "<factura"
+                xmlUUIDS += " PartitionKey='" + uuid.PartitionKey + "'"
+                xmlUUIDS += " RowKey='" + uuid.RowKey + "'"
+                xmlUUIDS += " Timestamp='" + uuid.Timestamp.ToString("yyyy-MM-ddTHH:mm:ss.fffffffZ") + "'"
+                xmlUUIDS += " Correo='" + uuid.Correo + "'"
+                xmlUUIDS += " serie='" + uuid.Serie + "'"
+                xmlUUIDS += " folio='" + uuid.Folio + "'"
+                xmlUUIDS += " rfcReceptor='" + uuid.rfcReceptor + "'"
+                xmlUUIDS += " nombreReceptor='" + uuid.NombreReceptor + "'"
+                xmlUUIDS += " fechaTimbrado='" + uuid.fechaTimbrado + "'"
+                xmlUUIDS += " PAC='" + uuid.PAC + "'"
+                xmlUUIDS += " tipo='" + uuid.tipo + "'"
+                xmlUUIDS &= " />" & vbCrLf
             Next
 
-            listaResultadoCanciones &= "</UUIDS>" & vbCrLf
-            Return listaResultadoCanciones
+            xmlUUIDS &= "</UUIDS>" & vbCrLf
+            Return xmlUUIDS
         Else
             Return Nothing
         End If
