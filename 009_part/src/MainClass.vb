@@ -565,34 +565,34 @@ Public Class MainClass
 
         Try
 
-            Dim conny As New SqlClient.SqlConnection(connectionstring)
-            Dim cmdy As New SqlClient.SqlCommand
-            Dim somerdy As SqlClient.SqlDataReader
-            conny.Open()
+            Dim cn As New SqlClient.SqlConnection(connectionstring)
+            Dim cmd As New SqlClient.SqlCommand
+            Dim dr As SqlClient.SqlDataReader
+            cn.Open()
 
-            cmdy = conny.CreateCommand
-            cmdy.Parameters.AddWithValue("@dato", If(sDato, ""))
+            cmd = cn.CreateCommand
+            cmd.Parameters.AddWithValue("@dato", If(sDato, ""))
 
-            cmdy.CommandText = "SELECT consec FROM consec WHERE dato = @dato"
-            somerdy = cmdy.ExecuteReader
+            cmd.CommandText = "SELECT consec FROM consec WHERE dato = @dato"
+            dr = cmd.ExecuteReader
 
-            If somerdy.Read() Then
+            If dr.Read() Then
 
-                Consec = somerdy.GetInt32(0) + 1
-                somerdy.Close()
-                cmdy.CommandText = "UPDATE consec SET consec = " & Consec & " WHERE dato = @dato"
-                cmdy.ExecuteNonQuery()
+                Consec = dr.GetInt32(0) + 1
+                dr.Close()
+                cmd.CommandText = "UPDATE consec SET consec = " & Consec & " WHERE dato = @dato"
+                cmd.ExecuteNonQuery()
 
             Else
 
-                somerdy.Close()
-                cmdy.CommandText = "INSERT INTO consec (consec, dato) VALUES (1, @dato)"
-                cmdy.ExecuteNonQuery()
+                dr.Close()
+                cmd.CommandText = "INSERT INTO consec (consec, dato) VALUES (1, @dato)"
+                cmd.ExecuteNonQuery()
                 Consec = 1
 
             End If
 
-            conny.Close()
+            cn.Close()
 
             Return Consec
 

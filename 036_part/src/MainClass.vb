@@ -9,9 +9,9 @@ Public Class MainClass
     End Sub
     Public Sub actualizaDispositivo()
         Dim SQLPOS As SQLCloud
-        Dim EsSql As New SQLServerTools()
-        EsSql.SetConnection(ConnectionString)
-        Dim DatosDispositivo = EsSql.SQLTable("SELECT * FROM cfd_datos", ConnectionString)
+        Dim sqlLocal As New SQLServerTools()
+        sqlLocal.SetConnection(ConnectionString)
+        Dim DatosDispositivo = sqlLocal.SQLTable("SELECT * FROM cfd_datos", ConnectionString)
         ' With no configuration row there are no credentials, so stop here.
         If DatosDispositivo.Rows.Count = 0 Then
             Exit Sub

@@ -66,16 +66,16 @@ Public Class MainClass
         oRep.Titulo2 = "Ventas por tipo de cliente"
 
         ' Compute yields DBNull when every Total is null, so the stat falls back to zero.
-        Dim v0 = rs.Compute("SUM(Total)", String.Empty)
-        If v0.Equals(DBNull.Value) = False Then
-            oRep.AddStat("Ventas", Decimal.Parse(v0).ToString("C2"), "Total $")
+        Dim totalVentas = rs.Compute("SUM(Total)", String.Empty)
+        If totalVentas.Equals(DBNull.Value) = False Then
+            oRep.AddStat("Ventas", Decimal.Parse(totalVentas).ToString("C2"), "Total $")
         Else
             oRep.AddStat("Ventas", "$0.00", "Total $")
         End If
 
-        Dim v1 = rs.Compute("SUM(cantvend)", String.Empty)
-        If v1.Equals(DBNull.Value) = False Then
-            oRep.AddStat("Ventas", v1.ToString, "Unidades")
+        Dim totalUnidades = rs.Compute("SUM(cantvend)", String.Empty)
+        If totalUnidades.Equals(DBNull.Value) = False Then
+            oRep.AddStat("Ventas", totalUnidades.ToString, "Unidades")
         Else
             oRep.AddStat("Ventas", "0", "Unidades")
         End If

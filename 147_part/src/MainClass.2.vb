@@ -406,10 +406,10 @@ Partial Public Class MainClass
             ' Otherwise the quantity is never compared with the warehouse stock.
             Dim dt = gf.SQLTable("SELECT * FROM estaciones WHERE Estacion = '" & Estacion.Replace("'", "''") & "' AND existenciapunto <> 0 ", ConnectionString)
 
-            Dim dmm = gf.SQLTable("SELECT existencia FROM existenciaalmacen WHERE articulo = '" & txtArticulo.Text.Replace("'", "''") & "' AND almacen = " & gf.Val2(txtAlmacenO.Text), ConnectionString)
+            Dim dtExistencia = gf.SQLTable("SELECT existencia FROM existenciaalmacen WHERE articulo = '" & txtArticulo.Text.Replace("'", "''") & "' AND almacen = " & gf.Val2(txtAlmacenO.Text), ConnectionString)
 
             If dt.Rows.count <> 0 Then
-                If dmm.Rows.Count = 0 Then
+                If dtExistencia.Rows.Count = 0 Then
                     EjecutaNetScript("MENSAJE", "", sUsuario, sEstacion, True, "?Mensaje=El articulo no está dado de alta en ese almacen?Imagen=1?Titulo=Traspasos entre sucursales", Nothing)
                     txtArticulo.Focus()
                     Return False
@@ -417,7 +417,7 @@ Partial Public Class MainClass
                 Dim dCantidad As Decimal = gf.Val2(txtCantidad.Text)
                 ' Quantity may equal the stock but not exceed it. With existencia 5, quantity 5
                 ' passes and 6 is rejected.
-                If dCantidad > gf.Val2(dmm.Rows(0)("existencia")) Then
+                If dCantidad > gf.Val2(dtExistencia.Rows(0)("existencia")) Then
                     EjecutaNetScript("MENSAJE", "", sUsuario, sEstacion, True, "?Mensaje=La cantidad es mayor a la existencia?Imagen=1?Titulo=Traspasos entre sucursales", Nothing)
                     txtArticulo.Focus()
                     Return False

@@ -106,7 +106,7 @@ Partial Public Class MainClass
         Dim reim As String = ""
         Dim cConUnionMesa As String
 
-        Dim zln As String = ""
+        Dim cIds As String = ""
         Dim Nota As String
 
         strMensaje = "La orden ya se confirmo"
@@ -126,7 +126,7 @@ Partial Public Class MainClass
                                     "ORDER BY r_menu.impresora")
 
             For Each rstAuxDR As DataRow In rstAux.Rows
-                zln = ""
+                cIds = ""
                 Bandera = 0
                 cTexto = ""
                 cInstrucciones = ""
@@ -138,11 +138,11 @@ Partial Public Class MainClass
                 For Each rstAux2DR As DataRow In rstAux2.Rows
                     Bandera += 1
                     aComandaIDS(Bandera - 1) = Convert.ToInt32(gf.Val2(rstAux2DR("id")))
-                    zln = zln & rstAux2DR("id") & ", "
+                    cIds = cIds & rstAux2DR("id") & ", "
                 Next
 
                 If Bandera > 0 Then
-                    zln = Mid(zln, 1, Len(zln) - 1)
+                    cIds = Mid(cIds, 1, Len(cIds) - 1)
                 End If
 
                 cTexto = vbNewLine
@@ -200,7 +200,7 @@ Partial Public Class MainClass
                 Next
 
                 If Bandera > 0 Then
-                    Call imprimeComandaEnUnTicket(cTexto & cInstrucciones & reim & "*", zln & ", ", Bandera, rstAuxDR("impresora_windows"))
+                    Call imprimeComandaEnUnTicket(cTexto & cInstrucciones & reim & "*", cIds & ", ", Bandera, rstAuxDR("impresora_windows"))
                     strMensaje = "Orden en proceso"
                 End If
             Next

@@ -243,12 +243,12 @@ Partial Public Class MainClass
                 Dim dtx As DataTable
                 ' This expects r_mesas to have a row for Mesa, because Rows(0) is read without a
                 ' check.
-                Dim ddtx As DataTable = sql.SQLTable("SELECT unionmesa FROM r_mesas WHERE mesa = '" & Mesa & "'")
+                Dim dtUnionMesa As DataTable = sql.SQLTable("SELECT unionmesa FROM r_mesas WHERE mesa = '" & Mesa & "'")
                 dtx = sql.SQLTable("SELECT COUNT(comensal) AS 'cuantos' FROM r_cuentasPorComensal WHERE mesa = '" & Mesa & "'")
                 ' When the table is joined, the count also covers per-diner bills stored under the
                 ' joined table.
-                If cNull(ddtx.Rows(0)("unionmesa")) <> "" Then
-                    dtx = sql.SQLTable("SELECT COUNT(comensal) AS 'cuantos' FROM r_cuentasPorComensal WHERE (mesa = '" & Mesa & "' OR mesa = '" & ddtx.Rows(0)("unionmesa") & "')")
+                If cNull(dtUnionMesa.Rows(0)("unionmesa")) <> "" Then
+                    dtx = sql.SQLTable("SELECT COUNT(comensal) AS 'cuantos' FROM r_cuentasPorComensal WHERE (mesa = '" & Mesa & "' OR mesa = '" & dtUnionMesa.Rows(0)("unionmesa") & "')")
                 End If
                 ' Earlier per-diner bills are removed only after the user answers "Si". Any other
                 ' answer cancels printing.
@@ -348,14 +348,14 @@ Partial Public Class MainClass
                             If dt.Rows.Count = 0 Then
                                 Exit Sub
                             End If
-                            Dim dtx2 As DataTable = sql.SQLTable("SELECT * FROM r_menu WHERE articulo = '" & dt.Rows(0)("articulo") & "'")
-                            If dtx2.Rows.Count = 0 Then
+                            Dim dtMenu As DataTable = sql.SQLTable("SELECT * FROM r_menu WHERE articulo = '" & dt.Rows(0)("articulo") & "'")
+                            If dtMenu.Rows.Count = 0 Then
                                 Exit Sub
                             End If
                             If EjecutaNetScript("PREGUNTA", "", Uid, Estacion, True, "?Mensaje=Seguro de cambiar la orden?", Nothing) = "No" Then Exit Sub
                             ' The menu id for the ordered article is passed with the order id, so
                             ' the options form can edit this order.
-                            preparaFormaDeOpciones(dtx2.Rows(0)("id"), rIDPlatillox)
+                            preparaFormaDeOpciones(dtMenu.Rows(0)("id"), rIDPlatillox)
                         Case "btnEliminar"
                             Dim dtvalid As DataTable = sql.SQLTable("SELECT confirmado FROM r_comandas WHERE id = " & rIDPlatillox)
                             If gf.Val2(dtvalid.Rows(0)("confirmado")) = 0 Then

@@ -665,13 +665,13 @@ Partial Public Class SQLCloud
         End If
 
         args = args.Replace("'", Chr(34))
-        Dim gg1 As New ProcessStartInfo()
-        gg1.FileName = IO.Path.GetDirectoryName(System.Reflection.Assembly.GetExecutingAssembly().Location) + "\meeditor.exe"
-        gg1.Arguments = args
-        gg1.UseShellExecute = False
-        gg1.RedirectStandardOutput = False
-        gg1.CreateNoWindow = False
-        Process.Start(gg1)
+        Dim startInfo As New ProcessStartInfo()
+        startInfo.FileName = IO.Path.GetDirectoryName(System.Reflection.Assembly.GetExecutingAssembly().Location) + "\meeditor.exe"
+        startInfo.Arguments = args
+        startInfo.UseShellExecute = False
+        startInfo.RedirectStandardOutput = False
+        startInfo.CreateNoWindow = False
+        Process.Start(startInfo)
 
     End Sub
 
@@ -696,14 +696,14 @@ Partial Public Class SQLCloud
             dict.Add("Parameters", parameters)
             IO.File.WriteAllText(Path.GetDirectoryName(System.Reflection.Assembly.GetExecutingAssembly().Location) + "\netscript.json", Newtonsoft.Json.JsonConvert.SerializeObject(dict))
 
-            Dim gg1 As New ProcessStartInfo()
-            gg1.FileName = Path.GetDirectoryName(System.Reflection.Assembly.GetExecutingAssembly().Location) + "\netscript.exe"
-            gg1.Arguments = script
-            gg1.UseShellExecute = False
-            gg1.RedirectStandardOutput = False
-            gg1.CreateNoWindow = False
-            Dim gg As Process = Process.Start(gg1)
-            gg.WaitForExit()
+            Dim startInfo As New ProcessStartInfo()
+            startInfo.FileName = Path.GetDirectoryName(System.Reflection.Assembly.GetExecutingAssembly().Location) + "\netscript.exe"
+            startInfo.Arguments = script
+            startInfo.UseShellExecute = False
+            startInfo.RedirectStandardOutput = False
+            startInfo.CreateNoWindow = False
+            Dim proceso As Process = Process.Start(startInfo)
+            proceso.WaitForExit()
             Return "Ok."
         Catch ex As Exception
             Return "Error: " + ex.ToString
