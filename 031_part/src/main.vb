@@ -116,7 +116,7 @@ Public Class MyCODIInterop
 End Class
 
 Public Class MyCODI
-    Public Function createMessage(cuentaBeneficiario As String, sGuid As String, numeroDeReferencia As String, monto As Decimal, sJasonData As String, sKey As String) As String
+    Public Function createMessage(cuentaBeneficiario As String, sGuid As String, numeroDeReferencia As String, monto As Decimal, sJsonData As String, sKey As String) As String
         Dim oCUOT As coditable
         ' The key check comes first, so a wrong key returns before any table write or POST.
         If sKey <> "ACCESS_KEY_PLACEHOLDER" Then
@@ -131,21 +131,21 @@ Public Class MyCODI
             ' A storage failure returns the exception text followed by the request JSON after a
             ' CrLf.
             Return ex.ToString & ControlChars.CrLf &
-                sJasonData
+                sJsonData
         End Try
         Dim sRes As String
-        sRes = POSTUrl("https://cobros.example/api/mensajeDeCobro22", sJasonData)
+        sRes = POSTUrl("https://cobros.example/api/mensajeDeCobro22", sJsonData)
 
         ' Any response containing "Error" anywhere is treated as a failure and echoed with the
         ' payload. This includes the "Error: " text POSTUrl returns.
         If sRes.IndexOf("Error") >= 0 Then
             Return sRes & ControlChars.CrLf &
-                sJasonData
+                sJsonData
         End If
         Return sRes
 
     End Function
-    Public Function createQRMessage(numeroCelular As String, sGuid As String, numeroDeReferencia As String, sJasonData As String, sKey As String) As String
+    Public Function createQRMessage(numeroCelular As String, sGuid As String, numeroDeReferencia As String, sJsonData As String, sKey As String) As String
         Dim oCUOT As coditable
         If sKey <> "ACCESS_KEY_PLACEHOLDER" Then
             Return "Error: Error on Access key"
@@ -156,19 +156,19 @@ Public Class MyCODI
             oCUOT.insertOrUpdate()
         Catch ex As Exception
             Return ex.ToString & ControlChars.CrLf &
-                sJasonData
+                sJsonData
         End Try
         Dim sRes As String
-        sRes = POSTUrl("https://cobros.example/api/mensajeDeCobroQR", sJasonData)
+        sRes = POSTUrl("https://cobros.example/api/mensajeDeCobroQR", sJsonData)
 
         If sRes.IndexOf("Error") >= 0 Then
             Return sRes & ControlChars.CrLf &
-                sJasonData
+                sJsonData
         End If
         Return sRes
 
     End Function
-    Public Function createQRMessage22(cuentaBeneficiario2 As String, sGuid As String, numeroDeReferencia As String, sJasonData As String, sKey As String) As String
+    Public Function createQRMessage22(cuentaBeneficiario2 As String, sGuid As String, numeroDeReferencia As String, sJsonData As String, sKey As String) As String
         Dim oCUOT As coditable
         If sKey <> "ACCESS_KEY_PLACEHOLDER" Then
             Return "Error: Error on Access key"
@@ -179,16 +179,16 @@ Public Class MyCODI
             oCUOT.insertOrUpdate()
         Catch ex As Exception
             Return ex.ToString & ControlChars.CrLf &
-                sJasonData
+                sJsonData
         End Try
         Dim sRes As String
         ' This posts to the same address as createQRMessage. Only the payload, which carries
         ' tipoDePago 22, differs.
-        sRes = POSTUrl("https://cobros.example/api/mensajeDeCobroQR", sJasonData)
+        sRes = POSTUrl("https://cobros.example/api/mensajeDeCobroQR", sJsonData)
 
         If sRes.IndexOf("Error") >= 0 Then
             Return sRes & ControlChars.CrLf &
-                sJasonData
+                sJsonData
         End If
         Return sRes
 

@@ -116,7 +116,7 @@ public partial class MainClass : Form
 
     private void Form7_Load(object sender, EventArgs e)
     {
-        Desing();
+        Diseno();
     }
 
     private void btnAceptar_Click(object sender, EventArgs e)
@@ -148,7 +148,7 @@ public partial class MainClass : Form
         Close();
     }
 
-    private void Desing()
+    private void Diseno()
     {
         btnAceptar.BackColor = Color.FromArgb(22, 160, 134);
         btnCancelar.BackColor = Color.FromArgb(205, 97, 85);

@@ -183,7 +183,7 @@ Partial Public Class MainClass
     Sub inicializaComponentes()
 
         ''
-        '' DataGrip de la consulta
+        '' DataGridView de la consulta
         ''
         Me.DataGridView1 = New System.Windows.Forms.DataGridView()
         ' BeginInit and EndInit group the grid's property changes into one initialization.
