@@ -267,7 +267,7 @@ Public Class MainClass
         btnOut.MouseLeave
         Dim btn As Button = CType(sender, Button)
         ' Restores the Designer's back colour of 192,192,0.
-        btn.BackColor = Color.FromArgb(CInt(CByte(192)), CInt(CByte(192)), CInt(CByte(0)))
+        btn.BackColor = Color.FromArgb(192, 192, 0)
     End Sub
 
     Private Function Pregunta(mensaje As String) As String

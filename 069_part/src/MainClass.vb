@@ -307,7 +307,7 @@ Public Class MainClass
     End Sub
     Private Sub btn_MouseLeave(sender As System.Object, e As System.EventArgs) Handles btnConfirm.MouseLeave, btnOut.MouseLeave
         Dim btn As Button = sender
-        btn.BackColor = System.Drawing.Color.FromArgb(CType(CType(192, Byte), Integer), CType(CType(192, Byte), Integer), CType(CType(0, Byte), Integer))
+        btn.BackColor = System.Drawing.Color.FromArgb(192, 192, 0)
     End Sub
 
     Private Sub Identification_FormClosed(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosedEventArgs) Handles MyBase.FormClosed

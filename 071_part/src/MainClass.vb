@@ -185,7 +185,7 @@ Public Class MainClass
     End Sub
 
     Public Function CheckCaptureResult(ByVal captureResult As CaptureResult) As Boolean
-        If captureResult.Data Is Nothing Or captureResult.ResultCode <> 0 Then
+        If captureResult.Data Is Nothing Or captureResult.ResultCode <> Constants.ResultCode.DP_SUCCESS Then
 
             If (captureResult.ResultCode <> Constants.ResultCode.DP_SUCCESS) Then
                 _reset = True
@@ -253,7 +253,7 @@ Public Class MainClass
                 result = Comparison.Compare(resultConversion.Data, 0, fmdLeido, 0)
 
                 If result.Score < score Then
-                    If result.ResultCode = 0 Then
+                    If result.ResultCode = Constants.ResultCode.DP_SUCCESS Then
                         Dim drX As DataTable
                         drX = sql.SQLTable("SELECT usuario, clave FROM usuarios WHERE usuario = '" & row("usuario").ToString().Replace("'", "''") & "'")
                         If drX.Rows.Count > 0 Then

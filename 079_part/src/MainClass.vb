@@ -74,7 +74,7 @@ Public Class MainClass
                 ' 11 columns and 7 rows. Width becomes 11 * 144 + Int(27.5) = 1611, and height
                 ' becomes 7 * 122 + 30 + 16 = 900.
                 iAnchoInicial = CInt(iColumnasTotales * iAnchoBtn + Int(iColumnasTotales * iFactorAncho))
-                iAltoInicial = CInt(iFilasTotales * (iAltoBtn + Int(2200 / 72)) + Int(2200 / 72) + (1600 / 100))
+                iAltoInicial = CInt(iFilasTotales * (iAltoBtn + Int(2200 / 72)) + Int(2200 / 72) + iFactorAlto)
                 ' Centers on the working area's size only. Its Location offset is not added.
                 iPosX = CInt((System.Windows.Forms.Screen.PrimaryScreen.WorkingArea.Size.Width - iAnchoInicial) / 2)
                 iPosY = CInt((System.Windows.Forms.Screen.PrimaryScreen.WorkingArea.Size.Height - iAltoInicial) / 2)
@@ -89,7 +89,7 @@ Public Class MainClass
             iColumnasTotales = CInt(Fix(iAnchoInicial / iAnchoBtn))
             iFilasTotales = IncrementaODisminuyeElValor(CDec(iAltoInicial / (iAltoBtn + Int(2200 / 72))))
             iAnchoInicial = CInt(iColumnasTotales * iAnchoBtn + Int(iColumnasTotales * iFactorAncho))
-            iAltoInicial = CInt(iFilasTotales * (iAltoBtn + Int(2200 / 72)) + Int(2200 / 72) + (1600 / 100))
+            iAltoInicial = CInt(iFilasTotales * (iAltoBtn + Int(2200 / 72)) + Int(2200 / 72) + iFactorAlto)
             iPosX = CInt((System.Windows.Forms.Screen.PrimaryScreen.WorkingArea.Size.Width - iAnchoInicial) / 2)
             iPosY = CInt((System.Windows.Forms.Screen.PrimaryScreen.WorkingArea.Size.Height - iAltoInicial) / 2)
         End If
@@ -206,7 +206,7 @@ Public Class MainClass
         With btn
             .Width = iAnchoBtn
             .Height = iAltoBtn
-            .Location = New System.Drawing.Point(iPosX, CInt(iFila))
+            .Location = New System.Drawing.Point(iPosX, iFila)
             .BackColor = Color.White
             .Text = Text
             .Visible = True
@@ -222,7 +222,7 @@ Public Class MainClass
             ReturnValue = ""
             Me.Close()
         Else
-            ReturnValue = CType(sender, Windows.Forms.Button).Name
+            ReturnValue = b.Name
             Me.Close()
         End If
     End Sub
@@ -247,7 +247,7 @@ Public Class MainClass
         iColumnasTotales = CInt(Fix(iAnchoInicial / iAnchoBtn))
         iFilasTotales = IncrementaODisminuyeElValor(CDec(iAltoInicial / (iAltoBtn + Int(2200 / 72))))
         iAnchoInicial = CInt(iColumnasTotales * iAnchoBtn + Int(iColumnasTotales * iFactorAncho))
-        iAltoInicial = CInt(iFilasTotales * (iAltoBtn + Int(2200 / 72)) + Int(2200 / 72) + (1600 / 100))
+        iAltoInicial = CInt(iFilasTotales * (iAltoBtn + Int(2200 / 72)) + Int(2200 / 72) + iFactorAlto)
         ' If a record exists, the current position is kept and the file is rewritten from scratch.
         ' Otherwise the window is recentred and the record is written here and again below onto
         ' the same line, where the reader takes the first match.

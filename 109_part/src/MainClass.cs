@@ -620,11 +620,11 @@ public class MainClass : Form
 			{
 				// This branch cannot run: the clamp just above already raised Height and Width to
 				// at least the minimum.
-				Height = checked((int)Math.Round((double)(float)(MarcoAnteriorMinAlto - 100f)));
+				Height = checked((int)Math.Round((double)(MarcoAnteriorMinAlto - 100f)));
 			}
 			if (Width < MarcoAnteriorMinAncho)
 			{
-				Width = checked((int)Math.Round((double)(float)(MarcoAnteriorMinAncho - 100f)));
+				Width = checked((int)Math.Round((double)(MarcoAnteriorMinAncho - 100f)));
 			}
 		}
 		// Scaling must use the size from before this resize. The stored size is updated only

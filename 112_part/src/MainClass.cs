@@ -926,8 +926,8 @@ public class MainClass : Form
         {
             // Dar un poco más de las dimensiones mínimas verdaderas para que en en la
             // forma quepan los controles:
-            if (Height < MINHeight) { Height = (int)Math.Round((float)(MINHeight - 100f)); }
-            if (Width < MINWidth) { Width = (int)Math.Round((float)(MINWidth - 100f)); }
+            if (Height < MINHeight) { Height = (int)Math.Round((MINHeight - 100f)); }
+            if (Width < MINWidth) { Width = (int)Math.Round((MINWidth - 100f)); }
         }
 
         // Scaling is relative to the previous size, not to the designed size. Rounding to whole
