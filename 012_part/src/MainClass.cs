@@ -651,8 +651,7 @@ public class MainClass : Form
 			// literal.
 			DataTable dtLocal = sql.SQLTable("SELECT * FROM terminales WHERE terminal = '" + r.Text.Replace("'", "''") + "'");
 			if (dtLocal.Rows.Count == 0) {
-				EnUI(() => r.SubItems[2].Text = "Esta terminal no esta configurada");
-				EnUI(() => r.BackColor = Color.Red);
+				EnUI(() => { r.SubItems[2].Text = "Esta terminal no esta configurada"; r.BackColor = Color.Red; });
 				return;
 			}
 
@@ -668,8 +667,7 @@ public class MainClass : Form
 			    cn.Dispose();
 			}
 
-			EnUI(() => r.SubItems[2].Text = "Ok.");
-			EnUI(() => r.BackColor = Color.LightGreen);
+			EnUI(() => { r.SubItems[2].Text = "Ok."; r.BackColor = Color.LightGreen; });
 			dtLocal = null;
 		} catch (Exception ex) {
 		    EnUI(() => r.BackColor = Color.Red);
