@@ -607,7 +607,7 @@ static partial class TSql
         if (!At(l, i).Is("ALTER") || !At(l, i + 1).Is("COLUMN")) throw SqlError.Unsupported("ALTER TABLE ... " + At(l, i).Text);
         var c = Column(l.GetRange(i + 2, l.Count - i - 2), cx); string old = Q("_tsql_old_" + c.Name);
         // The old column's triggers go first: SQLite drops no column that a trigger names.
-        var r = new[] { "check", "money" }.SelectMany(k => new[] { 'I', 'U' }.Select(e => $"DROP TRIGGER IF EXISTS {Q($"_tsql_{k}_{table}_{c.Name}_{e}")}")).ToList();
+        var r = new[] { "check", "money" }.SelectMany(k => new[] { 'I', 'U' }.Select(e => $"DROP TRIGGER IF EXISTS {TypeTrigger(k, table, c, e)}")).ToList();
         r.Add($"ALTER TABLE {t} RENAME COLUMN {Q(c.Name)} TO {old}"); r.Add($"ALTER TABLE {t} ADD COLUMN {ColSql(c, true)}");
         r.AddRange(TypeTriggers(table, c));
         r.Add($"UPDATE {t} SET {Q(c.Name)} = {old}"); r.Add($"ALTER TABLE {t} DROP COLUMN {old}");
@@ -619,10 +619,13 @@ static partial class TSql
     /// '' as an int); else the statement fails with SQL Server's conversion error (tsql_check), as SQL Server refuses it.
     static IEnumerable<string> TypeTriggers(string table, ColDef c) => c.Text || c.Decl is "BIT" or "VARBINARY" ? Enumerable.Empty<string>() : new[] { "INSERT", "UPDATE OF " + Q(c.Name) }.Select(ev =>
         !c.Decl.Contains("MONEY")
-        ? $"CREATE TRIGGER {Q($"_tsql_check_{table}_{c.Name}_{ev[0]}")} BEFORE {ev} ON {Q(table)} FOR EACH ROW WHEN typeof(NEW.{Q(c.Name)}) = 'text' BEGIN "
+        ? $"CREATE TRIGGER {TypeTrigger("check", table, c, ev[0])} BEFORE {ev} ON {Q(table)} FOR EACH ROW WHEN typeof(NEW.{Q(c.Name)}) = 'text' BEGIN "
             + $"SELECT tsql_check('{c.Decl}', NEW.{Q(c.Name)}); END"
-        : $"CREATE TRIGGER {Q($"_tsql_money_{table}_{c.Name}_{ev[0]}")} AFTER {ev} ON {Q(table)} FOR EACH ROW WHEN typeof(NEW.{Q(c.Name)}) = 'text' BEGIN "
+        : $"CREATE TRIGGER {TypeTrigger("money", table, c, ev[0])} AFTER {ev} ON {Q(table)} FOR EACH ROW WHEN typeof(NEW.{Q(c.Name)}) = 'text' BEGIN "
         + $"UPDATE {Q(table)} SET {Q(c.Name)} = tsql_money(NEW.{Q(c.Name)}) WHERE rowid = NEW.rowid; END");
+
+    /// The name of a column's check or money trigger on INSERT ('I') or UPDATE ('U').
+    static string TypeTrigger(string kind, string table, ColDef c, char ev) => Q($"_tsql_{kind}_{table}_{c.Name}_{ev}");
 
     public static string CreateIndex(List<Node> l, Ctx cx)
     {
