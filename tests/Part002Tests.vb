@@ -9,7 +9,7 @@ Public Class Part002Tests
         Dispose()
         Db("INSERT INTO cfd_datos (rfcAzure, iddispositivo, latitud, longitud) VALUES ('XAXX010101002', 'DISP-2', '19.43', '-99.13');" &
            "INSERT INTO prods (articulo, descrip, costo, costo_u, unidad, impuesto) VALUES ('P002-V', 'Vendido', 50, 60, 'PZA', 'IVA');" &
-           "INSERT INTO ventas (venta, guid, tipo_doc, estado, cliente, vend, f_emision, f_venc, usuhora, seriedocumento, no_referen, estacion, sucursal, importe, impuesto, concepto1) VALUES (90202, @p0, 'REM', 'CO', 'MOSTR', 'V01', '2025-03-04', '2025-04-03', '12:30:00', 'R', '778', 'CAJA1', 'MATRIZ', 100, 16, 'EFECTIVO');" &
+           "INSERT INTO ventas (venta, guid, tipo_doc, estado, cliente, vend, f_emision, f_venc, usufecha, usuhora, seriedocumento, no_referen, estacion, sucursal, importe, impuesto, concepto1) VALUES (90202, @p0, 'REM', 'CO', 'MOSTR', 'V01', '2025-03-04', '2025-04-03', '2025-03-04', '12:30:00', 'R', '778', 'CAJA1', 'MATRIZ', 100, 16, 'EFECTIVO');" &
            "INSERT INTO partvta (id_salida, venta, articulo, puid, observ, precio, cantidad, usufecha, usuhora, descuento, clave, prdescrip, prcantidad, impuesto) VALUES (1, 90202, 'P002-V', 'p1', 'Cafe ''molido''', 116, 2, '2025-03-04', '12:30:00', 0, 'p002-v', 'cafe', 2, 16)", Guid)
     End Sub
 
@@ -114,7 +114,7 @@ Public Class Part002Tests
         End Using
         File.Delete(zip)
         Dim texto = Text.Encoding.UTF8.GetString(xml.ToArray)
-        For Each s In {"GUID='" & Guid & "'", "venta='90202'", "total='116.00'", "sku='P002-V'", "descripcion='Cafe molido'", "costoPromedio='50.0000'", "nombreImpuesto='IVA'"}
+        For Each s In {"GUID='" & Guid & "'", "venta='90202'", "total='116.00'", "usufecha='2025-03-04'", "usuhora='12:30:00'", "sku='P002-V'", "descripcion='Cafe molido'", "costoPromedio='50.0000'", "nombreImpuesto='IVA'"}
             Assert.Contains(s, texto)
         Next
     End Sub

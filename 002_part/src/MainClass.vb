@@ -238,8 +238,8 @@ Public Class MainClass
             xml &= " folio='" & vta("no_referen") & "'" & vbCrLf
             xml &= " estacion='" & vta("estacion") & "'" & vbCrLf
             xml &= " usuario='" & vta("sucursal") & "'" & vbCrLf
-            xml &= " usufecha='" & vta("sucursal") & "'" & vbCrLf
-            xml &= " usuhora='" & vta("sucursal") & "'" & vbCrLf
+            xml &= " usufecha='" & If(IsDBNull(vta("usufecha")), "", CDate(vta("usufecha")).ToString("yyyy-MM-dd")) & "'" & vbCrLf
+            xml &= " usuhora='" & vta("usuhora") & "'" & vbCrLf
             ' In VB, + binds tighter than &, so importe 100 and impuesto 16 are summed to 116
             ' before being appended.
             xml &= " total='" & vta("importe") + vta("impuesto") & "'" & vbCrLf
@@ -439,7 +439,7 @@ Public Class MainClass
             .AutoScaleDimensions = New SizeF(11.0!, 21.0!)
             .AutoScaleMode = AutoScaleMode.Font
             .BackColor = Color.White
-            .ClientSize = New Drawing.Size(500, 150)
+            .ClientSize = New Drawing.Size(920, 250)
             .Font = New Drawing.Font("Arial", 10.8!, Drawing.FontStyle.Bold, Drawing.GraphicsUnit.Point, CType(0, Byte))
             .FormBorderStyle = FormBorderStyle.FixedDialog
             .Margin = New Padding(4)
