@@ -234,7 +234,7 @@ Public Class MainClass
 
             dt = gf.SQLTable("SELECT codigo, usufecha, referencias FROM formatosdelta WHERE formato = '" & Replace(Procedimiento, "'", "''") & "'", scriptsConnectionString)
 
-            If dt Is Nothing Or dt.Rows.Count = 0 Then
+            If dt Is Nothing OrElse dt.Rows.Count = 0 Then
                 Return ""
             End If
 
