@@ -556,6 +556,9 @@ Partial Public Class MainClass
                         strTemporal = ""
                     End If
                 End If
+            Else
+                buscaParametros = False
+                strTemporal = ""
             End If
         End While
 
@@ -587,7 +590,7 @@ Partial Public Class MainClass
             ' itself is given ConnectionString for its data.
             _dtCodigo = gf.SQLTable("SELECT codigo, usufecha, referencias FROM formatosdelta WHERE formato = '" & Replace(Procedimiento, "'", "''") & "'", scriptsConnectionString)
 
-            If _dtCodigo Is Nothing Or _dtCodigo.Rows.Count = 0 Then Return ""
+            If _dtCodigo Is Nothing OrElse _dtCodigo.Rows.Count = 0 Then Return ""
 
             ' The caller's references and the stored ones are joined with ';'. "{app}" in the
             ' stored list is replaced by AppPath so scripts can reference assemblies beside the
