@@ -274,7 +274,7 @@ Public Class MainClass
             Dim myDta As DataTable
             ' Returns "" when no script is stored under this formato name.
             myDta = gf.SQLTable("SELECT codigo, usufecha, referencias FROM formatosdelta WHERE formato = '" & Replace(Procedimiento, "'", "''") & "'", scriptsConnectionString)
-            If myDta Is Nothing Or myDta.Rows.Count = 0 Then
+            If myDta Is Nothing OrElse myDta.Rows.Count = 0 Then
                 Return ""
             End If
 
