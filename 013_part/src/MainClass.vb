@@ -45,9 +45,9 @@ Public Class MainClass
         ' throws here.
         iAniosDelRol = ObtieneParametro("AniosDelRol")
         If ObtieneParametro("HoraDeVisita") <> "" Then
-            ' Only the time part is used later. The joined text is in dd/MM/yyyy form, and CDate
-            ' reads it with the current culture.
-            timePicker.Value = CDate(Now.ToString("dd/MM/yyyy") & " " & ObtieneParametro("HoraDeVisita"))
+            ' Only the time part is used later. CDate reads the time text with the current culture,
+            ' and that time is placed on today's date.
+            timePicker.Value = Now.Date.Add(CDate(ObtieneParametro("HoraDeVisita")).TimeOfDay)
         End If
 
         txtNota.Text = ObtieneParametro("NotaDelProveedor")
@@ -79,7 +79,7 @@ Public Class MainClass
         SQLBuilder.Reset()
 
         ' There is one rol row per proveedor: insert it when none exists, otherwise update it.
-        If oTable.Rows.Count = 0 Or oTable Is Nothing Then
+        If oTable Is Nothing OrElse oTable.Rows.Count = 0 Then
             SQLBuilder.CreateInsert("rolDelProveedor")
             SQLBuilder.AddField("proveedor", sProveedor)
         Else
@@ -139,7 +139,7 @@ Public Class MainClass
                         'Verifica si ya existe la visita para no duplicarla
                         oTable = gf.SQLTable("SELECT id FROM visitaDeProveedores WHERE proveedor = '" & Replace(sProveedor, "'", "''") & "' AND fecha = '" & dtmFecha.ToString("yyyyMMdd") & "'", ConnectionString)
 
-                        If oTable.Rows.Count = 0 Or oTable Is Nothing Then
+                        If oTable Is Nothing OrElse oTable.Rows.Count = 0 Then
                             SQLBuilder.CreateInsert("visitaDeProveedores")
                             SQLBuilder.AddField("proveedor", sProveedor)
                             SQLBuilder.AddField("fecha", dtmFecha.ToString("yyyyMMdd"))
@@ -198,6 +198,9 @@ Public Class MainClass
                         strTexto = ""
                     End If
                 End If
+            Else
+                bBandera = False
+                strTexto = ""
             End If
         Loop
 
@@ -270,7 +273,7 @@ Public Class MainClass
             sSQL = "SELECT codigo, usufecha, referencias FROM formatosdelta WHERE formato = '" & Replace(Procedimiento, "'", "''") & "'"
             oTable = gf.SQLTable(sSQL, scriptsConnectionString)
 
-            If oTable Is Nothing Or oTable.Rows.Count = 0 Then
+            If oTable Is Nothing OrElse oTable.Rows.Count = 0 Then
                 Return ""
             End If
 
