@@ -84,7 +84,7 @@ Public Class MainClass
 
         If Not sumaUtilidad.Equals(DBNull.Value) Then
             If Not sumaTotal.Equals(DBNull.Value) And Not sumaCosto.Equals(DBNull.Value) Then
-                Dim PorUtil As Decimal = sumaCosto / (sumaTotal / 100)
+                Dim PorUtil As Decimal = sumaUtilidad / sumaTotal
                 rp.AddStat("Utilidad $", Decimal.Parse(sumaUtilidad).ToString("C2"), PorUtil.ToString("0.00%"))
             Else
                 rp.AddStat("Utilidad $", Decimal.Parse(sumaUtilidad).ToString("C2"), "0.00%")
