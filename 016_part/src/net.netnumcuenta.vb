@@ -186,7 +186,7 @@ Public Class MainClass
             ' Single quotes are doubled to keep the name inside the SQL literal.
             dt = gf.SQLTable("SELECT codigo, usufecha, referencias FROM formatosdelta WHERE formato = '" & Replace(Procedimiento, "'", "''") & "'", ConnectionString)
             ' A missing script yields "" rather than an error.
-            If dt Is Nothing Or dt.Rows.Count = 0 Then Return ""
+            If dt Is Nothing OrElse dt.Rows.Count = 0 Then Return ""
             csn.RunAssembly(dt.Rows(0)("codigo").ToString(),
                             Procedimiento,
                             CDate(dt.Rows(0)("usufecha").ToString()),
