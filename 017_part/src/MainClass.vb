@@ -154,31 +154,31 @@ Public Class MainClass
     End Sub
 
     Sub SincVentas()
-        While bV <> 0
+        While bV <> 0 AndAlso trV Is Thread.CurrentThread
             Try
                 logErrorFile("Procesando FC_SINC_VENTAS")
                 tools.RunFromDatabase("FC_SINC_VENTAS", ConnectionString, "", Uid, Estacion, AppPath, Nothing, scriptsConnectionString)
             Catch ex As Exception
                 logErrorFile("Error en FC_SINC_VENTAS: " + ex.ToString)
             End Try
-            Thread.Sleep(nV)
+            Thread.Sleep(Math.Max(nV, 0))
         End While
     End Sub
 
     Sub SincNotas()
-        While bN <> 0
+        While bN <> 0 AndAlso trN Is Thread.CurrentThread
             Try
                 logErrorFile("Procesando FC_SINC_NOTAS")
                 tools.RunFromDatabase("FC_SINC_NOTAS", ConnectionString, "", Uid, Estacion, AppPath, Nothing, scriptsConnectionString)
             Catch ex As Exception
                 logErrorFile("Error en FC_SINC_NOTAS: " + ex.ToString)
             End Try
-            Thread.Sleep(nN)
+            Thread.Sleep(Math.Max(nN, 0))
         End While
     End Sub
 
     Sub SincProds()
-        While bP
+        While bP AndAlso trP Is Thread.CurrentThread
             Try
                 logErrorFile("Procesando FC_SINC_PRODS")
                 EjecutaNetScript("FC_SINC_PRODS", "", Uid, Estacion, True, "")
@@ -186,19 +186,19 @@ Public Class MainClass
             Catch ex As Exception
                 logErrorFile("Error en FC_SINC_PRODS: " + ex.ToString)
             End Try
-            Thread.Sleep(nP)
+            Thread.Sleep(Math.Max(nP, 0))
         End While
     End Sub
 
     Sub SincExistencias()
-        While bE <> 0
+        While bE <> 0 AndAlso trE Is Thread.CurrentThread
             Try
                 logErrorFile("Procesando FC_SINC_EXISTENCIAS")
                 tools.RunFromDatabase("FC_SINC_EXISTENCIAS", ConnectionString, "", Uid, Estacion, AppPath, Nothing, scriptsConnectionString)
             Catch ex As Exception
                 logErrorFile("Error en FC_SINC_EXISTENCIAS: " + ex.ToString)
             End Try
-            Thread.Sleep(nE)
+            Thread.Sleep(Math.Max(nE, 0))
         End While
     End Sub
 
@@ -226,7 +226,7 @@ Public Class MainClass
             ' Quotes are doubled so the script name stays inside the SQL literal.
             sdr = gf.SQLTable("SELECT codigo, usufecha, referencias FROM formatosdelta WHERE formato = '" & Replace(Procedimiento, "'", "''") & "'", scriptsConnectionString)
             ' With no stored script, nothing runs and "" is returned.
-            If sdr Is Nothing Or sdr.Rows.Count = 0 Then Return ""
+            If sdr Is Nothing OrElse sdr.Rows.Count = 0 Then Return ""
             If Referencias <> "" Then
                 ' Caller references come first, then the stored ones, with {app} replaced by the
                 ' application path.
