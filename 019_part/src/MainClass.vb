@@ -60,7 +60,7 @@ Public Class MainClass
         dtTicketText = midb.SQLTable("SELECT * FROM tickettext", ConnectionString)
 
         ' Rows(0) requires that the sale exists; if no ventas row matches, it throws.
-        If sDiseniandoMe = "NO" Then
+        If sDiseniandoMe <> "SI" Then
             sSQL2 = "SELECT usuario, nombre FROM usuarios WHERE usuario = '" & dtVentas.Rows(0).Item("usuario").ToString.Trim.Replace("'", "''") & "'"
             sSQL = "SELECT * FROM clients WHERE cliente = '" & dtVentas.Rows(0).Item("cliente").ToString.Trim.Replace("'", "''") & "'"
         Else
