@@ -43,4 +43,13 @@ Public Class Part020Tests
         t.Rows.Add("", 0D)
         Assert.Equal("([['nombre','Vencido'],['O\'Hara',1850.5]," & vbCrLf & "['',0]" & vbCrLf & "]);", Script().txtData(t))
     End Sub
+
+    <Fact>
+    Public Sub txtData_writes_a_receivable_without_due_date_as_empty_text_and_whole_numbers_bare()
+        Dim t As New DataTable
+        t.Columns.Add("Vencimiento", GetType(Date))
+        t.Columns.Add("dias", GetType(Integer))
+        t.Rows.Add(DBNull.Value, 5)
+        Assert.Equal("([['Vencimiento','dias'],['',5]" & vbCrLf & "]);", Script().txtData(t))
+    End Sub
 End Class

@@ -211,11 +211,11 @@ Public Class MainClass
                 ' quotes escaped for the script literal.
                 If Not col.DataType.ToString = "System.Double" And
                    Not col.DataType.ToString = "System.Decimal" And
-                   Not col.DataType.ToString = "System.Integer" Then
+                   Not col.DataType.ToString = "System.Int32" Then
                     If col.DataType.ToString = "System.DateTime" Then
-                        ' This keeps the first 10 characters of the culture's date-time text. It
-                        ' throws if that text is shorter than 10 characters.
-                        Sx = Sx & "'" & Replace(drw(col.ColumnName).ToString, "'", "\'").ToString.Substring(0, 10) & "'"
+                        ' This keeps the culture's short date text. A null date is written as an
+                        ' empty string.
+                        Sx = Sx & "'" & Replace(If(IsDBNull(drw(col.ColumnName)), "", CDate(drw(col.ColumnName)).ToShortDateString), "'", "\'") & "'"
                     Else
                         If Not drw(col.ColumnName).ToString = "" Then
                             Sx = Sx & "'" & Replace(drw(col.ColumnName).ToString, "'", "\'").ToString & "'"
