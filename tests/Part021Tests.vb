@@ -79,6 +79,14 @@ Public Class Part021Tests
     End Sub
 
     <Fact>
+    Public Sub Load_lists_the_sales_of_a_table_joined_to_none()
+        Db("UPDATE r_mesas SET unionmesa = NULL WHERE mesa = '921'")
+        Dim lista As String() = Nothing
+        Run(Sub(w) lista = Botones(w))
+        Assert.Equal({"92101", "92102"}, lista.Select(Function(b) b.Substring(7, 5)).ToArray)
+    End Sub
+
+    <Fact>
     Public Sub Arriba_moves_the_sales_one_button_on_and_Abajo_back()
         Dim vistas As New List(Of String)
         Dim vista = Sub(w As Form) vistas.Add(String.Join("/", Enumerable.Range(1, 4).Select(Function(i) If(w.Controls("btnVenta" & i).Visible, w.Controls("btnVenta" & i).Text.Substring(7, 5), "-"))))

@@ -52,11 +52,11 @@ Public Class MainClass
         sql.SQLExec("DELETE FROM r_ventasPorCobrar WHERE venta = " & gf.Val2(Venta))
         Dim dtm As System.Data.DataTable = sql.SQLTable("SELECT unionmesa FROM r_mesas WHERE mesa = '" & Mesa & "'")
         Dim dt As System.Data.DataTable = sql.SQLTable("SELECT COUNT(venta) AS 'cuantas' FROM r_ventasPorCobrar WHERE mesa = '" & Mesa & "'")
-        If Not cNull(dtm.Rows(0)("unionmesa")) = "" Then
+        If Not cNull(dtm.Rows(0)("unionmesa").ToString) = "" Then
             dt = sql.SQLTable("SELECT COUNT(venta) AS 'cuantas' FROM r_ventasPorCobrar WHERE (mesa = '" & Mesa & "' OR mesa = '" & Replace(dtm.Rows(0)("unionmesa").ToString, "'", "''") & "')")
         End If
         If gf.Val2(dt.Rows(0)("cuantas")) = 0 Then
-            If Not cNull(dtm.Rows(0)("unionmesa")) = "" Then
+            If Not cNull(dtm.Rows(0)("unionmesa").ToString) = "" Then
                 sql.SQLExec("UPDATE r_mesas SET estado = 'LIMPIA', activa = 0, mesero = '' WHERE (mesa = '" & Mesa & "' OR mesa = '" & Replace(dtm.Rows(0)("unionmesa").ToString, "'", "''") & "')")
                 sql.SQLExec("DELETE FROM r_cuentasPorComensal WHERE (mesa = '" & Mesa & "' OR mesa = '" & Replace(dtm.Rows(0)("unionmesa").ToString, "'", "''") & "')")
             Else
@@ -139,7 +139,7 @@ Public Class MainClass
         Dim Descuento As Integer = 0
         Dim dtm As System.Data.DataTable = sql.SQLTable("SELECT unionmesa FROM r_mesas WHERE mesa = '" & Mesa & "'")
         dtVentasPC = sql.SQLTable("SELECT venta, comensal, importe FROM r_ventasPorCobrar WHERE mesa = '" & Mesa & "' ORDER BY venta")
-        If Not cNull(dtm.Rows(0)("unionmesa")) = "" Then
+        If Not cNull(dtm.Rows(0)("unionmesa").ToString) = "" Then
             dtVentasPC = sql.SQLTable("SELECT venta, comensal, importe FROM r_ventasPorCobrar WHERE (mesa = '" & Mesa & "' OR mesa = '" & Replace(dtm.Rows(0)("unionmesa").ToString, "'", "''") & "') ORDER BY venta")
         End If
         If dtVentasPC.Rows.Count = 0 Then
@@ -428,6 +428,9 @@ Public Class MainClass
                         kMyParameters = ""
                     End If
                 End If
+            Else
+                bNext = False
+                kMyParameters = ""
             End If
         Loop
         Return kMyParameters
@@ -471,7 +474,7 @@ Public Class MainClass
             Dim dt As DataTable
             Dim cloudTools As New SQLCloudV24.SQLCloudTools
             dt = gf.SQLTable("SELECT codigo, usufecha, referencias FROM formatosdelta WHERE formato = '" & Replace(Procedimiento, "'", "''") & "'", scriptsConnectionString)
-            If dt Is Nothing Or dt.Rows.Count = 0 Then
+            If dt Is Nothing OrElse dt.Rows.Count = 0 Then
                 EjecutaNetScript = ""
                 Exit Function
             End If
