@@ -270,6 +270,10 @@ Partial Public Class MainClass
     End Sub
 
     Public Sub EliminarPartida()
+        ' Component rows are keyed by base tax plus component name, not by id. Two grid rows with
+        ' the same name map to one table row, and this delete removes every row of that name under
+        ' the base.
+        If ExecSQL("DELETE FROM detalleImpuestos WHERE impuestoBase = '" & Replace(Trim(txtImpuestoFinal.Text), "'", "''") & "' AND impuesto = '" & Replace(dgvDetalle.Item(1, dgvDetalle.CurrentCell.RowIndex).Value.ToString.Trim, "'", "''") & "'", ConnectionString) <> "Ok." Then Exit Sub
         ' This reverses the row's share of the total. With a total of 12.00, removing a "+" row of
         ' 16.00 gives -4.00.
         If dgvDetalle.Item(2, dgvDetalle.CurrentCell.RowIndex).Value.ToString.Trim = "+" Then
@@ -279,10 +283,6 @@ Partial Public Class MainClass
         End If
         ' The total is reformatted with sFDinero.
         txtTasaTotal.Text = Format(Val2(CStr(dTasaTotal)), sFDinero)
-        ' Component rows are keyed by base tax plus component name, not by id. Two grid rows with
-        ' the same name map to one table row, and this delete removes every row of that name under
-        ' the base.
-        ExecSQL("DELETE FROM detalleImpuestos WHERE impuestoBase = '" & Replace(Trim(txtImpuestoFinal.Text), "'", "''") & "' AND impuesto = '" & Replace(dgvDetalle.Item(1, dgvDetalle.CurrentCell.RowIndex).Value.ToString.Trim, "'", "''") & "'", ConnectionString)
         ' The row is removed only after its cells have been read for the total and the delete
         ' statement, because both need CurrentCell's row.
         dgvDetalle.Rows.Remove(dgvDetalle.CurrentRow)
@@ -299,6 +299,7 @@ Partial Public Class MainClass
             w.Open()
             draCommand = w.CreateCommand()
             Dim ws As DataTable
+            Try
             For I As Integer = 0 To dgvDetalle.Rows.Count - 1
                 ws = gf.SQLTable("SELECT impuesto FROM detalleImpuestos WHERE impuestoBase = '" & Replace(Trim(txtImpuestoFinal.Text), "'", "''") & "' AND impuesto = '" & Replace(dgvDetalle.Item(1, I).Value.ToString, "'", "''") & "'", ConnectionString)
                 If Not ws Is Nothing Then
@@ -321,7 +322,9 @@ Partial Public Class MainClass
                 End If
                 ws = Nothing
             Next
+            Finally
             w.Close()
+            End Try
             If bDescargaForma Then
                 Me.Close()
             Else
@@ -343,6 +346,7 @@ Partial Public Class MainClass
         w.Open()
         draCommand = w.CreateCommand()
         Dim ws As DataTable
+        Try
         ws = gf.SQLTable("SELECT impuesto FROM impuestos WHERE impuesto = '" & Replace(Trim(txtImpuestoFinal.Text), "'", "''") & "'", ConnectionString)
         If Not ws Is Nothing Then
             If ws.Rows.Count > 0 Then
@@ -362,7 +366,9 @@ Partial Public Class MainClass
         draCommand.ExecuteNonQuery()
         draCommand.Parameters.Clear()
         draCommand.Dispose()
+        Finally
         w.Close()
+        End Try
         ws = Nothing
         Return True
     End Function
@@ -407,6 +413,9 @@ Partial Public Class MainClass
                         strSobrante = ""
                     End If
                 End If
+            Else
+                bPendientes = False
+                strSobrante = ""
             End If
         End While
 
@@ -461,8 +470,8 @@ Partial Public Class MainClass
     ''' Never throws. It returns "Ok." or the exception message.
     ''' </summary>
     Public Function ExecSQL(ByVal SQL As String, ByVal ConnectionString As String, Optional ByVal agregarAlLog As Boolean = True) As String
+        Dim draConnection As New SqlClient.SqlConnection
         Try
-            Dim draConnection As New SqlClient.SqlConnection
             draConnection.ConnectionString = ConnectionString
             draConnection.Open()
             Dim draCommand As Object = draConnection.CreateCommand()
@@ -473,6 +482,7 @@ Partial Public Class MainClass
             draConnection.Dispose()
             Return "Ok."
         Catch ex As Exception
+            draConnection.Dispose()
             If agregarAlLog Then logErrorFile("Error en función ExecSQL: " & SQL & " ---- " & ex.Message)
             Return ex.Message
         End Try
