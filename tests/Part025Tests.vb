@@ -139,6 +139,24 @@ Public Class Part025Tests
     End Sub
 
     <Fact>
+    Public Sub Cobranza_leaves_out_an_amount_typed_but_not_added()
+        Db("UPDATE ventas SET online = 0 WHERE venta = 92501")
+        Run(Sub(w)
+                Paga(w, "", "50")
+                w.Controls.Find("txtImporte", True)(0).Text = "20"
+                CType(w.Controls.Find("btnCobranza", True)(0), Button).PerformClick()
+            End Sub)
+        Assert.Equal(966D, CDec(Db("SELECT saldo FROM clients WHERE cliente = 'C025'").Rows(0)(0)))
+    End Sub
+
+    <Fact>
+    Public Sub Without_a_dollar_rate_a_cash_sale_closes_and_clears_an_old_dollar_payment()
+        Db("UPDATE monedas SET tc = 0 WHERE usufecha = '2025-02-05'; UPDATE ventas SET pago4 = 50, concepto4 = 'EFU' WHERE venta = 92501")
+        Assert.Equal("Ok.|0.00|TICKET P0251|1|0", Run(Sub(w) Paga(w, "", "116")))
+        Assert.Equal({"0", ""}, Db("SELECT pago4, concepto4 FROM ventas WHERE venta = 92501").Rows(0).ItemArray.Select(Function(x) If(TypeOf x Is String, CStr(x), CDec(x).ToString("0.##"))).ToArray)
+    End Sub
+
+    <Fact>
     Public Sub Cobranza_is_refused_over_the_credit_limit_and_for_the_generic_customer()
         Db("UPDATE ventas SET online = 0 WHERE venta = 92501; UPDATE clients SET saldo = 990 WHERE cliente = 'C025'")
         Dim r = Run(Sub(w) CType(w.Controls.Find("btnCobranza", True)(0), Button).PerformClick())

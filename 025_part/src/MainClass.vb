@@ -326,7 +326,7 @@ Partial Public Class MainClass
 
             Dim rowM As DataTable = sql.SQLTable("SELECT tc, usufecha FROM monedas WHERE moneda = 'USD'")
             If rowM.Rows.Count > 0 Then
-                ' tcD stays 0 when there is no USD row, and CalculaPagos divides by it.
+                ' tcD stays 0 when there is no USD row, and CalculaPagos then skips the dollar balance.
                 tcD = Val2(rowM.Rows(0)("tc"))
                 dia = DateTime.Parse(rowM.Rows(0)("usufecha"))
             End If
@@ -581,6 +581,11 @@ Partial Public Class MainClass
                 If cambio <= ncambio Then
                     MyMessage("Revise los importes de los pagos capturados!!!")
                     txtImporte.Enabled = True
+                    btnAgregar.Enabled = True
+                    btnAceptar.Enabled = True
+                    btnCancelar.Enabled = True
+                    dgvPagos.Enabled = True
+                    flpbtn.Enabled = True
                     txtImporte.Focus()
                     Exit Sub
                 End If
@@ -721,6 +726,9 @@ Partial Public Class MainClass
                 Exit Sub
             End If
 
+            ' Only payments already saved count toward the balance put on credit.
+            txtImporte.Text = ""
+            CalculaPagos()
             If Val2(txtCambio.Text) >= 0 Then
                 MyMessage("La cuenta está completada")
                 Exit Sub
@@ -1042,6 +1050,12 @@ Partial Public Class MainClass
 
             If cReturn <> "Ok." Then
                 MyMessage("Error al guardar el pago: " & cReturn)
+                If MPago = "DEV" Then
+                    sql.Reset()
+                    sql.CreateUpdate("Vales", "vale = " & CInt(sVale))
+                    sql.AddField("pagado", 0)
+                    logErrorFile("elimina vale: " & sVale & " --> " & sql.Exec)
+                End If
                 Exit Sub
             End If
 
@@ -1280,9 +1294,9 @@ Partial Public Class MainClass
         Console.WriteLine(txtCambio.Text)
 
         Dim faltantePuro As Decimal = 0
-        ' This divides by tcD, so tcD must not be zero here, and this method has no Try of its
-        ' own.
-        faltantePuro = (Val2(txtTotal.Text) + Val2(txtComision.Text) - Val2(txtPagado.Text)) / tcD
+        ' This divides by tcD, so it is skipped when tcD is zero, since this method has no Try of
+        ' its own.
+        If tcD <> 0 Then faltantePuro = (Val2(txtTotal.Text) + Val2(txtComision.Text) - Val2(txtPagado.Text)) / tcD
 
         Dim faltante = Math.Round(faltantePuro, 2)
         ' Rounds up to the next cent so the dollar figure shown always covers the balance. For
@@ -1310,7 +1324,7 @@ Partial Public Class MainClass
 
     Private Sub btnSig_Click(sender As Object, e As EventArgs) Handles btnSig.Click
         ' For example, with 20 methods and a start of 16 only 4 remain, so there is no next page.
-        If LimiteBotones - inicioBoton < tBotonesMostrar Then
+        If LimiteBotones - inicioBoton <= tBotonesMostrar Then
             Exit Sub
         End If
         inicioBoton += tBotonesMostrar
@@ -1320,7 +1334,13 @@ Partial Public Class MainClass
 
     Private Sub CargaBotones()
         Try
+            Dim anteriores(flpbtn.Controls.Count - 1) As Control
+            flpbtn.Controls.CopyTo(anteriores, 0)
             flpbtn.Controls.Clear()
+            For Each c As Control In anteriores
+                If c.BackgroundImage IsNot Nothing Then c.BackgroundImage.Dispose()
+                c.Dispose()
+            Next
             ' Pages of tBotonesMostrar (8) ordered by orden descending, then description.
             Dim row As DataTable = sql.SQLTable("SELECT * FROM concxc WHERE vista = 1 ORDER BY orden DESC, descrip OFFSET " & inicioBoton & " ROWS FETCH NEXT " & tBotonesMostrar & " ROWS ONLY ")
             Dim btn As Button
@@ -1476,6 +1496,9 @@ Partial Public Class MainClass
                         MyStringParameters = ""
                     End If
                 End If
+            Else
+                existe = False
+                MyStringParameters = ""
             End If
         Loop
 
@@ -1655,13 +1678,11 @@ Partial Public Class MainClass
             'Termina
 
             Dim rowDolares As DataTable = sql.SQLTable("SELECT ISNULL(SUM(pagomxn), 0) As 'importe' FROM ventaspagos WHERE venta = " & iVenta & " AND concepto = 'EFU'")
-            ' An aggregate without GROUP BY always returns one row, so Concepto4 and Pago4 are
-            ' written only when the dollar total in MXN is positive.
-            If rowDolares.Rows.Count > 0 Then
-                If gf.Val2(rowDolares.Rows(0)("importe")) > 0 Then
-                    sql.AddField("Concepto4", "EFU")
-                    sql.AddField("Pago4", gf.Val2(rowDolares.Rows(0)("importe")))
-                End If
+            ' An aggregate without GROUP BY always returns one row, so Concepto4 and Pago4 get
+            ' EFU only when the dollar total in MXN is positive and are cleared otherwise.
+            If rowDolares.Rows.Count > 0 AndAlso gf.Val2(rowDolares.Rows(0)("importe")) > 0 Then
+                sql.AddField("Concepto4", "EFU")
+                sql.AddField("Pago4", gf.Val2(rowDolares.Rows(0)("importe")))
             Else
                 sql.AddField("Concepto4", "")
                 sql.AddField("Pago4", 0)
