@@ -65,8 +65,10 @@ Public Class MainClass
                 sql.SetConnection(tcBaseDato)
                 Dim resCreate As String = sql.SQLExec("CREATE TABLE IF NOT EXISTS timestamp (timestamp)")
                 If resCreate <> "Ok." Then
-                    ' Exit Sub ends the worker thread, so no further passes run.
-                    Exit Sub
+                    ' The failure is logged and the pass is retried after the sleep.
+                    logErrorFile(resCreate)
+                    Thread.Sleep(dormir)
+                    Continue Do
                 End If
                 Dim currentTs As DataTable = sql.SQLTable("SELECT timestamp FROM timestamp")
                 ' This start point is used until a timestamp is stored.
@@ -151,6 +153,9 @@ Public Class MainClass
             End If
             IO.File.WriteAllText(CStr(sFile), sData)
             Console.WriteLine(sData)
+        Catch ex As IO.IOException
+            ' A locked file ends the pass before the timestamp is stored, so it is fetched again.
+            Throw
         Catch
         End Try
     End Sub
