@@ -46,4 +46,12 @@ Public Class Part027Tests
         Dim fecha = #2026-12-15#.ToString.Substring(0, 10)
         Assert.Equal("([['Descripción','Cantidad','Alta'],['Pan \'bolillo\'',12.5,'" & fecha & "']" & vbCrLf & "]);", Script().txtData(t))
     End Sub
+
+    <Fact>
+    Public Sub txtData_escapes_backslashes_and_line_breaks_in_text()
+        Dim t As New DataTable
+        t.Columns.Add("Descripción", GetType(String))
+        t.Rows.Add("Tubo 1\2" & vbCrLf & "pulgada")
+        Assert.Equal("([['Descripción'],['Tubo 1\\2\r\npulgada']" & vbCrLf & "]);", Script().txtData(t))
+    End Sub
 End Class

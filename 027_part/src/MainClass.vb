@@ -166,7 +166,7 @@ Public Class MainClass
 						sLinea &= "'" & Replace(row(column.ColumnName).ToString, "'", "\'").ToString.Substring(0, 10) & "'"
 					Else
 						If row(column.ColumnName).ToString <> "" Then
-							sLinea &= "'" & Replace(row(column.ColumnName).ToString, "'", "\'").ToString & "'"
+							sLinea &= "'" & Replace(Replace(Replace(Replace(row(column.ColumnName).ToString, "\", "\\"), "'", "\'"), vbCr, "\r"), vbLf, "\n").ToString & "'"
 						Else
 							sLinea &= "'" & row(column.ColumnName).ToString & "'"
 						End If
