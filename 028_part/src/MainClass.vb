@@ -104,7 +104,7 @@ Public Class MainClass
             ' A guid with no matching prods row is skipped and its queue entry is left in place.
             If dta.Rows.Count > 0 Then
 
-                Dim dtprodweb As Data.DataTable = sql.SQLTable("SELECT * FROM prodsweb")
+                Dim dtprodweb As Data.DataTable = sql.SQLTable("SELECT * FROM prodsweb WHERE articulo = '" & textoSql(dta.Rows(0)("articulo")) & "'")
                 Dim result As String = ""
 
                 prodcloud.autor = "" & dta.Rows(0)("autor")
@@ -141,11 +141,13 @@ Public Class MainClass
                 prodcloud.imagen = "" & dta.Rows(0)("imagen")
                 Dim dtimp As Object = sql.SQLTable("SELECT * FROM impuestosDetalle WHERE impuesto = '" & textoSql(dta.Rows(0)("impuesto")) & "'")
                 ' With no detail rows the single rate comes from impuestos.valor. If neither table
-                ' has the code, impuestos is not assigned here.
+                ' has the code, impuestos is left empty.
                 If dtimp.Rows.Count = 0 Then
                     Dim dtimpx As Object = sql.SQLTable("SELECT * FROM impuestos WHERE impuesto = '" & textoSql(dta.Rows(0)("impuesto")) & "'")
                     If dtimpx.Rows.Count > 0 Then
                         prodcloud.impuestos = dta.Rows(0)("impuesto") & ":" & gf.FormatoDecimal(gf.Val2(dtimpx.Rows(0)("valor")))
+                    Else
+                        prodcloud.impuestos = ""
                     End If
                 Else
                     Dim ximp As String = ""
@@ -218,10 +220,9 @@ Public Class MainClass
                 skus = New System.Collections.Generic.List(Of clavesadd)
                 skus.Clear()
                 For Each r As Data.DataRow In dtc.Rows
-                    ' Date.Parse follows the current culture and throws on an unreadable usufecha.
-                    ' That exception reaches the catch in Main, which ends the whole run and
-                    ' leaves the remaining queued products unprocessed.
-                    fh = Date.Parse(r("usufecha").ToString)
+                    ' Date.TryParse follows the current culture. An unreadable usufecha is passed
+                    ' on as stored.
+                    Dim fechaValida As Boolean = Date.TryParse(r("usufecha").ToString, fh)
                     Dim sk As New clavesadd
                     sk.Clave = r("clave")
                     sk.Dato1 = r("Dato1")
@@ -229,7 +230,11 @@ Public Class MainClass
                     sk.Usuario = r("usuario")
                     ' The date is normalized to yyyy-MM-dd so the cloud copy does not depend on
                     ' the local culture.
-                    sk.UsuFecha = fh.ToString("yyyy-MM-dd")
+                    If fechaValida Then
+                        sk.UsuFecha = fh.ToString("yyyy-MM-dd")
+                    Else
+                        sk.UsuFecha = r("usufecha").ToString
+                    End If
                     sk.UsuHora = r("usuhora")
                     sk.Articulo = dta.Rows(0)("articulo")
                     sk.Cantidad = r("cantidad")
@@ -249,6 +254,7 @@ Public Class MainClass
                 ' With no prodsweb row the product is published with an empty sku, a web price of
                 ' 0 and web disabled. The message is logged even on success.
                 If dtprodweb.Rows.Count = 0 Then
+                    prodcloud.WebPrice = 0
                     result = prodcloud.insertProduct(dta.Rows(0)("articulo"), dta.Rows(0)("descrip"), "", dta.Rows(0)("precio1"), 0, False, "", "")
                     Me.logErrorFile("WebProd 1-->" & prodcloud.message)
                 Else
