@@ -58,6 +58,7 @@ Public Class Part031Tests
         Dim r As String = c.mensajeDeCobroQR(guid, "5500000031", "Pago 31", "2026-12-15", "31.50", "1", "1", "23", "4")
         Assert.Contains("""servicio"":""mensajeDeCobroQR"",""tipoDePago"":20", r)
         Assert.Contains("""numeroDeReferenciaDos"":""23""", CStr(c.sjSon))
+        Assert.Equal("1234", Registro("5500000031", guid).Properties("numeroDeReferencia").StringValue)
         Assert.StartsWith(Now.ToUniversalTime.ToString("yyyy-MM-dd"), Registro("5500000031", guid).Properties("fechaHoraGeneracion").StringValue)
     End Sub
 

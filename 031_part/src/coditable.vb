@@ -53,6 +53,7 @@ Public Class coditable
         ' inserting a duplicate pair fails.
         Me.PartitionKey = cuentaBenefeciario
         Me.RowKey = sGuid
+        Me.numeroDeReferencia = numeroDeReferencia
         ' Fixed-width UTC text in invariant culture, so string order matches time order whatever
         ' the thread culture is.
         Me.fechaHoraGeneracion = Now.ToUniversalTime().ToString("yyyy-MM-ddTHH:mm:ss.fffffffZ", System.Globalization.CultureInfo.InvariantCulture)
