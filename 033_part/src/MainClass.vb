@@ -275,7 +275,7 @@ Public Class MainClass
                             If Not (iReg(rstField.ColumnName).ToString() = "") Then
                                 ' Single quotes are escaped because each value sits inside a
                                 ' single-quoted script string.
-                                sRowData = sRowData & "'" & Replace(iReg(rstField.ColumnName).ToString(), "'", "\'").ToString() & "'"
+                                sRowData = sRowData & "'" & Replace(Replace(iReg(rstField.ColumnName).ToString(), "\", "\\"), "'", "\'").ToString() & "'"
                             Else
                                 sRowData = sRowData & "'" & iReg(rstField.ColumnName).ToString() & "'"
                             End If
