@@ -34,8 +34,12 @@ Public Class MainClass
                 sql.AddField("usuario", row("usuario"))
                 sql.AddField("usufecha", row("usufecha"))
                 sql.AddField("codigo", row("codigo"))
-                sql.Exec()
-                Console.WriteLine("Forma Actualizada: " & row("forma") & " " & row("descrip"))
+                Dim resultado As String = sql.Exec()
+                If resultado <> "Ok." Then
+                    Console.WriteLine("Error en forma: " & row("forma") & " " & resultado)
+                Else
+                    Console.WriteLine("Forma Actualizada: " & row("forma") & " " & row("descrip"))
+                End If
             Next
         Catch ex As Exception
             ' One failing row ends the loop, so all later rows are skipped.
