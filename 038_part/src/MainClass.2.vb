@@ -173,10 +173,10 @@ Partial Public Class MainClass
 
         sCadena = "SELECT 'SYS' AS 'usuario', 'SYS' AS 'nombre'"
         rs = r.ReportQuery("venta", "SELECT * FROM ventas WHERE venta = " & sVenta, ConnectionString)
-        rs = r.ReportQuery("pedidos", "SELECT pedcli, cliente FROM pedidos WHERE pedido =  " & sVenta, ConnectionString)
-        rs = r.ReportQuery("partidas", "SELECT partvta.*, ISNULL(prods.descrip, '') As 'descrip2' FROM partvta LEFT JOIN partvtaopciones ON partvta.id_salida = partvtaopciones.Id_salida LEFT JOIN prods ON partvtaopciones.articulo = prods.articulo WHERE partvta.venta = " & sVenta, ConnectionString)
-        rs = r.ReportQuery("clientes", "SELECT * FROM clients WHERE cliente = '" & Replace(rsNew.Rows(0)("cliente").ToString.Trim, "'", "''") & "'", ConnectionString)
-        rs = r.ReportQuery("usuario", sCadena, ConnectionString)
+        If rs = "Ok." Then rs = r.ReportQuery("pedidos", "SELECT pedcli, cliente FROM pedidos WHERE pedido =  " & sVenta, ConnectionString)
+        If rs = "Ok." Then rs = r.ReportQuery("partidas", "SELECT partvta.*, ISNULL(prods.descrip, '') As 'descrip2' FROM partvta LEFT JOIN partvtaopciones ON partvta.id_salida = partvtaopciones.Id_salida LEFT JOIN prods ON partvtaopciones.articulo = prods.articulo WHERE partvta.venta = " & sVenta, ConnectionString)
+        If rs = "Ok." Then rs = r.ReportQuery("clientes", "SELECT * FROM clients WHERE cliente = '" & Replace(rsNew.Rows(0)("cliente").ToString.Trim, "'", "''") & "'", ConnectionString)
+        If rs = "Ok." Then rs = r.ReportQuery("usuario", sCadena, ConnectionString)
 
         Dim rsSuc As DataTable
         Dim rsClaveSuc As DataTable
@@ -211,7 +211,7 @@ Partial Public Class MainClass
 
 
         sQuery = "SELECT '" & Replace(TextHeader, "'", "''") & "' AS 'TextHeader', '*** GRACIAS POR SU COMPRA ***' AS 'Textend'"
-        rs = r.ReportQuery("encabezadoypie", sQuery, ConnectionString)
+        If rs = "Ok." Then rs = r.ReportQuery("encabezadoypie", sQuery, ConnectionString)
         If rs = "Ok." Then
             'Imprimimos solo si todo salio OK
             r.AddVariable("Empresa", sEmpresa)
