@@ -50,12 +50,13 @@ Partial Public Class MainClass
         startInfo.CreateNoWindow = False ' Crear una ventana para el proceso.
 
         ' Inicia el proceso.
-        Dim proceso As New Process()
-        proceso.StartInfo = startInfo
-        proceso.Start()
+        Using proceso As New Process()
+            proceso.StartInfo = startInfo
+            proceso.Start()
 
-        ' Espera hasta que el proceso haya terminado.
-        proceso.WaitForExit()
+            ' Espera hasta que el proceso haya terminado.
+            proceso.WaitForExit()
+        End Using
 
     End Sub
     ''' <summary>
@@ -118,7 +119,7 @@ Partial Public Class MainClass
             ' Single quotes are doubled to stay inside the SQL literal.
             rs = gf.SQLTable("SELECT codigo, usufecha, referencias FROM formatosdelta WHERE formato = '" & Replace(Procedimiento, "'", "''") & "'", scriptsConnectionString)
 
-            If rs Is Nothing Or rs.Rows.Count = 0 Then
+            If rs Is Nothing OrElse rs.Rows.Count = 0 Then
                 Return ""
             End If
             ' Stored references are appended after the caller's, joined with ";", with {app}
