@@ -93,6 +93,16 @@ Public Class Part038Tests
     End Sub
 
     <Fact>
+    Public Sub A_single_day_is_printed_when_the_start_picker_holds_a_later_hour()
+        Run(Sub(w)
+                CType(w.Controls("dtpFechaInicial"), DateTimePicker).Value = Today.AddHours(23)
+                CType(w.Controls("dtpFechaFinal"), DateTimePicker).Value = Today.AddHours(1)
+                Inicia(w, "(Todas las sucursales)")
+            End Sub)
+        Assert.True(File.Exists(Pdf("S38", "S38-CAJA1-5.pdf")))
+    End Sub
+
+    <Fact>
     Public Sub A_ticket_already_printed_is_left_as_it_is()
         Directory.CreateDirectory(Path.GetDirectoryName(Pdf("S38", "S38-CAJA1-5.pdf")))
         File.WriteAllText(Pdf("S38", "S38-CAJA1-5.pdf"), "ya impreso")

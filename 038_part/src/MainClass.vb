@@ -194,7 +194,7 @@ Partial Public Class MainClass
         Dim sCondSuc As String = ""
         ' One pass per day, with both ends included; if the start date is after the end date,
         ' nothing is processed.
-        While dta <= dtpFechaFinal.Value
+        While dta.Date <= dtpFechaFinal.Value.Date
             ' The script gets the dashed yyyy-MM-dd form, while f_emision is compared with the
             ' compact yyyyMMdd form.
             Dim ff As String = dta.ToString("yyyy-MM-dd")
