@@ -269,10 +269,10 @@ Public Class MainClass
                 End If
             End If
 
-            ' Order must be unique among command rows of the same group. The row being edited
-            ' (nIdGlobal) is excluded. With nIdGlobal 0 nothing is excluded, because identity ids
-            ' start at 1. Existing group rows (esgrupo 1) are never counted as clashes.
-            dtBusqueda = sqlLocal.SQLTable("SELECT orden FROM configuracionmenuayuda WHERE grupo = '" & txtGrupo.Text.Replace("'", "''") & "' AND orden = '" & txtOrden.Text.Replace("'", "''") & "' AND id <> " & gf.Val2(nIdGlobal) & " AND esgrupo = 0", ConnectionString)
+            ' Order must be unique among rows of the same kind (group or command) in the same
+            ' group. The row being edited (nIdGlobal) is excluded. With nIdGlobal 0 nothing is
+            ' excluded, because identity ids start at 1. Rows of the other kind are never counted.
+            dtBusqueda = sqlLocal.SQLTable("SELECT orden FROM configuracionmenuayuda WHERE grupo = '" & txtGrupo.Text.Replace("'", "''") & "' AND orden = '" & txtOrden.Text.Replace("'", "''") & "' AND id <> " & gf.Val2(nIdGlobal) & " AND esgrupo = " & If(CheckBox2.Checked, 1, 0), ConnectionString)
             If gf.Val2(dtBusqueda.Rows.Count) > 0 Then
                 MsgBox("El orden que selecciono ya existe, debe modificar el orden para poder guardar los datos", MsgBoxStyle.Critical, "Error de validacion de datos")
                 Return False
@@ -467,8 +467,8 @@ Public Class MainClass
             ' SQL Server reads the unseparated yyyyMMdd form as a date regardless of language or
             ' date-format settings.
             sqlLocal.AddField("usufecha", Now.ToString("yyyyMMdd"))
-            ' hh is the 12-hour clock, and no AM/PM marker is written.
-            sqlLocal.AddField("usuhora", Now.ToString("hh:mm:ss"))
+            ' HH is the 24-hour clock.
+            sqlLocal.AddField("usuhora", Now.ToString("HH:mm:ss"))
             sqlLocal.CreateQuery()
             strError = sqlLocal.SQLExec(sqlLocal.SQL())
 
@@ -532,6 +532,9 @@ Public Class MainClass
 
                 If gf.Val2(dtBusqueda.Rows.Count) > 0 Then
                     cGrupoAct = dtBusqueda.Rows(0).Item("grupo").ToString().Trim()
+                Else
+                    MsgBox("Debe seleccionar un registro", MsgBoxStyle.Critical, "Validacion al eliminar")
+                    Exit Sub
                 End If
 
                 sqlLocal.SetConnection(ConnectionString)
@@ -601,7 +604,7 @@ Public Class MainClass
     Public Function TraeSiguiente(ByVal sDato As String) As Integer
         Dim nvale As Integer = 0
         Try
-            Dim myConnection2 As New SqlClient.SqlConnection(ConnectionString)
+            Using myConnection2 As New SqlClient.SqlConnection(ConnectionString)
             Dim myCommand As New SqlClient.SqlCommand
             Dim myReader As SqlClient.SqlDataReader
 
@@ -624,6 +627,7 @@ Public Class MainClass
             End If
             myConnection2.Close()
             Return nvale
+            End Using
 
         Catch ex As Exception
             Return 0
@@ -675,6 +679,9 @@ Public Class MainClass
                         strRes = ""
                     End If
                 End If
+            Else
+                bb = False
+                strRes = ""
             End If
         Loop
         Return strRes
