@@ -90,7 +90,11 @@ Public Class MainClass
                 ' Fonts follow width changes at 0.8 of the rate, so at +10% a 10 pt font becomes
                 ' 10.8 pt.
                 FuenteLbl = ctl.Font.Size + (PorcCambioRelW * 0.8 * ctl.Font.Size / 100)
-                ctl.Font = New Font(ctl.Font.FontFamily, FuenteLbl, ctl.Font.Style)
+                Dim FuenteAnt As Font = ctl.Font
+                ctl.Font = New Font(FuenteAnt.FontFamily, FuenteLbl, FuenteAnt.Style)
+                If FuenteAnt IsNot Formulario.Font Then
+                    FuenteAnt.Dispose()
+                End If
             Next
         End If
     End Sub
@@ -259,7 +263,7 @@ Public Class MainClass
                 If row.IsNewRow = False Then 'Para omitir la ultima fila contenedora 
 
                     For Each cell As DataGridViewCell In row.Cells
-                        sDatos += (cell.Value & ",") 'Se obtiene el valor de cada celda con el simbolo , y se concatena a la sDatos
+                        sDatos += (CampoCSV(cell.Value) & ",") 'Se obtiene el valor de cada celda con el simbolo , y se concatena a la sDatos
                     Next
                     sDatos = sDatos.Substring(0, sDatos.Length - 1)
                     sDatos += Environment.NewLine
@@ -281,8 +285,17 @@ Public Class MainClass
             End Using
         Catch ex As Exception
             Console.WriteLine("Error: " & ex.ToString)
+            MessageBox.Show("Error: " & ex.Message, Me.Text, MessageBoxButtons.OK, MessageBoxIcon.Error)
         End Try
     End Sub
+
+    Private Function CampoCSV(valor As Object) As String
+        Dim s As String = "" & valor
+        If s.IndexOfAny(New Char() {","c, """"c, ControlChars.Cr, ControlChars.Lf}) >= 0 Then
+            Return """" & s.Replace("""", """""") & """"
+        End If
+        Return s
+    End Function
 
     Private Sub Button1_Click(sender As Object, e As EventArgs) Handles btnActualizar.Click
         RefreshGrid()
