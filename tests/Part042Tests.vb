@@ -12,7 +12,7 @@ Public Class Part042Tests
     End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose
-        Db("DELETE FROM r_mesas WHERE mesa IN ('36', '37', '38'); DELETE FROM r_comandas WHERE mesa = '39'; DELETE FROM secciones WHERE seccion LIKE 'P042%'")
+        Db("DELETE FROM r_mesas WHERE mesa IN ('1', '36', '37', '38'); DELETE FROM r_comandas WHERE mesa = '39'; DELETE FROM secciones WHERE seccion LIKE 'P042%'")
     End Sub
 
     ' Shows the map as Main does; drive works it once it is on screen, then it is closed. A form
@@ -71,5 +71,16 @@ Public Class Part042Tests
             Sub(s) s.Controls.OfType(Of Button).First(Function(b) b.Text = "P042 Terraza").PerformClick())
         Assert.Equal({41, 42, 43, 44, 45}, visibles)
         Assert.Equal("SECCION: P042 Terraza - SE PUEDE FUMAR", texto)
+    End Sub
+
+    <Fact>
+    Public Sub A_table_never_joined_shows_and_the_reservation_window_ends_after_the_time_shown()
+        Db("INSERT INTO r_mesas (mesa, unionmesa, estado) VALUES ('1', NULL, 'SUCIA')")
+        Dim texto As String = ""
+        Run(Sub(w) texto = Mesa(w, 1).Text)
+        Assert.Equal("Mesa: 1", texto)
+        Using f As Form = CType(Activator.CreateInstance(Reflection.Assembly.LoadFile(Path.Combine(AppPath, "SourceScript", "042_part.dll")).GetType("MainClass")), Form)
+            Assert.Equal({"15:00", "23:59", "14:30"}, {CObj(f).horasMas("14:45"), CObj(f).horasMas("23:45"), CObj(f).horasMas("14:10")})
+        End Using
     End Sub
 End Class

@@ -107,6 +107,7 @@ Public Class MainClass
 
         lblInfo.Location = New Point(dgWidth * 3, (dgHeight * 5.5))
         lblInfo.Size = New Size(dgWidth * 4, dgHeight * 0.5)
+        lblInfo.Clear()
         lblInfo.SelectionColor = System.Drawing.Color.FromArgb(243, 156, 18)
         lblInfo.SelectionFont = New System.Drawing.Font("Microsoft Sans Serif", 12, System.Drawing.FontStyle.Bold)
         lblInfo.AppendText("Amarillo: Orden pendiente de confirmación en esta mesa" & vbCrLf)
@@ -128,6 +129,11 @@ Public Class MainClass
                 ' The grid is rebuilt on every resize, so the old buttons are taken off the form
                 ' first.
                 Me.Controls.Remove(grid(i, j))
+                If grid(i, j) IsNot Nothing Then
+                    If grid(i, j).Image IsNot Nothing Then grid(i, j).Image.Dispose()
+                    grid(i, j).Font.Dispose()
+                    grid(i, j).Dispose()
+                End If
                 grid(i, j) = New Button
                 grid(i, j).Font = New System.Drawing.Font("Microsoft Sans Serif", 14.25!, System.Drawing.FontStyle.Bold, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
                 grid(i, j).Size = New Size(dgWidth, dgHeight)
@@ -148,6 +154,7 @@ Public Class MainClass
 
         ' Assigning to the WithEvents field moves the Tick handler to the new instance. The
         ' interval is 50 seconds.
+        If Timer1 IsNot Nothing Then Timer1.Dispose()
         Timer1 = New Timer
         Timer1.Interval = 50000
         Timer1.Start()
@@ -157,9 +164,9 @@ Public Class MainClass
     Private Sub usoMesas(ByVal flag As String, ByVal colorBtn As String)
         Dim dt, dt2, dt3, enUso, dtSuc As DataTable
         Dim fecha As String = Now.ToString("yyyyMMdd")
-        ' Hour without a leading zero plus AM/PM. horasMenos and horasMas read the hour and
+        ' Hour with a leading zero, in 24-hour form. horasMenos and horasMas read the hour and
         ' minutes out of this text by position.
-        Dim hora As String = Now.ToString("H:mm tt")
+        Dim hora As String = Now.ToString("HH:mm")
         dtSuc = sql.SQLTable("SELECT area, supervisor FROM usuarios WHERE usuario = 'SUP'")
         Dim condicion As String = ""
 
@@ -176,8 +183,8 @@ Public Class MainClass
                 If dt2.Rows.Count > 0 Then
                     ' A joined table is added to the order query, so a pending order on either
                     ' table marks this one.
-                    condicion = "OR mesa = '" & Trim(dt2.Rows(0)("unionmesa")) & "'"
-                    If cNull(dt2.Rows(0)("unionmesa")) <> "" Then
+                    condicion = "OR mesa = '" & Trim(dt2.Rows(0)("unionmesa").ToString) & "'"
+                    If cNull(dt2.Rows(0)("unionmesa").ToString) <> "" Then
                         grid(i, j).Text = "Mesas unidas: " & tagmesa & " - " & Trim(dt2.Rows(0)("unionmesa"))
                     Else
                         grid(i, j).Text = "Mesa: " & tagmesa
@@ -214,15 +221,15 @@ Public Class MainClass
                     End If
                     If enUso.Rows.Count = 0 Then
                         'no existe la mesa, se dibuja como lista para ocupar
-                        grid(i, j).Image = System.Drawing.Image.FromFile(listaPicture)
+                        Call ponerImagen(grid(i, j), listaPicture)
                     End If
                     ' Only LISTA, EN USO and SUCIA are told apart, after trimming. Any other
                     ' Estado is drawn as free.
                     Select Case enUso.Rows(0)("Estado").Trim
                         Case "LISTA"
-                            grid(i, j).Image = System.Drawing.Image.FromFile(listaPicture)
+                            Call ponerImagen(grid(i, j), listaPicture)
                         Case "EN USO"
-                            grid(i, j).Image = System.Drawing.Image.FromFile(enUsoPicture)
+                            Call ponerImagen(grid(i, j), enUsoPicture)
                             ' These colors must match the legend written in CargarDatos. Yellow
                             ' means an unconfirmed order on this table or its joined table, and
                             ' grey means a confirmed one.
@@ -232,18 +239,24 @@ Public Class MainClass
                                 grid(i, j).BackColor = Color.FromArgb(116, 125, 140)
                             End If
                         Case "SUCIA"
-                            grid(i, j).Image = System.Drawing.Image.FromFile(suciaPicture)
+                            Call ponerImagen(grid(i, j), suciaPicture)
                             grid(i, j).BackColor = Color.FromArgb(205, 97, 85)
                         Case Else
-                            grid(i, j).Image = System.Drawing.Image.FromFile(listaPicture)
+                            Call ponerImagen(grid(i, j), listaPicture)
                     End Select
                 Else
                     'si hay reservacion
-                    grid(i, j).Image = System.Drawing.Image.FromFile(reservadoPicture)
+                    Call ponerImagen(grid(i, j), reservadoPicture)
                     grid(i, j).BackColor = Color.FromArgb(178, 190, 195)
                 End If
             Next
         Next
+    End Sub
+
+    Private Sub ponerImagen(ByVal btn As Button, ByVal ruta As String)
+        Dim anterior As System.Drawing.Image = btn.Image
+        btn.Image = System.Drawing.Image.FromFile(ruta)
+        If anterior IsNot Nothing Then anterior.Dispose()
     End Sub
 
     Private Sub btn1_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles btn1.Click
@@ -350,7 +363,7 @@ Public Class MainClass
         End If
         ' In this branch the tags are not rewritten. Both paging buttons call usoMesas right
         ' after, and it re-tags from mov.
-        If mov < 0 Then
+        If mov < 1 Then
             mov = 1  'no puede ser negativo, se reinicia
         Else
             For i As Integer = 0 To 6
@@ -373,15 +386,16 @@ Public Class MainClass
             Dim nMinutos As Integer = 0
             '' cambio 07/05/2015
             nHora = Convert.ToInt32(gf.Val2(Mid(cHora, 1, 2)))
-            nMinutos = Convert.ToInt32(gf.Val2(Mid(cHora, 5)))
-            ' Ends the window on the next half hour: minute 30 goes to the next hour at :00, and
-            ' any other minute to :30 of the same hour. After 23 the hour wraps to 00 on the same
-            ' fecha.
-            If nMinutos = 30 Then
+            nMinutos = Convert.ToInt32(gf.Val2(Mid(cHora, 4)))
+            ' Ends the window on the next half hour: minute 30 or later goes to the next hour at
+            ' :00, and any earlier minute to :30 of the same hour. After 23 the window ends at
+            ' 23:59 of the same fecha.
+            If nMinutos >= 30 Then
                 nMinutos = 0
                 nHora = nHora + 1
                 If nHora > 23 Then
-                    nHora = 0
+                    nHora = 23
+                    nMinutos = 59
                 End If
             Else
                 nMinutos = 30
