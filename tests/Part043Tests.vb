@@ -64,6 +64,13 @@ Public Class Part043Tests
     End Sub
 
     <Fact>
+    Public Sub A_name_typed_with_a_leading_space_changes_the_printer_of_that_name()
+        Db("INSERT INTO r_impresoras (impresora, impresora_windows) VALUES ('P043 BARRA', 'EPSON')")
+        Run("", Sub(w) Aceptar(w, " P043 BARRA", "STAR"))
+        Assert.Equal({"P043 BARRA|STAR"}, Impresoras())
+    End Sub
+
+    <Fact>
     Public Sub An_empty_field_is_refused_and_the_form_stays_open()
         Dim abierta As New List(Of Boolean)
         Run("", Sub(w)

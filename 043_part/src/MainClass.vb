@@ -11,6 +11,7 @@ Public Class MainClass
     Public Uid As String = ""
     Public Estacion As String = ""
     Public MyParameters As String = ""
+    Private guardadoOk As Boolean = False
 
 
     Public Sub Main()
@@ -31,6 +32,7 @@ Public Class MainClass
     Private Sub btnAceptar_Click(sender As Object, e As EventArgs) Handles btnAceptar.Click
         If VerificarLlenado() <> "Ok." Then Exit Sub
         GuardaImpresora()
+        If Not guardadoOk Then Exit Sub
         Me.Close()
     End Sub
 
@@ -40,7 +42,7 @@ Public Class MainClass
 
         ' Insert or update keyed on Impresora. An existing row only gets its Windows printer
         ' changed.
-        Dim dt = sql.SQLTable("SELECT * FROM r_impresoras WHERE Impresora = '" & Replace(txtImpresora.Text, "'", "''") & "'", ConnectionString)
+        Dim dt = sql.SQLTable("SELECT * FROM r_impresoras WHERE Impresora = '" & Replace(cNull(txtImpresora.Text), "'", "''") & "'", ConnectionString)
         Dim r As String = ""
 
         ' Clear any statement left in sql before building a new one.
@@ -57,9 +59,11 @@ Public Class MainClass
         sql.AddField("impresora_windows", cNull(ComboBox1.Text))
 
         r = sql.Exec()
-        ' A failed save is only logged. btnAceptar still closes the dialog.
+        guardadoOk = (r = "Ok.")
+        ' A failed save is logged and shown to the user. btnAceptar keeps the dialog open.
         If r <> "Ok." Then
             logErrorFile("Error: Error al crear el query ---> " & sql.CreateQuery())
+            MyMessage("No fue posible guardar la impresora")
         End If
     End Sub
 
