@@ -48,6 +48,18 @@ Public Class Part045Tests
     End Sub
 
     <Fact>
+    Public Sub A_table_never_joined_is_printed_with_only_its_orders_sent_to_the_kitchen()
+        Db("INSERT INTO r_mesas (mesa, unionmesa, estado) VALUES ('P045C', NULL, 'EN USO');
+            INSERT INTO r_comandas (mesa, articulo, comensal, confirmado, confComandera) VALUES ('P045C', 'P045AGUA', 1, 0, 1);
+            INSERT INTO r_comandas (mesa, articulo, comensal, confirmado, confComandera) VALUES ('P045C', 'P045AGUA', 3, 0, 0)")
+        Run("P045CAJA")
+        Dim ticket = File.ReadAllText(Impreso)
+        Assert.Contains("Mesa      : P045C", ticket)
+        Assert.Contains("1       Agua de jamaica C. 1", ticket)
+        Assert.DoesNotContain("C. 3", ticket)
+    End Sub
+
+    <Fact>
     Public Sub Without_the_stations_printer_nothing_is_marked_and_the_orders_wait_for_the_next_pass()
         Run("P045NINGUNA")
         Assert.False(File.Exists(Impreso))

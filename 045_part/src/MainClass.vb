@@ -77,7 +77,7 @@ Public Class MainClass
         Dim tMesas As DataTable = sql.SQLTable("SELECT unionmesa FROM r_mesas WHERE mesa = '" + SqlTexto(Mesa) + "'")
         Dim sUnionMesa As String = ""
 
-        If cNull(CStr(tMesas.Rows(0)("unionmesa"))) <> "" Then
+        If cNull(tMesas.Rows(0)("unionmesa").ToString()) <> "" Then
             ' Begins with OR and is inserted inside the parentheses of each query, so it widens
             ' only the table match and not the confirmado and confComandera filters.
             sUnionMesa = "OR mesa = '" + SqlTexto(tMesas.Rows(0)("unionmesa")) + "'"
@@ -137,7 +137,7 @@ Public Class MainClass
                 mensaje += vbCrLf
                 ' One row per dish and diner; cantidad is how many times that dish was ordered for
                 ' that diner. Rows are ordered by diner.
-                Dim tDatos As DataTable = sql.SQLTable("SELECT COUNT(r_comandas.articulo) AS 'cantidad', r_comandas.articulo, r_menu.descripcion1, r_comandas.comensal FROM r_comandas, r_menu WHERE (mesa = '" + SqlTexto(Mesa) + "' " + sUnionMesa + ") AND confirmado = 0 " +
+                Dim tDatos As DataTable = sql.SQLTable("SELECT COUNT(r_comandas.articulo) AS 'cantidad', r_comandas.articulo, r_menu.descripcion1, r_comandas.comensal FROM r_comandas, r_menu WHERE (mesa = '" + SqlTexto(Mesa) + "' " + sUnionMesa + ") AND confirmado = 0 AND confComandera = 1 " +
                                                          "AND r_comandas.articulo = r_menu.articulo AND impresora = '" + SqlTexto(Trim(CategoriaF("impresora"))) + "' GROUP BY r_comandas.articulo, r_menu.descripcion1, r_comandas.comensal ORDER BY r_comandas.comensal")
 
                 intFila = 0
@@ -155,13 +155,15 @@ Public Class MainClass
                                                           "AND r_menu.articulo = r_comandas.articulo " +
                                                           "GROUP BY r_comandas.articulo, r_seleccioncomensal.notas")
 
-                    If tDatos.Rows.Count > 0 Then
+                    If tNotas.Rows.Count > 0 Then
                         staxt += vbCrLf + "Notas: " + vbCrLf
                     End If
 
                     ' AND binds tighter than OR, so this reads as idcomanda2 = x OR (id_comanda =
-                    ' x AND seleccion <> '').
-                    tNotas = sql.SQLTable("SELECT * FROM r_seleccioncomensal WHERE idcomanda2 = " & gf.Val2(id(indice)) & " OR id_comanda = " & gf.Val2(id(indice)) & " AND (seleccion <> '') ")
+                    ' x AND seleccion <> ''), where x is each pending order id of this dish and diner.
+                    tNotas = sql.SQLTable("SELECT r_seleccioncomensal.* FROM r_seleccioncomensal, r_comandas WHERE (r_seleccioncomensal.idcomanda2 = r_comandas.id OR r_seleccioncomensal.id_comanda = r_comandas.id AND (r_seleccioncomensal.seleccion <> '')) " +
+                                          "AND (mesa = '" + SqlTexto(Mesa) + "' " + sUnionMesa + ") AND confirmado = 0 AND r_comandas.confComandera = 1 " +
+                                          "AND r_comandas.articulo = '" + SqlTexto(fila("articulo")) + "' AND r_comandas.comensal = '" + SqlTexto(fila("comensal")) + "' ORDER BY r_comandas.id")
 
                     Dim sNota As String
                     For Each ComensalF As DataRow In tNotas.Rows
