@@ -102,10 +102,10 @@ Public Class MainClass
 
     Public Sub EnviaCliente(ByVal Cliente As String, ByVal Nombre As String, ByVal Correo As String)
         'aquí tengo que poner la informacióm del estado de cuenta
+        Dim connection As New SqlConnection()
         Try
             ' Single quotes are doubled so the customer key stays inside the SQL literal.
             Dim sWhereSQL = " AND cobranza.cliente = '" + Replace(Cliente, "'", "''") + "'"
-            Dim connection As New SqlConnection()
             Dim command As SqlCommand
             Dim rp As New ReportesCLOUD
             Dim domainName As String
@@ -151,8 +151,8 @@ Public Class MainClass
 
 
                 ' Payments ("A" rows) are summed per date. fechapago keeps the date of the last
-                ' row read, and the query has no ORDER BY.
-                Dim dtAbonos = SQLTable("Select Sum(Importe) as importe , fecha From Cobdet Where Cobranza = " & rs.Rows(i).Item("Cobranza") & " And Cargo_ab = 'A' Group By FECHA ", ConnectionString)
+                ' row read, which is the latest date because the query orders by it.
+                Dim dtAbonos = SQLTable("Select Sum(Importe) as importe , fecha From Cobdet Where Cobranza = " & rs.Rows(i).Item("Cobranza") & " And Cargo_ab = 'A' Group By FECHA Order By FECHA ", ConnectionString)
                 For j As Integer = 0 To dtAbonos.Rows.Count - 1
 
 
@@ -240,6 +240,8 @@ Public Class MainClass
             connection.Close()
         Catch ex As Exception
             logErrorFile("Error al cargar reporte: " & ex.ToString)
+        Finally
+            connection.Close()
         End Try
     End Sub
 
@@ -352,6 +354,8 @@ Public Class MainClass
         Catch ex As Exception
             logErrorFile("Error en función ExecSQL: " & SQL & " ---- " & ex.ToString)
             Return ex.ToString
+        Finally
+            If connection IsNot Nothing Then connection.Dispose()
         End Try
     End Function
 
