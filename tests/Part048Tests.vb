@@ -26,4 +26,14 @@ Public Class Part048Tests
         Assert.Equal("<h1>Compras</h1>", b.DownloadText(Text.Encoding.UTF8))
         Assert.Equal("Compras vs cuentas por pagar", Uri.UnescapeDataString(b.Metadata("descripcion")))
     End Sub
+
+    <Fact>
+    Public Sub txtData_writes_a_missing_due_date_as_empty_and_escapes_backslashes_and_line_breaks()
+        Dim t As New DataTable
+        t.Columns.Add("Proveedor", GetType(String))
+        t.Columns.Add("Vcto.", GetType(Date))
+        t.Rows.Add("A\B" & vbCrLf & "C", DBNull.Value)
+        Dim s As Object = Activator.CreateInstance(Reflection.Assembly.LoadFile(Path.Combine(AppPath, "SourceScript", "WR_COMPRAS_COMPRASVSCXP.dll")).GetType("MainClass"))
+        Assert.Equal("([['Proveedor','Vcto.'],['A\\B\r\nC','']" & vbCrLf & "]);", s.txtData(t))
+    End Sub
 End Class

@@ -226,13 +226,17 @@ Public Class MainClass
                 ' included, goes out as a quoted string.
                 If lvColumn.DataType.ToString() <> "System.Double" And lvColumn.DataType.ToString() <> "System.Decimal" And lvColumn.DataType.ToString() <> "System.Int32" Then
                     If lvColumn.DataType.ToString() = "System.DateTime" Then
-                        ' Keeps only the first 10 characters of the date's text form.
-                        wclRenglon = wclRenglon & "'" & Replace(lvRow(lvColumn.ColumnName).ToString(), "'", "\'").ToString().Substring(0, 10) & "'"
+                        ' Keeps only the date part, in the short date form; null dates become ''.
+                        If IsDBNull(lvRow(lvColumn.ColumnName)) Then
+                            wclRenglon = wclRenglon & "''"
+                        Else
+                            wclRenglon = wclRenglon & "'" & Replace(CDate(lvRow(lvColumn.ColumnName)).ToShortDateString(), "'", "\'") & "'"
+                        End If
                     Else
-                        ' Empty or null values become ''; others have ' escaped as \' so the
-                        ' string literal stays closed.
+                        ' Empty or null values become ''; others have \, ' and line breaks escaped
+                        ' so the string literal stays closed.
                         If lvRow(lvColumn.ColumnName).ToString() <> "" Then
-                            wclRenglon = wclRenglon & "'" & Replace(lvRow(lvColumn.ColumnName).ToString(), "'", "\'").ToString() & "'"
+                            wclRenglon = wclRenglon & "'" & Replace(Replace(Replace(Replace(lvRow(lvColumn.ColumnName).ToString(), "\", "\\"), "'", "\'"), vbCr, "\r"), vbLf, "\n") & "'"
                         Else
                             wclRenglon = wclRenglon & "'" & lvRow(lvColumn.ColumnName).ToString() & "'"
                         End If
