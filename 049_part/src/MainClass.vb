@@ -19,9 +19,8 @@ Public Class MainClass
         openFileDialog1.Filter = "Coma separated values|*.CSV"
         Dim lResult = openFileDialog1.ShowDialog()
         If lResult = Windows.Forms.DialogResult.OK Then
-
+            Me.txtFile.Text = Me.OpenFileDialog1.FileName
         End If
-        Me.txtFile.Text = Me.OpenFileDialog1.FileName
 
 
     End Sub
@@ -63,6 +62,7 @@ Public Class MainClass
                         ' Only the exact result "Ok." lets the import go on; any other text ends
                         ' it at this row, and earlier rows stay inserted.
                         If sResult <> "Ok." Then
+                            btnAceptar.Enabled = True
                             Exit Sub
                         End If
                     End If
@@ -80,6 +80,7 @@ Public Class MainClass
 
         Catch ex As Exception
             log(ex.Message)
+            btnAceptar.Enabled = True
         End Try
 
 
@@ -89,10 +90,10 @@ Public Class MainClass
 
 
         Dim gf As New SQLCloudV24.GlobalFunctions
-        sql.SQLExec("CREATE TABLE listasporaplicar (id As sku NVARCHAR(30), claveinterna NVARCHAR(30), descripcion NVARCHAR(250), unidad NVARCHAR(20), linea NVARCHAR(50), marca NVARCHAR(50), precioDeVenta SMALLMONEY, PrecioEspecial SMALLMONEY, costo SMALLMONEY, impuesto NVARCHAR(5), fechaAplicacion SMALLDATETIME, bloqueado NVARCHAR(1), zona1 SMALLMONEY, zona2 SMALLMONEY, zona3 SMALLMONEY, aplicado INT )")
+        sql.SQLExec("CREATE TABLE listasporaplicar (sku NVARCHAR(30), claveinterna NVARCHAR(30), descripcion NVARCHAR(250), unidad NVARCHAR(20), linea NVARCHAR(50), marca NVARCHAR(50), precioDeVenta SMALLMONEY, PrecioEspecial SMALLMONEY, costo SMALLMONEY, impuesto NVARCHAR(5), fechaAplicacion SMALLDATETIME, bloqueado NVARCHAR(1), zona1 SMALLMONEY, zona2 SMALLMONEY, zona3 SMALLMONEY, aplicado INT )")
         sql.SQLExec("ALTER TABLE listasporaplicar ADD ID INT IDENTITY(1,1)")
-        sql.SQLExec("CREATE INDEX  listasporaplicar_x1 ON listasporaplicar (aplicado) )")
-        sql.SQLExec("CREATE UNIQUE INDEX  listasporaplicar_x2 ON listasporaplicar (id) )")
+        sql.SQLExec("CREATE INDEX  listasporaplicar_x1 ON listasporaplicar (aplicado)")
+        sql.SQLExec("CREATE UNIQUE INDEX  listasporaplicar_x2 ON listasporaplicar (id)")
 
         Dim lineaStr As String = sLine
         ' Plain comma split with no quote handling, so a comma inside a field shifts later
