@@ -46,7 +46,7 @@ Public Class MainClass
             Me.sql.SetConnection(Me.ConnectionString)
 
             If String.IsNullOrEmpty(Me.MyParameters) Then
-                Me.MyParameters = "73704"
+                Exit Sub
             End If
             ' CLng turns the id into digits only before it is spliced into every query. A
             ' non-numeric value throws and ends Main without showing the dialog.
@@ -166,6 +166,10 @@ Public Class MainClass
 
         'Obtener los datos necesarios
         Dim tbl As Object = Me.sql.SQLTable("SELECT * FROM partvta WHERE id_salida = " + Me.MyParameters, Me.ConnectionString)
+        If tbl Is Nothing OrElse tbl.Rows.Count <= 0 Then
+            Me.mensajes.showMessage("No se encontro este producto en la venta", "FenriBex POS")
+            Exit Sub
+        End If
 
         Me.sql.Reset()
         Me.sql.CreateUpdate("partvta", "id_salida = " + Me.MyParameters)
@@ -206,7 +210,7 @@ Public Class MainClass
     Public Sub buttonDelete_Click(sender As Object, e As EventArgs) Handles buttonDelete.Click
         Dim eliminar As MsgBoxResult
         ' DefaultButton2 makes No the default, so pressing Enter does not delete the line.
-        eliminar = MsgBox("Desea eliminar este producto de la venta: " + Me.txtDescripcion.Text, MsgBoxStyle.YesNo + MsgBoxStyle.Critical + MsgBoxStyle.DefaultButton2 + MsgBoxStyle.Question)
+        eliminar = MsgBox("Desea eliminar este producto de la venta: " + Me.txtDescripcion.Text, MsgBoxStyle.YesNo + MsgBoxStyle.DefaultButton2 + MsgBoxStyle.Question)
         If eliminar = MsgBoxResult.No Then
             Exit Sub
         End If
