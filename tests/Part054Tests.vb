@@ -19,6 +19,18 @@ Public Class Part054Tests
         File.Delete(Path.Combine(AppPath, "Temp", "P054.txt"))
     End Sub
 
+    ' Publishes the package under Clave (blob and table row) with P054-2098 as the last key applied.
+    Private Sub Publica(paquete As String)
+        Dim cuenta = CloudStorageAccount.Parse("UseDevelopmentStorage=true")
+        Dim blobs = cuenta.CreateCloudBlobClient().GetContainerReference("upgrades")
+        blobs.CreateIfNotExists()
+        blobs.GetBlockBlobReference(Clave).UploadFromFile(paquete)
+        Dim tabla = cuenta.CreateCloudTableClient().GetTableReference("upgrades")
+        tabla.CreateIfNotExists()
+        tabla.Execute(TableOperation.InsertOrReplace(New DynamicTableEntity("P054", Clave) With {.ETag = "*"}))
+        Db("INSERT INTO azuretables (upgrades) VALUES ('P054-2098')")
+    End Sub
+
     Private Shared Function Script() As Object
         Dim s As Object = Activator.CreateInstance(Assembly.LoadFile(Path.Combine(AppPath, "SourceScript", "054_part.dll")).GetType("MainClass"))
         s.ConnectionString = ConnectionString
@@ -48,14 +60,7 @@ Public Class Part054Tests
             INSERT INTO act VALUES (2, 'Programa .NET', 'Public Class MainClass : End Class', 'P054_SCRIPT', 'Script 54', '', 'Ventas', '{app}\SQLCloudV24.dll');
             INSERT INTO act VALUES (3, 'forma', '<forma/>', 'P054FORMA', 'Forma 54', 'frm54', '', '');
             INSERT INTO act VALUES (4, 'file', '" & Convert.ToBase64String(Text.Encoding.UTF8.GetBytes("hola 54")) & "', '', '{app}\Temp\P054.txt', '', '', '')")
-        Dim cuenta = CloudStorageAccount.Parse("UseDevelopmentStorage=true")
-        Dim blobs = cuenta.CreateCloudBlobClient().GetContainerReference("upgrades")
-        blobs.CreateIfNotExists()
-        blobs.GetBlockBlobReference(Clave).UploadFromFile(paquete)
-        Dim tabla = cuenta.CreateCloudTableClient().GetTableReference("upgrades")
-        tabla.CreateIfNotExists()
-        tabla.Execute(TableOperation.InsertOrReplace(New DynamicTableEntity("P054", Clave) With {.ETag = "*"}))
-        Db("INSERT INTO azuretables (upgrades) VALUES ('P054-2098')")
+        Publica(paquete)
 
         Dim s = Script()
         Dim sq As SQLCloud = s.sq
@@ -73,5 +78,29 @@ Public Class Part054Tests
         Dim d As New dispositivo(sq, "disp054")
         d.obtenerdispositivo()
         Assert.StartsWith(Clave & "-->", d.fechaActualizacion)
+    End Sub
+
+    <Fact>
+    Public Sub Behind_the_check_an_upgrade_whose_step_fails_keeps_the_last_key_and_leaves_the_device_unstamped()
+        Dim paquete = Path.Combine(Path.GetTempPath(), Clave)
+        File.Delete(paquete)
+        Dim lite As New SQLiteTools
+        lite.SetConnection("Data Source=" & paquete & ";Version=3;")
+        lite.SQLExec("CREATE TABLE act (id INTEGER, type TEXT, code TEXT, name TEXT, description TEXT, frm TEXT, catalogo TEXT, referen TEXT);
+            INSERT INTO act VALUES (1, 'file', 'aG9sYQ==', '', '{app}\P054-no-existe\P054.txt', '', '', '')")
+        Publica(paquete)
+
+        Dim s = Script()
+        Dim sq As SQLCloud = s.sq
+        sq.cuentaCydaRo = "PART054"
+        GetType(SQLCloud).GetField("AccessGranted", BindingFlags.NonPublic Or BindingFlags.Instance).SetValue(sq, True)
+        Dim d As New dispositivo(sq, "disp054f") With {.fechaActualizacion = ""}
+        d.insertOrUpdate()
+        s.tCfd_datos = Db("SELECT 'disp054f' AS iddispositivo")
+        s.descargaUpgrades()
+
+        Assert.Equal("P054-2098", Db("SELECT upgrades FROM azuretables").Rows(0)(0))
+        d.obtenerdispositivo()
+        Assert.Equal("", d.fechaActualizacion)
     End Sub
 End Class

@@ -62,12 +62,17 @@ Public Class MainClass
                 Try
                     res = sq.getUpgrade(rk, AppPath & "\SourceScript")  'SOURCESCRIPT NOMBRE DEL FOLDER EN DONDE SE ALMACENAN LOS ARCHIVOS TEMPORALMENTE.  Debe de existir, o marca error.
                     If res.StartsWith("Ok.") Then
-                        startUpgrade(res.Substring(3))
+                        Dim up As String = startUpgrade(res.Substring(3))
+                        If up <> "" AndAlso up <> "Ok." Then res = up
                     End If
                 Catch ex As Exception
                     res = "Error al hacer upgrade: " & ex.ToString()
                     logErrorFile(res)
                 End Try
+                If Not res.StartsWith("Ok.") Then
+                    Console.WriteLine(res)
+                    Exit For
+                End If
 
 
                 t = sql.SQLTable("SELECT * FROM azuretables", ConnectionString)
@@ -126,11 +131,12 @@ Public Class MainClass
             End Select
         Next
 
+        If err <> "" AndAlso err <> "Ok." Then Return err
         Dim dd As New SQLCloudV24.dispositivo(sq, tCfd_datos.Rows(0).Item("iddispositivo").ToString.Trim)
         dd.obtenerdispositivo()
         If dd.mensaje <> "Ok." Then
             logErrorFile(dd.mensaje)
-            Return dd.mensaje
+            Return err
         End If
         dd.fechaActualizacion = sFile & "-->" & Now.ToString("yyyy-MM-dd HH:mm:ss")
         dd.insertOrUpdate()
