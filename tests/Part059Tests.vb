@@ -72,4 +72,15 @@ Public Class Part059Tests
             End Sub)
         Assert.Equal("0P059 Salsa|Verde|Roja|-|0P059 Tortilla|Maiz|Harina|-|-|Verde|Sin sal", visto)
     End Sub
+
+    <Fact>
+    Public Sub Cancelling_the_notes_box_keeps_the_saved_note()
+        Db("INSERT INTO r_seleccioncomensal (id_comanda, id_menu, componente, seleccion, notas) VALUES (@p0, 5901, '0P059 Salsa', 'Verde', 'Sin sal')", Comanda)
+        Dim nota As String = ""
+        Run(Sub(w)
+                Clic(w, "btnNotas1")
+                nota = w.Controls("btnNotas1").Text
+            End Sub)
+        Assert.Equal("Sin sal", nota)
+    End Sub
 End Class

@@ -56,9 +56,9 @@ Inherits Form
             Case "btnNotas1", "btnNotas2", "btnNotas3", "btnNotas4", "btnNotas5"
                 Dim n As String
                 n = InputBox("Notas: ", "SolbeRix")
-                btn.Text = n
-                ' InputBox returns "" on cancel, so cancelling or entering only spaces puts the
-                ' "Notas" caption back. That caption is then saved as the note.
+                If n <> "" Then btn.Text = n
+                ' InputBox returns "" on cancel, so cancelling keeps the current text. Entering only
+                ' spaces puts the "Notas" caption back. That caption is then saved as the note.
                 If Me.cNull(btn.Text) = "" Then btn.Text = "Notas"
             Case "btnAceptar"
                 Me.salvaDatos()
