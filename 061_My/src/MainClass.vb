@@ -230,7 +230,7 @@ Public Class MainClass
                 If dcX.DataType.ToString <> "System.Double" And dcX.DataType.ToString <> "System.Decimal" And dcX.DataType.ToString <> "System.Integer" Then
                     If dcX.DataType.ToString = "System.DateTime" Then
                         '' FECHA
-                        rowVals = rowVals + "'" + Replace(rowD(dcX.ColumnName).ToString, "'", "\'").ToString.Substring(0, 10) + "'"
+                        rowVals = rowVals + "'" + If(IsDBNull(rowD(dcX.ColumnName)), "", Replace(CDate(rowD(dcX.ColumnName)).ToShortDateString, "'", "\'")) + "'"
                     Else
                         '' TEXTO
 
