@@ -43,9 +43,8 @@ Public Class MainClass
             minWidth = Panel1.Width * 0.8
         End If
         If prevHeight = 0 Then
-            ' Storing the height minus 20 makes the first adjustment see a 20-pixel growth. For a
-            ' height of 547, the baseline is 527 and the scale is about 3.8%.
-            prevHeight = Panel1.Height - 20
+            ' The height is stored as it is, so the first adjustment sees no growth.
+            prevHeight = Panel1.Height
             minHeight = Panel1.Height * 0.8
         End If
 
@@ -83,7 +82,7 @@ Public Class MainClass
             minWidth = Me.Width * 0.8
         End If
         If prevHeight = 0 Then
-            prevHeight = Me.Height - 20
+            prevHeight = Me.Height
             minHeight = Me.Height * 0.8
         End If
 
@@ -192,7 +191,9 @@ Public Class MainClass
                     If rt <> "Ok." Then
                         logErrorFile("Error al insertar: " & rt)
                         ' The loop stops at the first failed insert. Rows already inserted stay,
-                        ' and the grid keeps the ticks set above.
+                        ' and the grid is reloaded from the stored assignments.
+                        dgv.Rows.Clear()
+                        Push()
                         Exit Sub
                     End If
                 Next
@@ -298,8 +299,10 @@ Public Class MainClass
                     If rt <> "Ok." Then
                         logErrorFile("Error al insertar: " & rt)
                         dgv.Rows(e.RowIndex).Cells(e.ColumnIndex).Value = False
+                        dgv.Rows(e.RowIndex).DefaultCellStyle.BackColor = Color.Yellow
+                    Else
+                        dgv.Rows(e.RowIndex).DefaultCellStyle.BackColor = Color.LightGreen
                     End If
-                    dgv.Rows(e.RowIndex).DefaultCellStyle.BackColor = Color.LightGreen
                 Else
                     dgv.Rows(e.RowIndex).DefaultCellStyle.BackColor = Color.Yellow
                 End If
