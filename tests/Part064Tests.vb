@@ -56,6 +56,13 @@ Public Class Part064Tests
     End Sub
 
     <Fact>
+    Public Sub A_quoted_name_with_a_comma_keeps_the_columns_in_place()
+        File.WriteAllLines(csv, {Encabezado, "T01,p064a,""Lopez, Ana"",F,2026-01-01,2026-12-31,150,3000,08-18,L-V,ACTIVO,2,p064tipo"})
+        Importa(csv)
+        Assert.Equal({"P064A|LOPEZ, ANA|p064tipo|150|T01|1"}, Clientes())
+    End Sub
+
+    <Fact>
     Public Sub A_second_import_updates_the_customer_in_place_and_queues_it_again()
         File.WriteAllLines(csv, {Encabezado, "T01,p064a,Ana Lopez,F,2026-01-01,2026-12-31,150,3000,08-18,L-V,ACTIVO,2,p064tipo"})
         Importa(csv)

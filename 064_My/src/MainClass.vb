@@ -58,8 +58,9 @@ Public Class MainClass
                         Dim sResult = insertaRegistroPorprocesar(sFileLine)
                         log(iRecord & "->" & sFileLine & "-" & sResult)
                         ' The import stops at the first row that does not return "Ok.". Rows
-                        ' already written stay in the database, and btnAceptar stays disabled.
+                        ' already written stay in the database, and btnAceptar is enabled again.
                         If (sResult <> "Ok.") Then
+                            btnAceptar.Enabled = True
                             Exit Sub
                         End If
                     End If
@@ -78,9 +79,9 @@ Public Class MainClass
     Public Function insertaRegistroPorprocesar(ByVal sLine As String) As String
         Dim oFunctions As New GlobalFunctions
         Dim vrs As String = sLine
-        ' The fields are split on every comma with no quote handling. Indexes 0 to 12 must all
+        ' The fields are split on commas outside quoted fields. Indexes 0 to 12 must all
         ' exist, or the IndexOutOfRange exception reaches the Catch in BtnAceptar_Click.
-        Dim split() As String = vrs.Split(",")
+        Dim split() As String = SplitCsvLine(vrs)
         ' Quotes are doubled so the client type can be placed inside a SQL string literal.
         Dim DT2 As DataTable = sql.SQLTable("SELECT tipo FROM tipos WHERE tipo = '" & split(12).Trim.ToUpper.Replace("'", "''") & "'")
         ' The sql object is shared by all statements, so it is reset before each new insert or
@@ -182,6 +183,21 @@ Public Class MainClass
         ' existing client.
         sql.AddField("guid", DT3.Rows(0).Item("guid"))
         Return sql.Exec()
+    End Function
+    Private Function SplitCsvLine(ByVal sLine As String) As String()
+        Try
+            Using parser As New Microsoft.VisualBasic.FileIO.TextFieldParser(New StringReader(sLine))
+                parser.TextFieldType = Microsoft.VisualBasic.FileIO.FieldType.Delimited
+                parser.SetDelimiters(",")
+                parser.HasFieldsEnclosedInQuotes = True
+                parser.TrimWhiteSpace = False
+                Dim fields() As String = parser.ReadFields()
+                If fields Is Nothing Then Return New String() {""}
+                Return fields
+            End Using
+        Catch ex As Microsoft.VisualBasic.FileIO.MalformedLineException
+            Return sLine.Split(","c)
+        End Try
     End Function
     ''' <summary>
     ''' ConnectionString must be set before Main runs, because the connection is bound only here.
