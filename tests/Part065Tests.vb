@@ -64,6 +64,16 @@ Public Class Part065Tests
     End Sub
 
     <Fact>
+    Public Sub A_new_order_takes_the_next_order_number_and_keeps_it_when_resent()
+        Pedido("p065-1.xml", "P065-G1", 2)
+        RunScript("065_part")
+        Dim numero = CInt(Db("SELECT consec FROM consec WHERE dato = 'no_ped'").Rows(0)(0))
+        Pedido("p065-1.xml", "P065-G1", 3)
+        RunScript("065_part")
+        Assert.Equal(numero, CInt(Db("SELECT no_ped FROM pedidos WHERE account = 'P065RFC'").Rows(0)(0)))
+    End Sub
+
+    <Fact>
     Public Sub A_file_that_is_not_an_order_goes_to_conerror_and_writes_nothing()
         File.WriteAllText(Path.Combine(Carpeta, "p065-2.xml"), "<pedido RFC=""P065RFC"" GUID=""P065-G2"" fechaEmision=""14/12/2026""")
         RunScript("065_part")

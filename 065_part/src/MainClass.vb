@@ -149,10 +149,21 @@ Public Class MainClass
 
             ' creaCliente used the shared builder, so it must be cleared before building the
             ' order.
+            Dim noPed As Integer = 0
+            If dtInserted.Rows.Count = 0 Then
+                noPed = TraeSiguiente("no_ped")
+                If noPed = 0 Then
+                    Dim sError As String = "Error al obtener el consecutivo del pedido: " + xmlAttributes("GUID").Value
+                    log(sError)
+                    Return sError
+                End If
+            End If
+
             sql.Reset()
 
             If dtInserted.Rows.Count = 0 Then
                 sql.CreateInsert("pedidos")
+                sql.AddField("no_ped", noPed)
             Else
                 ' Only orders still in "PE" may be overwritten. Others are logged but return
                 ' "Ok.", so the file is still moved to procesados.
@@ -162,7 +173,6 @@ Public Class MainClass
                 End If
 
                 sql.CreateUpdate("pedidos", "account = '" + sqlTexto(xmlAttributes("RFC").Value) + "' AND guid = '" + sqlTexto(xmlAttributes("GUID").Value) + "'")
-                sql.AddField("no_ped", TraeSiguiente("no_ped"))
             End If
 
             sql.AddField("account", xmlAttributes("RFC").Value)
