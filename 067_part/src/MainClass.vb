@@ -35,8 +35,8 @@ Public Class MainClass
 
     ''' <summary>
     ''' Returns the next value of the named counter in table consec and stores it. The first call
-    ''' for a name inserts 1 and returns 1. Any exception returns 0, which is the same value the
-    ''' zeroing step in EnviaEstacion writes to tipo.
+    ''' for a name inserts 1 and returns 1. Any exception returns 0, the value the zeroing step in
+    ''' EnviaEstacion writes to tipo, so EnviaEstacion stops on it.
     ''' </summary>
     Public Function TraeSiguiente(sDato As String) As Integer
 
@@ -72,6 +72,10 @@ Public Class MainClass
             ' tipo is compared as text throughout, so nVersion is always quoted as a string
             ' literal, e.g. '42'.
             Dim nVersion As Integer = TraeSiguiente("VEstacion")
+            If nVersion = 0 Then
+                logFile("Error: no se pudo obtener la version de estaciones")
+                Return
+            End If
             ' Every pending 'estaciones' task of every terminal gets the new version number,
             ' including tasks left from an earlier run that failed. Tasks added after this point
             ' keep their old tipo and are not sent until the next run stamps them.
