@@ -56,6 +56,7 @@ Public Class Part068Tests
         Assert.Contains("nDescuentoTotal2: $ 20.00", t)
         Assert.Contains("CODIGO GANADOR: DESC68", t)
         Assert.Contains("¡¡¡¡¡¡¡¡¡¡¡¡¡ X9 !!!!!!!!!!!!!!", t)
+        Assert.Contains("IMPORTE: $ 232.00", t)
         Assert.Contains("PAGADO CON PUNTOS BBVA: $15.5", t)
         Assert.Contains("I@1: 77", t)
         Assert.Contains("SALDO ACTUAL: (PTS): 10,795", t)

@@ -405,7 +405,7 @@ Public Class MainClass
                 End If
 
                 sServiBbva = sServiBbva & "PRODUCTO: " & cNull(dtTarjeta.Rows(0)("AplicacionTarjeta")) & vbNewLine
-                sServiBbva = sServiBbva & "IMPORTE: $" & Format(gf.Val2(dtTarjeta.Rows(0)("Importe")), "$ ##,##0.00") & vbNewLine
+                sServiBbva = sServiBbva & "IMPORTE: " & Format(gf.Val2(dtTarjeta.Rows(0)("Importe")), "$ ##,##0.00") & vbNewLine
                 sServiBbva = sServiBbva & "FECHA: " & Format(dtTarjeta.Rows(0)("FechaHora"), "dd-MM-yyyy HH:mm:ss") & vbNewLine
 
                 ' CON PUNTOS PARCIAL
@@ -484,13 +484,13 @@ Public Class MainClass
 
             oVariable = MyTicket.ReportQuery("venta", "SELECT * FROM ventas WHERE venta = " & sVenta, ConnectionString)
 
-            oVariable = MyTicket.ReportQuery("pedidos", "SELECT pedcli, cliente FROM pedidos WHERE venta =  " & sVenta, ConnectionString)
+            If oVariable = "Ok." Then oVariable = MyTicket.ReportQuery("pedidos", "SELECT pedcli, cliente FROM pedidos WHERE venta =  " & sVenta, ConnectionString)
 
-            oVariable = MyTicket.ReportQuery("partidas", sQueryPartidas, ConnectionString)
+            If oVariable = "Ok." Then oVariable = MyTicket.ReportQuery("partidas", sQueryPartidas, ConnectionString)
 
-            oVariable = MyTicket.ReportQuery("clientes", "SELECT * FROM clients WHERE cliente = '" & SqlTexto(Dt.Rows(0)("cliente").ToString.Trim()) & "'", ConnectionString)
+            If oVariable = "Ok." Then oVariable = MyTicket.ReportQuery("clientes", "SELECT * FROM clients WHERE cliente = '" & SqlTexto(Dt.Rows(0)("cliente").ToString.Trim()) & "'", ConnectionString)
 
-            oVariable = MyTicket.ReportQuery("usuario", sQueryUsuario, ConnectionString)
+            If oVariable = "Ok." Then oVariable = MyTicket.ReportQuery("usuario", sQueryUsuario, ConnectionString)
 
             ' The header falls back to the Empresa parameter and the footer to the thank-you text,
             ' each on its own when its stored text is empty.
@@ -514,7 +514,7 @@ Public Class MainClass
                 sQueryEncabInfo = "SELECT '" & SqlTexto(sEmpresa) & "' AS 'TextHeader', '*** GRACIAS POR SU COMPRA ***' AS 'Textend'"
             End If
 
-            oVariable = MyTicket.ReportQuery("encabezadoypie", sQueryEncabInfo, ConnectionString)
+            If oVariable = "Ok." Then oVariable = MyTicket.ReportQuery("encabezadoypie", sQueryEncabInfo, ConnectionString)
 
             MyTicket.SincronizaDatos()
             ' ** Data stored until here
@@ -692,7 +692,7 @@ Public Class MainClass
         Try
             Dim tools As New SQLCloudV24.SQLCloudTools
             dt = gf.SQLTable("SELECT codigo, usufecha, referencias FROM formatosdelta WHERE formato = '" & SqlTexto(Procedimiento) & "'", scriptsConnectionString)
-            If dt Is Nothing Or dt.Rows.Count = 0 Then Return ""
+            If dt Is Nothing OrElse dt.Rows.Count = 0 Then Return ""
 
             ' Stored references are appended after the caller's, separated by ";", with {app}
             ' replaced by AppPath.
