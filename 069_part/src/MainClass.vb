@@ -59,6 +59,7 @@ Public Class MainClass
         If String.IsNullOrEmpty(ConnectionString) Then
             ConnectionString = "Data Source=tcp:localhost,53100;Initial Catalog = FenriBex20;Persist Security Info=True;User ID=sa; Password=<password>"
         End If
+        sql.SetConnection(ConnectionString)
 
         Me.FormBorderStyle = System.Windows.Forms.FormBorderStyle.FixedDialog
 
@@ -254,7 +255,7 @@ Public Class MainClass
 
     Function Val2(ByVal s As Object) As Decimal
         Try
-            Dim style = Globalization.NumberStyles.AllowDecimalPoint Or Globalization.NumberStyles.AllowThousands
+            Dim style = Globalization.NumberStyles.AllowDecimalPoint Or Globalization.NumberStyles.AllowThousands Or Globalization.NumberStyles.AllowLeadingSign
             Dim culture As Object = New Globalization.CultureInfo("en-US")
             Return Decimal.Parse(s, style, culture)
         Catch ex As Exception
@@ -370,6 +371,10 @@ Public Class MainClass
     End Sub
 
     Public Sub OnCaptured(ByVal captureResult As CaptureResult)
+        If Me.InvokeRequired Then
+            Me.BeginInvoke(New Reader.CaptureCallback(AddressOf Me.OnCaptured), captureResult)
+            Return
+        End If
 
         Try
             If Not CheckCaptureResult(captureResult) Then Return
@@ -422,6 +427,7 @@ Public Class MainClass
 
         Catch ex As Exception
             Console.WriteLine("Error:  " & ex.Message)
+            Call gf.sendMessage(txtMensajes, txtUsuario.Text.Trim.ToUpper, "Error: " & ex.Message, AppPathTemp, Color.Red)
         End Try
     End Sub
 
