@@ -40,6 +40,7 @@ Public Class MainClass
             "Initial Catalog = FenriBex20;" &
             "Persist Security Info=True;" &
             "User ID=sa; Password=YOUR_PASSWORD"
+            sql.SetConnection(ConnectionString)
         End If
 
 
@@ -84,6 +85,7 @@ Public Class MainClass
                 Return False
             End If
         Catch ex As Exception
+            gf.sendMessage(txtMensajes, txtUsuario.Text.Trim.ToUpper, String.Format("Error: {0}", ex.Message), AppPathTemp, Color.Red)
             Return False
         End Try
     End Function
@@ -219,6 +221,10 @@ Public Class MainClass
     End Sub
 
     Public Sub OnCaptured(ByVal captureResult As CaptureResult)
+        If Me.InvokeRequired Then
+            Me.BeginInvoke(New Reader.CaptureCallback(AddressOf Me.OnCaptured), captureResult)
+            Return
+        End If
         Try
             If Not CheckCaptureResult(captureResult) Then Return
 
