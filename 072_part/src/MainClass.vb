@@ -109,8 +109,12 @@ Public Class MainClass
 
     Private Sub btnAceptar_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnAceptar.Click
         If Me.ValidaDatos Then
-            Me.EjecutaCopiadoDeDerechos()
-            Me.Close()
+            Try
+                Me.EjecutaCopiadoDeDerechos()
+                Me.Close()
+            Catch ex As Exception
+                EjecutaNetScript("MENSAJE", "", sUsuario, sEstacion, True, "?Mensaje=Ocurrió un error al copiar los derechos?Imagen=1?Titulo=Copiar derechos")
+            End Try
         End If
     End Sub
 
@@ -289,6 +293,7 @@ Public Class MainClass
             dt2 = Nothing
         Catch ex As Exception
             Console.WriteLine("Error: " + ex.ToString)
+            Throw
         End Try
     End Sub
 
@@ -299,27 +304,26 @@ Public Class MainClass
             Dim SQLCmd As New SqlClient.SqlCommand
             SQLConn.Open()
             SQLCmd = SQLConn.CreateCommand()
-            SQLCmd.CommandText = "SELECT consec FROM consec WHERE dato = @dato"
+            SQLCmd.Transaction = SQLConn.BeginTransaction()
+            SQLCmd.CommandText = "UPDATE consec SET consec = consec + 1 WHERE dato = @dato; SELECT consec FROM consec WHERE dato = @dato"
             SQLCmd.Parameters.AddWithValue("@dato", If(sDato, ""))
             Dim SQLdr As SqlClient.SqlDataReader
             SQLdr = SQLCmd.ExecuteReader()
 
             If SQLdr.Read Then
-                iSiguiente = SQLdr.GetInt32(0) + 1
+                iSiguiente = SQLdr.GetInt32(0)
                 SQLdr.Close()
-                'Actualiza consecutivo
-                SQLCmd.CommandText = "UPDATE consec SET consec = " & iSiguiente & " WHERE dato = @dato"
-                SQLCmd.ExecuteNonQuery()
             Else
                 SQLdr.Close()
                 SQLCmd.CommandText = "INSERT INTO consec (consec, dato) VALUES (1, @dato)"
                 SQLCmd.ExecuteNonQuery()
                 iSiguiente = 1
             End If
+            SQLCmd.Transaction.Commit()
             SQLConn.Close()
             Return iSiguiente
         Catch ex As Exception
-            Return 0
+            Throw
         End Try
 
     End Function
@@ -391,7 +395,7 @@ Public Class MainClass
 
             dt = gf.SQLTable("SELECT codigo, usufecha, referencias FROM formatosdelta WHERE formato = '" & Replace(Procedimiento, "'", "''") & "'", Me.scriptsConnectionString)
 
-            If dt Is Nothing Or dt.Rows.Count = 0 Then
+            If dt Is Nothing OrElse dt.Rows.Count = 0 Then
                 Return ""
             Else
 
