@@ -14,6 +14,8 @@ Public Class Part074Tests
     Public Sub Dispose() Implements IDisposable.Dispose
         En(Fuente, "DELETE FROM lineas WHERE linea LIKE 'P074%'")
         En(Destino, "DELETE FROM lineas WHERE linea LIKE 'P074%'")
+        En(Fuente, "DELETE FROM ventas WHERE guid LIKE 'P074%'")
+        En(Destino, "DELETE FROM ventas WHERE guid LIKE 'P074%'")
     End Sub
 
     Private Shared Function En(cn As String, sql As String) As String()
@@ -43,6 +45,13 @@ Public Class Part074Tests
         En(Fuente, "UPDATE lineas SET descrip = 'Cambiada' WHERE linea = 'P074A'; UPDATE lineas SET descrip = 'Otra', sincronizado1 = NULL WHERE linea = 'P074B'; INSERT INTO lineas (linea, descrip) VALUES ('P074C', 'Carnes')")
         Run()
         Assert.Equal({"P074A|Abarrotes", "P074B|Otra", "P074C|Carnes"}, En(Destino, "SELECT linea, descrip FROM lineas WHERE linea LIKE 'P074%' ORDER BY linea"))
+    End Sub
+
+    <Fact>
+    Public Sub A_new_sale_keeps_its_number_in_the_destination()
+        En(Fuente, "INSERT INTO ventas (venta, importe, guid) VALUES (907401, 10, 'P074-V1')")
+        Run()
+        Assert.Equal({"907401|10"}, En(Destino, "SELECT venta, CAST(importe AS int) FROM ventas WHERE guid = 'P074-V1'"))
     End Sub
 
     <Fact>

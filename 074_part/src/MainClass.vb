@@ -67,7 +67,7 @@ Public Class MainClass
             sqlFuente.SQLExec("CREATE INDEX " & tablaOrigen & "_sincronizado1 ON " & tablaOrigen & " ( sincronizado1 )")
 
             'crea trigger para evitar que cuando se actualize un record; el campo de control de cambios tambien se actualice y quede como modificado
-            sqlFuente.SQLExec("DROP TRIGGER Tr_" & tablaOrigen & " ON " & tablaOrigen)
+            sqlFuente.SQLExec("DROP TRIGGER Tr_" & tablaOrigen)
 
             Dim triggerSQL As New StringBuilder
             triggerSQL.AppendLine("CREATE TRIGGER Tr_" & tablaOrigen & " ON " & tablaOrigen)
@@ -98,10 +98,10 @@ Public Class MainClass
         End If
 
 
-        ' max_length is in bytes, so halving gives characters for nvarchar: nvarchar(50) has 100
-        ' bytes and gives 50. For (MAX) it is -1, and integer division gives 0, which 233 and 277
+        ' max_length is in bytes, so it is halved only for nchar and nvarchar: nvarchar(50) has 100
+        ' bytes and gives 50. For (MAX) it is -1, which the CASE turns into 0, which 233 and 277
         ' read as MAX.
-        sSQL = "select c.name, t.name As 'type', (c.max_length / 2) As length from sys.columns c INNER JOIN sys.types t ON t.user_type_id = c.user_type_id" & vbTab & "WHERE object_NAME(c.object_id) = '" & tablaOrigen & "'"
+        sSQL = "select c.name, t.name As 'type', (CASE WHEN c.max_length = -1 THEN 0 WHEN t.name IN ('nchar', 'nvarchar') THEN c.max_length / 2 ELSE c.max_length END) As length from sys.columns c INNER JOIN sys.types t ON t.user_type_id = c.user_type_id" & vbTab & "WHERE object_NAME(c.object_id) = '" & tablaOrigen & "'"
         Dim tablaDestino As DataTable
         Dim tabla As DataTable = sqlFuente.SQLTable(sSQL)
         tablaDestino = sqlDestino.SQLTable(sSQL)
@@ -131,7 +131,8 @@ Public Class MainClass
             If importacionAcumulativa Then
                 If String.IsNullOrEmpty(llavePrimaria2) Then
                     ' Pages of 1000 rows are ordered by the key so OFFSET and FETCH need a fixed
-                    ' order. The offset grows by 1000 per page until a page comes back empty.
+                    ' order. Marked rows leave the filtered set, so the offset grows only by the
+                    ' rows left unmarked, until a page comes back empty.
                     cursor = sqlFuente.SQLTable("SELECT * FROM [" & tablaOrigen & "] WHERE sincronizado1 IS NULL ORDER BY [" & llavePrimaria & "] OFFSET " & CStr(limit) & " ROWS FETCH NEXT " & CStr(dataToSelect) & " ROWS ONLY")
                 Else
                     cursor = sqlFuente.SQLTable("SELECT * FROM [" & tablaOrigen & "] WHERE sincronizado1 IS NULL ORDER BY [" & llavePrimaria & "], " & llavePrimaria2 & " OFFSET " & CStr(limit) & " ROWS FETCH NEXT " & CStr(dataToSelect) & " ROWS ONLY")
@@ -143,7 +144,7 @@ Public Class MainClass
                     cursor = sqlFuente.SQLTable("SELECT * FROM [" & tablaOrigen & "] ORDER BY [" & llavePrimaria & "], " & llavePrimaria2 & " OFFSET " & CStr(limit) & " ROWS FETCH NEXT " & CStr(dataToSelect) & " ROWS ONLY")
                 End If
             End If
-            limit += dataToSelect
+            If Not importacionAcumulativa Then limit += dataToSelect
             If cursor.Rows.Count = 0 Then Exit While
 
 
@@ -190,8 +191,8 @@ Public Class MainClass
 
                 For Each columnaFuente As DataColumn In cursor.Columns
 
-                    ' When the key is an identity, its column is left out of the field list.
-                    If autoIncremental And llavePrimariaTipo = "INTEGER" Then
+                    ' When the key is an identity, its column is left out of the field list of an UPDATE.
+                    If autoIncremental And llavePrimariaTipo = "INTEGER" And yaExisteEnDestino.Rows.Count > 0 Then
                         If columnaFuente.ColumnName.ToString.Trim.ToLower = llavePrimaria.Trim.ToLower Then
                             'Ignorar si es un campo autoincremental
                             Continue For
@@ -229,6 +230,7 @@ Public Class MainClass
 
                 If buildResponse <> "Ok." Then
                     log("Error insertando registro en tabla [" & tablaOrigen & "] llave primaria: [" & llave1 & "] --> " & buildResponse & vbCrLf & sqlStr.ToString)
+                    If importacionAcumulativa Then limit += 1
                 Else
                     ' The source row is marked only after the destination write returns "Ok.".
                     ' Failed rows keep a NULL mark and are tried again on the next run.
@@ -236,6 +238,7 @@ Public Class MainClass
 
                     If buildResponse <> "Ok." Then
                         log("Error actualizando registro en tabla origen [" & tablaOrigen & "] llave primaria: [" & llave1 & "] --> " & buildResponse)
+                        If importacionAcumulativa Then limit += 1
                     End If
                 End If
 
@@ -260,19 +263,23 @@ Public Class MainClass
         Dim tipoCampo As String
 
         For Each campo As DataRow In tEstructuraOrigen.Rows
-            sSQL = "select c.name, t.name As 'type', (c.max_length / 2) As length from sys.columns c INNER JOIN sys.types t ON t.user_type_id = c.user_type_id" & vbTab & "WHERE object_NAME(c.object_id) = '" & tablaOrigen & "' and c.name = '" & campo("name") & "'"
+            sSQL = "select c.name, t.name As 'type', (CASE WHEN c.max_length = -1 THEN 0 WHEN t.name IN ('nchar', 'nvarchar') THEN c.max_length / 2 ELSE c.max_length END) As length from sys.columns c INNER JOIN sys.types t ON t.user_type_id = c.user_type_id" & vbTab & "WHERE object_NAME(c.object_id) = '" & tablaOrigen & "' and c.name = '" & campo("name") & "'"
             dataFound = sqlDestino.SQLTable(sSQL)
 
             If dataFound.Rows.Count = 0 Then
                 tipoCampo = campo("type")
-                ' The "char" match covers char, varchar, nchar and nvarchar. Other types are used
-                ' by name alone.
+                ' The "char" match covers char, varchar, nchar and nvarchar. decimal and numeric
+                ' take their precision and scale. Other types are used by name alone.
                 If tipoCampo.ToLower.Trim.IndexOf("char") >= 0 Then
                     If campo("length") = 0 Then
                         tipoCampo += " (MAX)"
                     Else
                         tipoCampo = tipoCampo & " (" & campo("length") & ")"
                     End If
+                End If
+                If tipoCampo.ToLower.Trim = "decimal" Or tipoCampo.ToLower.Trim = "numeric" Then
+                    Dim escala As DataTable = sqlFuente.SQLTable("select c.precision, c.scale from sys.columns c WHERE object_NAME(c.object_id) = '" & tablaOrigen & "' and c.name = '" & campo("name") & "'")
+                    tipoCampo &= " (" & escala.Rows(0)("precision") & ", " & escala.Rows(0)("scale") & ")"
                 End If
 
                 Dim alterSQL As String = sqlDestino.SQLExec("ALTER TABLE [" & tablaOrigen & "] ADD [" & campo("name") & "] " & tipoCampo)
@@ -318,6 +325,10 @@ Public Class MainClass
                 Else
                     tipoCampo &= " (" & campo("length") & ")"
                 End If
+            End If
+            If tipoCampo.ToLower.Trim = "decimal" Or tipoCampo.ToLower.Trim = "numeric" Then
+                Dim escala As DataTable = sqlFuente.SQLTable("select c.precision, c.scale from sys.columns c WHERE object_NAME(c.object_id) = '" & tablaOrigen & "' and c.name = '" & campo("name") & "'")
+                tipoCampo &= " (" & escala.Rows(0)("precision") & ", " & escala.Rows(0)("scale") & ")"
             End If
 
             If campo("name").ToString.Trim.ToLower = llavePrimaria.Trim.ToLower Then
