@@ -43,6 +43,7 @@ Public Class MainClass
 
         If Not sqlite.authorizedAccess Then
             Console.WriteLine("No se pudo iniciar la nube")
+            Exit Sub
         End If
 
         sqlite.SQLExec("CREATE TABLE comparativoventas (dispositivo TEXT, fecha TEXT, totalnube NUMERIC, totaltienda NUMERIC)")
@@ -97,6 +98,8 @@ Public Class MainClass
 
             If dtVerificaFechaExistente.Rows.Count = 0 Then
                 sqlite.CreateInsert("comparativoventas")
+                sqlite.AddField("dispositivo", "10e59189-6bd9-462d-919f-fb21abdeb9b1")
+                sqlite.AddField("fecha", fechaDia.ToString("yyyy-MM-dd"))
             Else
                 sqlite.CreateUpdate("comparativoventas", "dispositivo = '10e59189-6bd9-462d-919f-fb21abdeb9b1' AND fecha = '" & fechaDia.ToString("yyyy-MM-dd") & "'")
             End If
