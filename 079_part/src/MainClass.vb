@@ -237,7 +237,16 @@ Public Class MainClass
     Private Sub frmAyudaPuntoDeVenta_ResizeEnd(sender As Object, e As System.EventArgs) Handles Me.ResizeEnd
         ' Buttons and labels are rebuilt from scratch. iFila and iColumna are form fields, so they
         ' must go back to 0 or the grid would continue where the last build stopped.
+        Dim aControles(Me.Controls.Count - 1) As Control
+        Me.Controls.CopyTo(aControles, 0)
         Me.Controls.Clear()
+        For Each c As Control In aControles
+            If TypeOf c Is Button Then
+                If c.BackgroundImage IsNot Nothing Then c.BackgroundImage.Dispose()
+                c.Font.Dispose()
+            End If
+            c.Dispose()
+        Next
         iFila = 0
         iColumna = 0
         iAnchoInicial = Me.Size.Width
