@@ -155,7 +155,7 @@ Partial Class MainClass
         Me.btnDesc3.Name = "btnDesc3"
         Me.btnDesc3.Size = New System.Drawing.Size(188, 119)
         Me.btnDesc3.TabIndex = 2
-        Me.btnDesc3.Text = "Descuento 4"
+        Me.btnDesc3.Text = "Descuento 3"
         Me.btnDesc3.UseVisualStyleBackColor = True
         '
         'btnVenta8
@@ -165,7 +165,7 @@ Partial Class MainClass
         Me.btnVenta8.Name = "btnVenta8"
         Me.btnVenta8.Size = New System.Drawing.Size(188, 119)
         Me.btnVenta8.TabIndex = 12
-        Me.btnVenta8.Text = "9"
+        Me.btnVenta8.Text = "8"
         Me.btnVenta8.UseVisualStyleBackColor = True
         '
         'btnVenta4
