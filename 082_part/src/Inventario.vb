@@ -379,9 +379,9 @@ Public Class Inventario
                             ' When a package key with cantidad > 1 exists, the cost is per
                             ' package. With cost 12, a package of 6, nCantidad 2 and a recipe
                             ' quantity of 3, the result is 12 / 6 * 2 * 3 = 12.
-                            nCostoCompo = Math.Abs(((tcv.Rows(0).Item("costo") / gf.Val2(dtCV.Rows(0).Item("cantidad"))) * nCantidad) * gf.Val2(dr("cantidad")))
+                            nCostoCompo = Math.Abs(((tcv.Rows(0).Item("costo") / gf.Val2(dtCV.Rows(0).Item("cantidad"))) * nCantidad) * (gf.Val2(dr("cantidad")) / nCantCompoPadre))
                         Else
-                            nCostoCompo = Math.Abs((tcv.Rows(0).Item("costo") * nCantidad) * gf.Val2(dr("cantidad")))
+                            nCostoCompo = Math.Abs((tcv.Rows(0).Item("costo") * nCantidad) * (gf.Val2(dr("cantidad")) / nCantCompoPadre))
                         End If
                     Else
                         nCostoCompo = 0
