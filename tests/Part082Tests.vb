@@ -97,4 +97,15 @@ Public Class Part082Tests
         Assert.Equal(0D, CDec(Db("SELECT existencia FROM existenciaalmacen WHERE articulo = 'P082K' AND almacen = 1").Rows(0)(0)))
         Assert.Equal({"E", "S"}, Db("SELECT ent_sal FROM movsinv WHERE articulo = 'P082K' ORDER BY ent_sal").Rows.Cast(Of DataRow).Select(Function(r) r(0).ToString))
     End Sub
+
+    <Fact>
+    Public Sub A_kit_whose_recipe_is_for_a_batch_of_two_costs_its_components_per_kit()
+        Db("INSERT INTO prods (articulo, invent, kit, ensambladoenlinea, costo, existencia) VALUES ('P082K', 1, 1, 1, 0, 0), ('P082X', 1, 0, 0, 2, 20)")
+        Db("INSERT INTO comppart (articulo, componente, almacen, cantidad) VALUES ('P082K', 'P082X', 0, 3)")
+        Db("INSERT INTO componen (articulo, minimo) VALUES ('P082K', 2)")
+        Assert.Equal("Ok.", Movimiento("P082K", "S", 2, 50, "REM"))
+        ' 3 units of 2 make 2 kits: 3 units go out, and each kit costs 1.5 units of 2.
+        Assert.Equal(17D, CDec(Db("SELECT existencia FROM prods WHERE articulo = 'P082X'").Rows(0)(0)))
+        Assert.Equal(3D, CDec(Db("SELECT costo FROM prods WHERE articulo = 'P082K'").Rows(0)(0)))
+    End Sub
 End Class

@@ -291,7 +291,7 @@ Public Class MainClass
         sql.AddField("seriedocumento", venta("seriedocumento"))
 
         sql.CreateQuery()
-        sResultadoventa = sql.SQLExec_id(sql.SQL())
+        sResultadoventa = If(oVentas.Rows.Count = 0, sql.SQLExec_id(sql.SQL()), sql.SQLExec(sql.SQL()))
 
         vtaRegistrada = 0
 
@@ -304,6 +304,9 @@ Public Class MainClass
             vtaRegistrada = Integer.Parse(sResultadoventa.Substring(3))
 
         Else
+            If Not sResultadoventa.StartsWith("Ok.") Then
+                Return sResultadoventa
+            End If
             ' On update no new id is issued; the existing central sale number is reused.
             vtaRegistrada = oVentas.Rows(0)("venta")
 
