@@ -81,4 +81,16 @@ Public Class Part085Tests
                     End Sub)
         Assert.Contains("Proveedor: P085A -- Abarrotes del Norte", otras)
     End Sub
+
+    <Fact>
+    Public Sub Semanal_for_a_supplier_without_a_plan_does_not_send_the_previous_suppliers_plan()
+        Db("INSERT INTO proveed (proveedor, nombre) VALUES ('P085C', 'Carnes del Centro')")
+        Dim otras = Run(Sub(f)
+                            Proveedor(f, "P085A")
+                            Proveedor(f, "P085C")
+                            CType(CType(f, Form).Controls.Find("btnSemanal", True)(0), Button).PerformClick()
+                        End Sub)
+        Assert.Contains("Proveedor: P085C -- Carnes del Centro", otras)
+        Assert.DoesNotContain("Trae factura", otras)
+    End Sub
 End Class

@@ -46,7 +46,8 @@ Public Class MainClass
         ' "PROVEEDOR NO LOCALIZADO" is the text LlenaDatosDelProveedor writes for an unknown code.
         ' Both strings must stay identical or unknown suppliers pass this check.
         If txtProveedor.Text.Trim() <> "" And txtNombre.Text <> "PROVEEDOR NO LOCALIZADO" And txtNombre.Text.Trim() <> "" Then
-            EjecutaNetScript("ROLSEMANAL", "", sUsuario, sEstacion, True, "?Usuario=" & sUsuario & "?Estacion=" & sEstacion & "?Proveedor=" & txtProveedor.Text.Trim() & "?Nombre=" & txtNombre.Text.Trim() & "?HoraDeVisita=" & sHoraDeVisita & "?NotaDelProveedor=" & sNotaDelProveedor & sDatosDeVisita & "?AniosDelRol=" & iAniosDelRol)
+            Dim sResultado As String = EjecutaNetScript("ROLSEMANAL", "", sUsuario, sEstacion, True, "?Usuario=" & sUsuario & "?Estacion=" & sEstacion & "?Proveedor=" & txtProveedor.Text.Trim() & "?Nombre=" & txtNombre.Text.Trim() & "?HoraDeVisita=" & sHoraDeVisita & "?NotaDelProveedor=" & sNotaDelProveedor & sDatosDeVisita & "?AniosDelRol=" & iAniosDelRol)
+            If sResultado.StartsWith("Error:") Then MessageBox.Show(sResultado)
             ' Reloads so the note shows the plan the script just stored.
             LlenaDatosDelProveedor(txtProveedor.Text.Trim)
 
@@ -92,14 +93,16 @@ Public Class MainClass
 
     Private Sub btnOtro_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnOtro.Click
         If txtProveedor.Text.Trim() <> "" And txtNombre.Text <> "PROVEEDOR NO LOCALIZADO" And txtNombre.Text.Trim() <> "" Then
-            EjecutaNetScript("ROLCALENDARIO", "", sUsuario, sEstacion, True, "?Usuario=" & sUsuario & "?Estacion=" & sEstacion & "?Proveedor=" & txtProveedor.Text.Trim() & "?Nombre=" & txtNombre.Text.Trim() & "?HoraDeVisita=" & sHoraDeVisita & "?NotaDelProveedor=" & sNotaDelProveedor & "?AniosDelRol=" & iAniosDelRol & "?OpcionSeleccionada=" & iOpcionSeleccionada)
+            Dim sResultado As String = EjecutaNetScript("ROLCALENDARIO", "", sUsuario, sEstacion, True, "?Usuario=" & sUsuario & "?Estacion=" & sEstacion & "?Proveedor=" & txtProveedor.Text.Trim() & "?Nombre=" & txtNombre.Text.Trim() & "?HoraDeVisita=" & sHoraDeVisita & "?NotaDelProveedor=" & sNotaDelProveedor & "?AniosDelRol=" & iAniosDelRol & "?OpcionSeleccionada=" & iOpcionSeleccionada)
+            If sResultado.StartsWith("Error:") Then MessageBox.Show(sResultado)
             LlenaDatosDelProveedor(txtProveedor.Text.Trim)
         End If
     End Sub
 
     Private Sub btnInforme_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnInforme.Click
         ' Needs no supplier selected, since it asks for every supplier and every date.
-        EjecutaNetScript("ROLVISITAPROVEEDORES", "", sUsuario, sEstacion, True, "?Usuario=" & sUsuario & "?Estacion=" & sEstacion & "?TodasFechas=Si?TodosProveedores=Si")
+        Dim sResultado As String = EjecutaNetScript("ROLVISITAPROVEEDORES", "", sUsuario, sEstacion, True, "?Usuario=" & sUsuario & "?Estacion=" & sEstacion & "?TodasFechas=Si?TodosProveedores=Si")
+        If sResultado.StartsWith("Error:") Then MessageBox.Show(sResultado)
     End Sub
 
     Private Sub txtProveedor_Leave(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles txtProveedor.Leave
@@ -123,6 +126,10 @@ Public Class MainClass
         dt = gf.SQLTable("SELECT tipoDeVisita, datosDeVisita, horaAproxDeVisita, nota, opcionSeleccionada FROM rolDelProveedor WHERE proveedor = '" & Replace(strProveedor, "'", "''") & "'", ConnectionString)
         If dt Is Nothing OrElse dt.Rows.Count = 0 Then
             txtNota.Text = "A este proveedor aún no se le asigna ningún día de visita"
+            sDatosDeVisita = ""
+            sNotaDelProveedor = ""
+            sHoraDeVisita = ""
+            iOpcionSeleccionada = 0
         
 
         Else
