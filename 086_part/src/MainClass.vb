@@ -52,6 +52,10 @@ Public Class MainClass
             ' One version number is drawn per run and shared by every terminal processed in the
             ' loop.
             Dim nVersion As Integer = TraeSiguiente("vClientes2")
+            If nVersion = 0 Then
+                logFile("Error: no se pudo obtener la version de clientes")
+                Return
+            End If
             Dim terminales = sql.SQLTable("SELECT * FROM terminales")
             Dim row As DataRow
             For Each row In terminales.Rows
@@ -167,8 +171,12 @@ Public Class MainClass
 
             ' Stamped tasks are removed only after every copy step has returned without an
             ' "Error:" result. Any earlier return leaves them in place for the next run. The
-            ' result of this delete is written to the console only and is not checked.
-            Console.WriteLine(sql.SQLExec("DELETE FROM " & sBase & "terminaltareas WHERE tipo = '" & nVersion & "' AND  mensaje = 'clientes' "))
+            ' result of this delete is written to the console and a failure is returned as an error.
+            sResult = sql.SQLExec("DELETE FROM " & sBase & "terminaltareas WHERE tipo = '" & nVersion & "' AND  mensaje = 'clientes' ")
+            Console.WriteLine(sResult)
+            If (sResult <> "Ok.") Then
+                Return "Error: terminaltareas Delete " & sResult
+            End If
 
             Return "Ok."
 
