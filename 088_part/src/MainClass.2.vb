@@ -32,7 +32,7 @@ Partial Public Class MainClass
     Public Sub CreaVenta(Condicion As String, cuantosComensales As Integer, Comensal As String)
         Dim dt, dt1, dtAux, dtAux1 As DataTable
         Dim Cuenta As String = ""
-        Dim total As Integer = 0
+        Dim total As Double = 0
         Dim propina As Double = 0.0
         Dim Descuento As Double = 0.0
         Dim descuentoComensal As Decimal
@@ -43,7 +43,7 @@ Partial Public Class MainClass
         End If
         For Each rowC As DataRow In dt.Rows
             dt1 = sql.SQLTable("SELECT * FROM r_menu WHERE articulo = '" & rowC.Item("articulo") & "'")
-            Cuenta = Cuenta & dt1.Rows(0).Item("descripcion1") & " : $" & Format(rowC.Item("precio"), "##,##0.00") & vbNewLine
+            Cuenta = Cuenta & If(dt1.Rows.Count <> 0, dt1.Rows(0).Item("descripcion1"), rowC.Item("articulo")) & " : $" & Format(rowC.Item("precio"), "##,##0.00") & vbNewLine
             total += rowC.Item("precio")
         Next
         dt = Nothing
@@ -93,7 +93,7 @@ Partial Public Class MainClass
         sql.AddField("COBRANZA", 0) 'DECIMAL(15,2)
         sql.AddField("USUARIO", Uid) 'VARCHAR(12)
         sql.AddField("USUFECHA", Now) 'DATE
-        sql.AddField("USUHORA", Format(Now, "hh:mm:ss")) 'CHAR(8)
+        sql.AddField("USUHORA", Format(Now, "HH:mm:ss")) 'CHAR(8)
         sql.AddField("AUTO", 1) 'BIT
         sql.AddField("Relacion", 0) 'INT
         sql.AddField("PEDCLI", "") 'VARCHAR(30)
@@ -154,6 +154,9 @@ Partial Public Class MainClass
         res = sql.SQLExec_id(sql.SQL)
         If res.StartsWith("Ok.") Then
             nVenta = Integer.Parse(res.Substring(3))
+        Else
+            MyMessage(res)
+            Exit Sub
         End If
 
         If cuantosComensales > 1 Then
@@ -197,7 +200,7 @@ Partial Public Class MainClass
             sql.AddField("PARTIDA", 0) 'TINYINT
             sql.AddField("Usuario", Uid) 'VARCHAR(15)
             sql.AddField("UsuFecha", Now) 'DATE
-            sql.AddField("UsuHora", Format(Now, "hh:mm:ss")) 'CHAR(8)
+            sql.AddField("UsuHora", Format(Now, "HH:mm:ss")) 'CHAR(8)
             sql.AddField("ALMACEN", 1) 'BIT
             sql.AddField("LISTA", 1) 'INT
             sql.AddField("Clave", "") 'VARCHAR(10)
@@ -241,7 +244,7 @@ Partial Public Class MainClass
                     sql.AddField("PARTIDA", 0) 'TINYINT
                     sql.AddField("Usuario", Uid) 'VARCHAR(15)
                     sql.AddField("UsuFecha", Now) 'DATE
-                    sql.AddField("UsuHora", Format(Now, "hh:mm:ss")) 'CHAR(8)
+                    sql.AddField("UsuHora", Format(Now, "HH:mm:ss")) 'CHAR(8)
                     sql.AddField("ALMACEN", 1) 'BIT
                     sql.AddField("LISTA", 1) 'INT
                     sql.AddField("Clave", "") 'VARCHAR(10)
