@@ -75,11 +75,14 @@ Partial Public Class MainClass
             ttxComensal.TextAlign = System.Windows.Forms.HorizontalAlignment.Center
 
             ttxComensal.Enabled = False
-
+        Catch ex As Exception
+            ' Any exception in Load skips every later step. The role
+            ' limits are applied below in any case.
+            logErrorFile("Error Load: " & ex.ToString)
+        End Try
+        Try
             VerificaUsuario()
         Catch ex As Exception
-            ' Any exception in Load skips every later step, including VerificaUsuario. The role
-            ' limits are applied only if everything above succeeds.
             logErrorFile("Error Load: " & ex.ToString)
         End Try
     End Sub
@@ -255,11 +258,6 @@ Partial Public Class MainClass
             cIds = Mid(cIds, cTempValue + 1)
 
             Console.WriteLine(gf.Val2(idPlatilloEnComanda(i)))
-
-            ' Each id is marked confirmed before the report is loaded or printed. If an exception
-            ' occurs after this point, these dishes still drop out of later confirmado = 0
-            ' queries.
-            sql.SQLExec("UPDATE r_comandas SET confirmado = 1 WHERE id = " & gf.Val2(idPlatilloEnComanda(i)))
         Next
         ' oPrint is typed Object, so its members are bound at run time. A misspelled member name
         ' fails only when that line runs.
@@ -277,6 +275,11 @@ Partial Public Class MainClass
         oPrint.SincronizaDatos()
         dtInfo = sql.SQLTable("SELECT * FROM estaciones WHERE estacion = '" & Replace(Estacion, "'", "''") & "'")
         oPrint.PrintReport(cImpresora, False)
+        ' Each id is marked confirmed only after the report is printed, so a failed print leaves
+        ' these dishes in later confirmado = 0 queries.
+        For i = 0 To numeroDeIDs - 1
+            sql.SQLExec("UPDATE r_comandas SET confirmado = 1 WHERE id = " & gf.Val2(idPlatilloEnComanda(i)))
+        Next
     End Sub
 
     Public Sub eliminaOperacion(ByVal idPlatilloEnComanda As Integer)
@@ -309,7 +312,7 @@ Partial Public Class MainClass
         cCadena = cCadena & "Mesa      : " & rstComandas("mesa") & vbNewLine
         cCadena = cCadena & "Comanda   : " & rstComandas("id") & vbNewLine
         cCadena = cCadena & "Fecha     : " & Format(Now(), "dd-MM-yyyy") & " , " & Format(Now(), "hh:mm:ss") & vbNewLine
-        cCadena = cCadena & "Platillo  : " & dtTabla.Rows(0)("descripcion1") & vbNewLine
+        If dtTabla.Rows.Count <> 0 Then cCadena = cCadena & "Platillo  : " & dtTabla.Rows(0)("descripcion1") & vbNewLine
         If Trim(rstComandas("notas")) <> "" Then
             cCadena = cCadena & "Notas: " & vbNewLine
             cCadena = cCadena & Trim(rstComandas("notas")) & vbNewLine
