@@ -61,7 +61,7 @@ Partial Public Class MainClass
         Dim report As Object = New ReportesCLOUD
         Dim Total As Decimal
         Dim Imprimir As Object
-        Dim monto As Integer = 0
+        Dim monto As Decimal = 0
         Dim PTexto As String = ""
 
         'Verifica si hay datos de facturación
@@ -87,7 +87,7 @@ Partial Public Class MainClass
 
         For Each dr As DataRow In dt.Rows
             dt2 = sql.SQLTable("SELECT * FROM r_menu WHERE articulo = '" & dr.Item("articulo") & "'")
-            PTexto = PTexto & dt2.Rows(0).Item("descripcion1") & " :  $" & Format(dr.Item("precio"), "##,##0.00") & vbCrLf
+            PTexto = PTexto & If(dt2.Rows.Count <> 0, dt2.Rows(0).Item("descripcion1"), dr.Item("articulo")) & " :  $" & Format(dr.Item("precio"), "##,##0.00") & vbCrLf
             Total += dr.Item("precio")
         Next
         report.AddVariable("s", PTexto)
