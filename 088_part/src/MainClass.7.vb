@@ -108,11 +108,12 @@ Partial Public Class MainClass : Inherits System.Windows.Forms.Form
         Dim gNuevo As Integer = 0
 
         Try
-            Dim cnAdmin As New SqlClient.SqlConnection(ConnectionString)
+            Using cnAdmin As New SqlClient.SqlConnection(ConnectionString)
             Dim cmdAdmin As New SqlClient.SqlCommand
             cnAdmin.Open()
             cmdAdmin = cnAdmin.CreateCommand
-            cmdAdmin.CommandText = "SELECT consec FROM consec " &
+            cmdAdmin.Transaction = cnAdmin.BeginTransaction()
+            cmdAdmin.CommandText = "SELECT consec FROM consec WITH (UPDLOCK, HOLDLOCK) " &
             "WHERE dato = @dato"
             cmdAdmin.Parameters.AddWithValue("@dato", If(sDato, ""))
             Dim drAdmin As SqlClient.SqlDataReader
@@ -131,7 +132,9 @@ Partial Public Class MainClass : Inherits System.Windows.Forms.Form
                 cmdAdmin.ExecuteNonQuery()
                 gNuevo = 1
             End If
+            cmdAdmin.Transaction.Commit()
             cnAdmin.Close()
+            End Using
 
             TraeSiguiente = gNuevo
         Catch ex As Exception
@@ -178,7 +181,7 @@ Partial Public Class MainClass : Inherits System.Windows.Forms.Form
             ds = gf.SQLTable("SELECT codigo, usufecha, referencias FROM formatosdelta WHERE formato = '" & Replace(Procedimiento, "'", "''") & "'", scriptsConnectionString)
             ' When no stored script exists for Procedimiento, this returns "" rather than an
             ' error.
-            If ds Is Nothing Or ds.Rows.Count = 0 Then Return ""
+            If ds Is Nothing OrElse ds.Rows.Count = 0 Then Return ""
 
             If Referencias <> "" Then
                 ' Caller references come first. "{app}" in the stored references is replaced by
