@@ -115,6 +115,14 @@ Public Class Part088Tests
     End Sub
 
     <Fact>
+    Public Sub Cerrar_as_one_bill_for_several_diners_and_charged_now_keeps_the_cents_of_the_tip_and_frees_the_table()
+        Db("INSERT INTO r_comandas (mesa, comensal, articulo, precio, confirmado) VALUES ('8801', 1, 'P088A', 58.5, 1), ('8801', 2, 'P088A', 41, 1)")
+        Assert.True(Run(Sub(f) Clic(f, "btnCerrar"), DialogResult.Yes, DialogResult.No, DialogResult.Yes))
+        Assert.Equal(9.95, CDbl(Db("SELECT propina FROM ventas WHERE usuario = 'P088U'").Rows(0)(0)), 2)
+        Assert.Equal({"LIMPIA|0"}, Filas("SELECT estado, activa FROM r_mesas WHERE mesa = '8801'"))
+    End Sub
+
+    <Fact>
     Public Sub A_table_with_dishes_cannot_be_set_free()
         Db("INSERT INTO r_comandas (mesa, comensal, articulo, precio, confirmado) VALUES ('8801', 1, 'P088A', 58, 1)")
         Dim cerrada = Run(Sub(f) Clic(f, "btnLista"))

@@ -369,7 +369,10 @@ Partial Public Class MainClass
                CreaVenta("", 1, 1)
                cambiaEstado("LIMPIA")
                Dim Mes As MsgBoxResult = MessageBox.Show("Cuenta cerrada" & Chr(13) & Chr(10) & "Desea cobrar en este momento la venta", "Pregunta", MessageBoxButtons.YesNo, MessageBoxIcon.Question)
-               If Mes = Windows.Forms.DialogResult.Yes Then imprimeCuenta()
+               If Mes = Windows.Forms.DialogResult.Yes Then
+                  imprimeCuenta()
+                  sql.SQLExec("UPDATE r_mesas SET activa = 0, mesero = '' WHERE mesa = '" & Mesa & "'")
+               End If
                Me.Close()
             End If
          ElseIf cuantos = 1 Then
