@@ -302,7 +302,7 @@ Public Class MainClass
     ''' Returns "Ok." on success and the exception message otherwise; callers compare against "Ok.".
     ''' </summary>
     Public Function ExecSQL(SQL As String, ConnectionString As String, Optional agregarAlLog As Boolean = True) As String
-        Dim myConnection As System.Data.SqlClient.SqlConnection
+        Dim myConnection As System.Data.SqlClient.SqlConnection = Nothing
         Dim mySqlCommand As Object
 
         Try
@@ -325,6 +325,8 @@ Public Class MainClass
                 logErrorFile("Error en función ExecSQL: " & SQL & " ---- " & ex.Message)
             End If
             Return ex.Message
+        Finally
+            If myConnection IsNot Nothing Then myConnection.Dispose()
         End Try
     End Function
 
@@ -443,9 +445,11 @@ Public Class MainClass
 
     Public Function QuitaCaracteres(strMensaje As String) As Object
         Dim xstrMensaje As String = strMensaje
-        xstrMensaje = xstrMensaje.Replace("&apos;", """")
+        xstrMensaje = xstrMensaje.Replace("&apos;", "'")
+        xstrMensaje = xstrMensaje.Replace("&quot;", """")
         xstrMensaje = xstrMensaje.Replace("&lt;", "<")
         xstrMensaje = xstrMensaje.Replace("&gt;", ">")
+        xstrMensaje = xstrMensaje.Replace("&amp;", "&")
 
         Return xstrMensaje
     End Function
