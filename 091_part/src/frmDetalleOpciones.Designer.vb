@@ -7,6 +7,11 @@ Partial Class frmDetalleOpciones
             If disposing AndAlso components IsNot Nothing Then
                 components.Dispose()
             End If
+            If disposing AndAlso buttonTeclado IsNot Nothing AndAlso buttonTeclado.Image IsNot Nothing Then
+                Dim img As System.Drawing.Image = buttonTeclado.Image
+                buttonTeclado.Image = Nothing
+                img.Dispose()
+            End If
         Finally
             MyBase.Dispose(disposing)
         End Try
