@@ -11,7 +11,7 @@ Friend Class frmDetalleOpciones
     Public descripcion As String
     Public maxCantidad As Decimal = 0
     Public butons As System.Collections.Generic.List(Of System.Windows.Forms.Button)
-    Public cancelado As Boolean = False
+    Public cancelado As Boolean = True
     Public usados As Decimal = 0
     Public buttonActive As String = ""
     Public buttons As System.Collections.Generic.List(Of touchScreen.Button)
