@@ -121,9 +121,11 @@ Partial Public Class MainClass
             Console.WriteLine(sqlt.RunAssembly(t.Rows(0)("codigo").ToString(), Procedimiento, CDate(t.Rows(0)("usufecha").ToString()), Referencias, Uid, Estacion, AppPath, ConnectionString, CompileOnMemory, MyParameters, Nothing, "", scriptsConnectionString))
             Return sqlt.getReturnValue()
         Catch ex As Exception
-            ' Failures come back as text instead of being thrown.
-            Return "Error: " & ex.Message &
+            ' Failures are shown to the user and come back as text instead of being thrown.
+            Dim msg As String = "Error: " & ex.Message &
                   vbCrLf & vbCrLf & "Verifique que cuenta con la versión correcta de SQLCloud"
+            MessageBox.Show(msg, "Error", MessageBoxButtons.OK, MessageBoxIcon.Error)
+            Return msg
         End Try
     End Function
 
