@@ -65,7 +65,7 @@ Public Class MainClass
             Console.WriteLine("Total efectivo: " & TotalEfectivo.ToString())
             '
             'Traemos los ingresos
-            resIngresosPorConcepto = sql.SQLTable("SELECT Ingreso, concepto2, descrip FROM (SELECT CAST(" & TotalEfectivo & " AS float) AS 'Ingreso', 'EFE' AS 'concepto2', 'Pago de clientes' AS 'descrip' UNION ALL (Select CAST(SUM(Importe) AS float) As 'Ingreso', flujo.concepto2, coningre.descrip FROM flujo INNER JOIN coningre ON flujo.concepto = coningre.concepto WHERE estacion = '" & Replace(Estacion, "'", "''") & "' AND ing_eg = 'I' AND corte = 0 AND flujo.concepto2 <> 'EFE' GROUP BY flujo.concepto2, coningre.descrip)) ingresos", ConnectionString)
+            resIngresosPorConcepto = sql.SQLTable("SELECT Ingreso, concepto2, descrip FROM (SELECT CAST(" & TotalEfectivo.ToString(System.Globalization.CultureInfo.InvariantCulture) & " AS float) AS 'Ingreso', 'EFE' AS 'concepto2', 'Pago de clientes' AS 'descrip' UNION ALL (Select CAST(SUM(Importe) AS float) As 'Ingreso', flujo.concepto2, coningre.descrip FROM flujo INNER JOIN coningre ON flujo.concepto = coningre.concepto WHERE estacion = '" & Replace(Estacion, "'", "''") & "' AND ing_eg = 'I' AND corte = 0 AND flujo.concepto2 <> 'EFE' GROUP BY flujo.concepto2, coningre.descrip)) ingresos", ConnectionString)
             '
             'Traemos los egresos
             resEgresosPorConcepto = sql.SQLTable("SELECT SUM(Importe) As 'Egreso', flujo.concepto, conegre.descrip FROM flujo INNER JOIN conegre ON flujo.concepto = conegre.concepto WHERE estacion = '" & Replace(Estacion, "'", "''") & "' AND ing_eg = 'E' AND corte = 0 AND concepto2 <> 'CAM' GROUP BY flujo.concepto, conegre.descrip", ConnectionString)
