@@ -39,7 +39,7 @@ Public Class MainClass
             logErrorFile("Inicia proceso")
             logErrorFile(Now.ToString("dddd"))
             logErrorFile(Now.ToString("hh:mm:ss"))
-            logErrorFile("Cadena de conexión: " & ConnectionString)
+            logErrorFile("Cadena de conexión: " & CadenaSinClave(ConnectionString))
             Automatico = ObtieneParametro("respaldoManual")
             ' Any non-empty respaldoManual value forces a backup at once. It skips the schedule
             ' and the once-per-day check.
@@ -97,13 +97,16 @@ Public Class MainClass
                             End If
                         End If
                     Case "sábado"
-                        If Now.ToString("HH:mm:ss") >= dtConfiguracion.Rows(0)("HoradelRespaldo").ToString.Trim Then
-                            VerificaRespaldo(True, cRuta, cNombre)
+                        If Val2(dtConfiguracion.Rows(0)("sabado")) = 1 Then
+                            If Now.ToString("HH:mm:ss") >= dtConfiguracion.Rows(0)("HoradelRespaldo").ToString.Trim Then
+                                VerificaRespaldo(True, cRuta, cNombre)
+                            End If
                         End If
                     Case "domingo"
-
-                        If Now.ToString("HH:mm:ss") >= dtConfiguracion.Rows(0)("HoradelRespaldo").ToString.Trim Then
-                            VerificaRespaldo(True, cRuta, cNombre)
+                        If Val2(dtConfiguracion.Rows(0)("domingo")) = 1 Then
+                            If Now.ToString("HH:mm:ss") >= dtConfiguracion.Rows(0)("HoradelRespaldo").ToString.Trim Then
+                                VerificaRespaldo(True, cRuta, cNombre)
+                            End If
                         End If
                 End Select
 
@@ -219,6 +222,16 @@ Public Class MainClass
 
     End Sub
 
+    Private Function CadenaSinClave(ByVal cadena As String) As String
+        Try
+            Dim csb As New SqlConnectionStringBuilder(cadena)
+            csb.Remove("Password")
+            Return csb.ConnectionString
+        Catch
+            Return ""
+        End Try
+    End Function
+
     Public Sub CreaCarpetas(ByVal Carpeta As String)
 
         Dim pathString As String
@@ -263,11 +276,12 @@ Public Class MainClass
 
     Public Function CrearRespaldo(ByVal Ubicacion As String, ByVal Nombre As String, ByVal sCadConexion As String) As Boolean
         'Realiza el respaldo de la base de datos
+        Dim sqlConn As System.Data.SqlClient.SqlConnection = Nothing
         Try
             logErrorFile("Creando Respaldo")
 
             Dim sqlCmd As System.Data.SqlClient.SqlCommand
-            Dim sqlConn As New System.Data.SqlClient.SqlConnection(sCadConexion)
+            sqlConn = New System.Data.SqlClient.SqlConnection(sCadConexion)
             Dim sRuta As String = ""
 
             ' Ensures a trailing backslash before the file name is appended.
@@ -313,6 +327,8 @@ Public Class MainClass
         Catch ex As Exception
             logErrorFile(" Error en la función CreaRespaldo: " & ex.ToString & vbCrLf)
             CrearRespaldo = False
+        Finally
+            If sqlConn IsNot Nothing Then sqlConn.Dispose()
         End Try
 
     End Function
