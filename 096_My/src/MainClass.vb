@@ -86,7 +86,7 @@ Public Class MainClass
             Dim meses As Integer
 
             For Each prod As DataRow In tabla.Rows
-                TablaMovimientosArticulo = sql.SQLTable("SELECT f_movim AS fechaInicial FROM movsinv WHERE articulo = '" & TextoSql(prod("articulo")) & "' AND ent_sal = 'E'", ConnectionString)
+                TablaMovimientosArticulo = sql.SQLTable("SELECT f_movim AS fechaInicial FROM movsinv WHERE articulo = '" & TextoSql(prod("articulo")) & "' AND ent_sal = 'E' ORDER BY f_movim", ConnectionString)
                 ' An obsolete product with no entry ('E') movements gets the catalog-only label.
                 If TablaMovimientosArticulo.Rows.Count = 0 Then
                     sql.SQLExec("UPDATE prods SET clasificacion = 'Nuevo solo en catalogo' WHERE articulo = '" & TextoSql(prod("articulo")) & "'")
