@@ -29,7 +29,7 @@ Public Class MainClass
         End If
 
 
-        Dim ws As New SQLCloudV24.webSocketsClient
+        ws = New SQLCloudV24.webSocketsClient
         ws.connectToServer("http://localhost:8080")
         ' Identification needs the open connection, so it must follow connectToServer.
         ws.identification(sq.machineId, sq.machineName)
