@@ -36,4 +36,12 @@ Public Class Part098Tests
         Assert.Equal("No existe el SKU indicado", Movimiento("P098ZZ", 1D, "P098-3"))
         Assert.Equal(0, Db("SELECT * FROM movsinv WHERE guid = 'P098-3'").Rows.Count)
     End Sub
+
+    <Fact>
+    Public Sub An_unknown_sku_is_refused_after_a_known_one_on_the_same_instance()
+        Dim i As Object = Activator.CreateInstance(Reflection.Assembly.LoadFrom(Path.Combine(AppPath, "098_part.dll")).GetType("inventario"), 2, "TR", "P098-G", 41, ConnectionString)
+        Assert.Equal("Ok.", i.movimiento("P098A", "", 1D, 1D, "P098-4"))
+        Assert.Equal("No existe el SKU indicado", i.movimiento("P098ZZ", "", 1D, 1D, "P098-5"))
+        Assert.Equal(0, Db("SELECT * FROM movsinv WHERE guid = 'P098-5'").Rows.Count)
+    End Sub
 End Class

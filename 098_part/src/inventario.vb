@@ -24,6 +24,7 @@ Public Class inventario
     End Sub
     Function movimiento(ByVal sku As String, sku2 As String, ByVal cantidad As Decimal, cantidad2 As Decimal, puid As String) As String
         Dim rProds As DataTable = sql.SQLTable("SELECT * FROM prods WHERE articulo = '" & Replace(sku, "'", "''") & "'", ConnectionString)
+        Me.rProds = Nothing
         If rProds.Rows.Count > 0 Then
             Me.rProds = rProds.Rows(0)
         End If
