@@ -13,7 +13,7 @@ Public Class GuiFunctions
             Dim textorespuesta As String
             Dim nombrearchivo As Object
             t.SelectionColor = Color
-            textorespuesta = DateTime.Now.ToString("yyyy-MM-dd hh:mm:ss") & "-" & user & " pos->>" & message & vbCrLf
+            textorespuesta = DateTime.Now.ToString("yyyy-MM-dd HH:mm:ss") & "-" & user & " pos->>" & message & vbCrLf
             t.AppendText(textorespuesta)
             t.SelectionStart = t.Text.Length
             t.ScrollToCaret()
