@@ -38,11 +38,12 @@ Public Class Part103Tests
     End Sub
 
     <Fact>
-    Public Sub An_unreachable_terminal_stops_the_run_and_is_logged()
+    Public Sub An_unreachable_terminal_gets_an_error_status_and_is_logged()
         Db("UPDATE terminales SET data_source = '127.0.0.1,1' WHERE terminal = 'T103'")
         File.Delete(Path.Combine(AppPath, "Temp", "Concentrador_Formato" & Now.ToString("yyyyMMdd") & ".txt"))
         RunScript("103_part")
         Assert.Equal(4, Db("SELECT * FROM terminaltareas WHERE emisor = 'T103' AND tipo = ''").Rows.Count)
-        Assert.Contains("Error al obtener los registros", File.ReadAllText(Path.Combine(AppPath, "Temp", "Concentrador_Formato" & Now.ToString("yyyyMMdd") & ".txt")))
+        Assert.StartsWith("Error: ", Db("SELECT status FROM terminales WHERE terminal = 'T103'").Rows(0)(0).ToString)
+        Assert.Contains("Error: ", File.ReadAllText(Path.Combine(AppPath, "Temp", "Concentrador_Formato" & Now.ToString("yyyyMMdd") & ".txt")))
     End Sub
 End Class

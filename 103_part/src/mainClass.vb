@@ -32,6 +32,7 @@ Public Class MainClass
 				Return 1
 			End If
 		Catch ex As Exception
+			logFile("Error: consec " & ex.ToString)
 			Return 0
 		End Try
 	End Function
@@ -45,12 +46,21 @@ Public Class MainClass
 				logFile(row("terminal"))
 				Console.WriteLine("Data Source=" & row("data_source") & ";Initial Catalog=" & row("initial_catalog") & ";User ID=" & row("user_id"))
 				' Opens and closes a direct connection to check the terminal. A failure here is
-				' caught by the outer handler and ends the loop for all remaining terminals.
-				Using connection As New SqlConnection(connectionString)
-					connection.Open()
-					connection.Close()
-					connection.Dispose()
-				End Using
+				' written to the terminal's status and the loop moves on to the next terminal.
+				Try
+					Using connection As New SqlConnection(connectionString)
+						connection.Open()
+						connection.Close()
+						connection.Dispose()
+					End Using
+				Catch ex As Exception
+					sql.Reset()
+					sql.CreateUpdate("terminales", "terminal = '" & Replace(row("terminal").ToString(), "'", "''") & "'")
+					sql.AddField("status", "Error: " & ex.ToString)
+					sql.Exec()
+					logFile("Error: " & ex.ToString)
+					Continue For
+				End Try
 
 				' start, add the server for the session
 				Dim dt1 As DataTable = sql.SQLTable("SELECT 1 FROM sys.servers WHERE name = '" & Replace(cNull(row("terminal")), "'", "''") & "'")
@@ -71,7 +81,7 @@ Public Class MainClass
 
 					status = EnviaFormato(sBase, row("terminal"))
 					Console.WriteLine(status)
-					If status.StartsWith("Error:") Then
+					If status <> "Ok." Then
 						sql.AddField("status", status)
 					Else
 						sql.AddField("status", "Ok.")
@@ -98,6 +108,9 @@ Public Class MainClass
 			Dim sSql As String = ""
 			Dim status As String = ""
 			Dim siguiente As Integer = TraeSiguiente("vProds")
+			If siguiente = 0 Then
+				Return "Error: consec vProds"
+			End If
 
 			' The counter is advanced before this check, so a run with no pending tasks still uses
 			' up one batch number.
