@@ -65,6 +65,8 @@ Public Class MainClass
         Dim pReporte As Object
         Dim lResult As Object
 
+        If DataGridView1.CurrentRow Is Nothing Then Exit Sub
+
         pReporte = DataGridView1.CurrentRow.Cells("Reporte").Value
 
         ' The script's return text is matched exactly against "Ok.", "Sin Datos." and "Error.".
@@ -113,7 +115,7 @@ Public Class MainClass
             ' Doubling single quotes keeps the name inside the SQL literal.
             pScript = gf.SQLTable("SELECT codigo, usufecha, referencias FROM formatosdelta WHERE formato = '" + Replace(Procedimiento, "'", "''") + "'", scriptsConnectionString)
 
-            If pScript Is Nothing Or pScript.Rows.Count = 0 Then Return ""
+            If pScript Is Nothing OrElse pScript.Rows.Count = 0 Then Return ""
 
             If Referencias <> "" Then
                 ' Caller references come first, joined by ";" to the stored ones, with {app}
