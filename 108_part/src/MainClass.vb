@@ -138,7 +138,7 @@ Public Class MainClass
             tipo = ObtieneParametro("R_COMPONENT")
             dtClasificacion = sql.SQLTable("SELECT * FROM r_clasificacion WHERE incluirencarta = 0 ORDER BY clasificacion")
 
-            If tipo <> "Componente" Or tipo <> "Opción" Then
+            If tipo <> "Componente" And tipo <> "Opción" Then
                 ' Only the part before the first ":" is used, trimmed and prefixed with "P". For
                 ' "000042 : Sopa" this looks up articulo 'P000042'.
                 Dim partes() As String = Split(tipo, ":")
@@ -519,6 +519,9 @@ Public Class MainClass
                         TempParam = ""
                     End If
                 End If
+            Else
+                Encontrado = False
+                TempParam = ""
             End If
         Loop
         Return TempParam
@@ -531,7 +534,7 @@ Public Class MainClass
 
             dtScritps = gf.SQLTable("SELECT codigo, usufecha, referencias FROM formatosdelta WHERE formato = '" & Replace(Procedimiento, "'", "''") & "'", Me.scriptsConnectionString)
             ' A missing script is not an error here, and the caller just receives "".
-            If dtScritps Is Nothing Or dtScritps.Rows.Count = 0 Then
+            If dtScritps Is Nothing OrElse dtScritps.Rows.Count = 0 Then
                 Return ""
             End If
 
