@@ -119,7 +119,7 @@ Public Class MainClass
         ' ISNULL yields 0 for a user with no entries, so the first entry gets order 1; with a
         ' maximum of 4 the next is 5.
         tabla = gf.SQLTable("SELECT ISNULL(MAX(orden), 0) AS 'maximo' FROM barras WHERE usuario = '" & Replace(sUsuarioBarra, "'", "''") & "'", ConnectionString)
-        If (tabla Is Nothing) Or (tabla.Rows.Count = 0) Then
+        If (tabla Is Nothing) OrElse (tabla.Rows.Count = 0) Then
             Cuantos = 1
         Else
             Cuantos = Convert.ToInt32(tabla.Rows(0)("maximo").ToString()) + 1
@@ -222,7 +222,7 @@ Public Class MainClass
 
 
         tabla = gf.SQLTable("SELECT descripcion, activa, abierta FROM barras WHERE usuario = '" & Replace(sUsuarioBarra, "'", "''") & "' AND barra = '" & Replace(strBarra, "'", "''") & "'", ConnectionString)
-        If (tabla Is Nothing) Or (tabla.Rows.Count = 0) Then
+        If (tabla Is Nothing) OrElse (tabla.Rows.Count = 0) Then
             ' Loading a key decides the operation: an unknown key makes Aceptar insert and a
             ' stored key makes it update.
             sOperacion = "ALTA"
@@ -307,6 +307,9 @@ Public Class MainClass
                         strBusca = ""
                     End If
                 End If
+            Else
+                bSigueBuscando = False
+                strBusca = ""
             End If
         Loop
 
@@ -322,7 +325,7 @@ Public Class MainClass
             Dim cloudTools As New SQLCloudV24.SQLCloudTools
             ' Scripts are looked up by name on the scripts connection; an unknown name returns "".
             dtScript = gf.SQLTable("SELECT codigo, usufecha, referencias FROM formatosdelta WHERE formato = '" & Replace(Procedimiento, "'", "''") & "'", scriptsConnectionString)
-            If (dtScript Is Nothing) Or (dtScript.Rows.Count = 0) Then
+            If (dtScript Is Nothing) OrElse (dtScript.Rows.Count = 0) Then
                 Return ""
             End If
 
