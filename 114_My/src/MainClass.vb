@@ -38,6 +38,10 @@ Public ReturnValue as string=""
             SerialPort1.Close()
         Catch ex As Exception
            Console.WriteLine(ex.ToString())
+        Finally
+            If SerialPort1.IsOpen Then
+                SerialPort1.Close()
+            End If
         End Try
 
     End Sub
