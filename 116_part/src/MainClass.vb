@@ -146,6 +146,7 @@ Public Class MainClass
             Console.WriteLine(res)
             If (res <> "Ok.") Then
                 logFile("Error: " & res)
+                Return "Error: " & res
             End If
 
             ' Setting exportado takes the report out of the TOP 100 selection on later runs.
@@ -156,7 +157,7 @@ Public Class MainClass
             Return res
 
         Catch ex As Exception
-            Return "Error al obtener los cortes: " & ex.ToString
+            Return "Error: Error al obtener los cortes: " & ex.ToString
         End Try
     End Function
 
@@ -176,7 +177,7 @@ Public Class MainClass
             sql.SQLExec("INSERT INTO consec (consec, dato) VALUES (1, '" & SqlText(sDato) & "')")
             Return 1
         Catch
-            Return 0
+            Throw
         End Try
     End Function
 
