@@ -321,6 +321,9 @@ Public Class MainClass
             LlenaGrid()
         Catch ex As Exception
             Console.WriteLine("Error: " & ex.ToString())
+            dgvDatos.Rows.Clear()
+            lblRegistros.Text = "Registros: 0"
+            MessageBox.Show("Error: " & ex.Message)
         End Try
 
     End Sub
@@ -356,7 +359,7 @@ Public Class MainClass
             ' Validar
             mirow = gf.SQLTable("SELECT codigo, usufecha, referencias FROM formatosdelta WHERE formato = '" & Replace(Procedimiento, "'", "''") & "'", scriptsConnectionString)
 
-            If mirow Is Nothing Or mirow.Rows.Count = 0 Then Return ""
+            If mirow Is Nothing OrElse mirow.Rows.Count = 0 Then Return ""
 
             ' *******************************************************
             ' Existe el script 
@@ -432,6 +435,9 @@ Public Class MainClass
                         AuxParameters = ""
                     End If
                 End If
+            Else
+                bLoop = False
+                AuxParameters = ""
             End If
         End While
         Return AuxParameters
