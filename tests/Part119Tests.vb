@@ -13,7 +13,7 @@ Public Class Part119Tests
     End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose
-        Db("DELETE FROM barras WHERE usuario = 'P119'; DELETE FROM opcionesBarra WHERE usuario = 'P119'; DELETE FROM formatosdelta WHERE formato = 'P119OBJ'")
+        Db("DELETE FROM barras WHERE usuario = 'P119'; DELETE FROM opcionesBarra WHERE usuario = 'P119'; DELETE FROM formatosdelta WHERE formato = 'P119OBJ'; DELETE FROM formasdelta WHERE forma = 'P119FRM'")
     End Sub
 
     ' Runs the script as the host does; once its form is up alone, drive works it (outside the timer, which must go
@@ -105,5 +105,17 @@ Public Class Part119Tests
         Assert.Equal("VENTAS|Ventas|COBRAR|Programa .NET|Objeto P119", cargada)
         Assert.Equal({"El tipo de objeto a ejecutar no es válido", "La barra indicada no existe"}, mensajes)
         Assert.Equal({"COBRAR|Cobrar venta|2|1|Programa .NET|P119OBJ"}, Opciones())
+    End Sub
+
+    <Fact>
+    Public Sub An_existing_form_option_reached_by_its_code_keeps_its_modal_flag_on_save()
+        Db("INSERT INTO opcionesBarra (usuario, barra, barraTemporal, opcion, descripcion, orden, ordenTemporal, activa, tipoDeObjeto, objetoAEjecutar, modal) VALUES ('P119', 'VENTAS', 'VENTAS', 'VENTANA', 'Ventana', 3, 3, 1, 'Forma', 'P119FRM', 1);
+            INSERT INTO formasdelta (forma, descrip) VALUES ('P119FRM', 'Forma P119')")
+        Assert.Equal("REFRESH", Run("?Operacion=ALTA?Barra=VENTAS", Sub(w)
+                                                                        Escribe(w, "txtOpcion", "VENTANA")
+                                                                        Escribe(w, "txtDescripcionOpcion", "Ventana flotante")
+                                                                        CType(Control(w, "btnAceptar"), Button).PerformClick()
+                                                                    End Sub))
+        Assert.Equal({"Ventana flotante|1"}, Db("SELECT descripcion, modal FROM opcionesBarra WHERE usuario = 'P119' AND opcion = 'VENTANA'").Rows.Cast(Of DataRow).Select(Function(r) r(0) & "|" & r(1)).ToArray)
     End Sub
 End Class

@@ -460,7 +460,8 @@ Public Class MainClass
             txtDescripcionOpcion.Text = dtInfo.Rows(0)("descripcion").ToString
             txtImagen.Text = dtInfo.Rows(0)("imagen").ToString
             If txtImagen.Text.Trim <> "" Then
-                If System.IO.File.Exists(txtImagen.Text.Trim) Then ptbImagen.ImageLocation = txtImagen.Text.Trim
+                Dim sRutaImg As String = System.IO.Path.Combine(AppPath, "interface", "imagenes", txtImagen.Text.Trim)
+                If System.IO.File.Exists(sRutaImg) Then ptbImagen.ImageLocation = sRutaImg
             End If
             If dtInfo.Rows(0)("activa").ToString <> "1" Then
                 chkActiva.Checked = False
@@ -494,7 +495,7 @@ Public Class MainClass
         If strBarra = "" Or strOpcion = "" Then Exit Sub
         ' Busca más datos de esa opcion
 
-        dtInfo = gf.SQLTable("SELECT id, barra, descripcion, activa, imagen, tipoDeObjeto, objetoAEjecutar FROM opcionesBarra WHERE usuario = '" & SqlTexto(sUsuarioBarra) & "' AND opcion = '" & SqlTexto(strOpcion) & "'", ConnectionString)
+        dtInfo = gf.SQLTable("SELECT id, barra, descripcion, activa, imagen, tipoDeObjeto, objetoAEjecutar, modal FROM opcionesBarra WHERE usuario = '" & SqlTexto(sUsuarioBarra) & "' AND opcion = '" & SqlTexto(strOpcion) & "'", ConnectionString)
 
         ' Whether the option already exists for this user decides the mode. Not found switches to
         ' ALTA, which inserts on save; found switches to MODIFICACION, which updates. Leaving the
@@ -524,8 +525,10 @@ Public Class MainClass
             LlenaDatosDeBarra(txtBarra.Text.Trim)
             txtDescripcionOpcion.Text = dtInfo.Rows(0)("descripcion").ToString
             txtImagen.Text = dtInfo.Rows(0)("imagen").ToString
+            ptbImagen.ImageLocation = Nothing
             If txtImagen.Text.Trim <> "" Then
-                If System.IO.File.Exists(txtImagen.Text.Trim) Then ptbImagen.ImageLocation = txtImagen.Text.Trim
+                Dim sRutaImg As String = System.IO.Path.Combine(AppPath, "interface", "imagenes", txtImagen.Text.Trim)
+                If System.IO.File.Exists(sRutaImg) Then ptbImagen.ImageLocation = sRutaImg
             End If
             If dtInfo.Rows(0)("activa").ToString <> "1" Then
                 chkActiva.Checked = False
@@ -536,6 +539,7 @@ Public Class MainClass
             txtTipoObjeto.Text = dtInfo.Rows(0)("tipoDeObjeto").ToString
             sTipoObjeto = txtTipoObjeto.Text.Trim
             If txtTipoObjeto.Text.Trim = "Forma" Then
+                chkModal.Checked = (dtInfo.Rows(0)("modal").ToString = "1")
                 chkModal.vISible = True
             Else
                 chkModal.vISible = False
