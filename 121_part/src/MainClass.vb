@@ -39,7 +39,7 @@ Public Class MainClass
         sTemp += "FROM cuenxpag INNER JOIN proveed ON proveed.proveedor = cuenxpag.proveedor "
         ' A negative DATEDIFF means the due date falls after today, so items due today or earlier
         ' are excluded.
-        sTemp += "WHERE cuenxpag.cuenxpag > 0 and (DATEDIFF(day, cuenxpag.fecha_venc, GETDate() ))< 0 "
+        sTemp += "WHERE cuenxpag.saldo > 0 and (DATEDIFF(day, cuenxpag.fecha_venc, GETDate() ))< 0 "
         sTemp += "ORDER BY Vencimiento, cuenxpag.tipo_doc, cuenxpag.no_referen, cuenxpag.proveedor, cuenxpag.moneda Desc"
 
         dTemp = sql.SQLTable("" & sTemp, ConnectionString)
