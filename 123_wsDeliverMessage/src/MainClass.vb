@@ -132,6 +132,9 @@ Public Class MainClass
                         MyPremisas = ""
                     End If
                 End If
+            Else
+                res = False
+                MyPremisas = ""
             End If
         End While
         Return MyPremisas
@@ -143,7 +146,7 @@ Public Class MainClass
             Dim cloudTools As New SQLCloudV24.SQLCloudTools
             ' Single quotes are doubled so the procedure name stays inside the SQL literal.
             Dim Tabla As DataTable = gf.SQLTable("SELECT codigo, usufecha, referencias FROM formatosdelta WHERE formato = '" + Replace(Procedimiento, "'", "''") + "'", scriptsConnectionString)
-            If Tabla Is Nothing Or Tabla.Rows.Count = 0 Then
+            If Tabla Is Nothing OrElse Tabla.Rows.Count = 0 Then
                 Return ""
             Else
                 'Estas referencias son las que declaré en la administracion (en este campo, puedes colocar todas las referencias correspondientes a objetos en memeoria)
