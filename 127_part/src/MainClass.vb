@@ -76,7 +76,7 @@ Public Class MainClass
             ' Single quotes are doubled so the client code cannot end the SQL string literal.
             dCliente = sql.SQLTable("SELECT * FROM clients WHERE cliente = '" & rw.Item("cliente").ToString.Replace("'", "''") & "'", ConnectionString)
             If dCliente.Rows.Count > 0 Then
-                xml &= " nombreDeCliente='" & dCliente.Rows(0).Item("nombre") & "'" & vbCrLf
+                xml &= " nombreDeCliente='" & xmlCodes(dCliente.Rows(0).Item("nombre").ToString) & "'" & vbCrLf
 
             Else
 
@@ -132,13 +132,13 @@ Public Class MainClass
             Dim dBanco As DataTable = sql.SQLTable("SELECT * FROM concxc WHERE CLAVE_CON = '" & rw.Item("concepto1").ToString.Replace("'", "''") & "'", ConnectionString)
 
             If dBanco.Rows.Count > 0 Then
-                xml &= " formadepago='" & dBanco.Rows(0).Item("descrip") & "'" & vbCrLf
+                xml &= " formadepago='" & xmlCodes(dBanco.Rows(0).Item("descrip").ToString) & "'" & vbCrLf
             Else
-                xml &= " formadepago='" & rw.Item("concepto1") & "'" & vbCrLf
+                xml &= " formadepago='" & xmlCodes(rw.Item("concepto1").ToString) & "'" & vbCrLf
             End If
             ' The "" & prefix lets a DBNull cheque number count as empty.
             If Not String.IsNullOrEmpty("" & rw.Item("numerocheque")) Then
-                xml &= " numeroDeCuenta='" & rw.Item("numerocheque") & "'" & vbCrLf
+                xml = xml.Replace(" numeroDeCuenta=''" & vbCrLf, " numeroDeCuenta='" & xmlCodes(rw.Item("numerocheque").ToString) & "'" & vbCrLf)
 
             End If
             xml &= " latitud='" & dAzure2.Rows(0).Item("latitud") & "'" & vbCrLf
@@ -221,6 +221,7 @@ Public Class MainClass
             If resultado <> "Ok." Then
                 logErrorFile("Error al subir venta -->" & rw.Item("GUID").ToString.Trim.ToLower & resultado)
                 Console.WriteLine("Error al subir venta -->" & rw.Item("GUID").ToString.Trim.ToLower & resultado)
+                Continue For
             End If
             sql.SQLExec("UPDATE ventas SET statusazure = 1 WHERE venta = " & rw.Item("venta"))
         Next
