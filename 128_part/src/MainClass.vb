@@ -52,11 +52,13 @@ Public Class MainClass
                 sql.AddField("incluirencarta", chkIncluirenCarta.Checked)
                 resp = sql.Exec()
                 ' Exec reports success only with the exact text "Ok."; any other return is logged
-                ' as the error, and the user is not told.
+                ' as the error, and the user is told.
                 If resp <> "Ok." Then
                     logErrorFile("Error al insertar " & resp)
+                    MyMessage("Error al guardar la clasificación --> " & resp)
+                    Exit Sub
                 End If
-                ' The dialog closes whether or not the insert succeeded.
+                ' The dialog closes only when the insert succeeded.
                 Me.Close()
             End If
         End If
@@ -91,7 +93,7 @@ Public Class MainClass
             Dim mycloud As New SQLCloudTools
             Dim dt As DataTable
             dt = gf.SQLTable("SELECT codigo, usufecha, referencias FROM formatosdelta WHERE formato = '" & Replace(Procedimiento, "'", "''") & "'", scriptsConnectionString)
-            If dt Is Nothing Or dt.Rows.Count = 0 Then
+            If dt Is Nothing OrElse dt.Rows.Count = 0 Then
                 Return ""
             End If
             ' The script's stored references are appended after any given ones, separated by ";",
