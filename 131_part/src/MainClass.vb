@@ -57,14 +57,22 @@ Public Class MainClass
 				logFile(terminal)
 				Dim cadenaConexion As String = "Data Source = " & cNull(oRow("data_source")) & ";Initial Catalog=" & cNull(oRow("initial_catalog")) & ";User ID=" & cNull(oRow("user_id")) & ";Password=" & cNull(oRow("password")) & ";Persist Security Info=True"
 				' Opening a direct connection checks that the terminal is reachable and its
-				' credentials are accepted. If Open throws, control jumps to the outer Catch: this
-				' terminal gets the error status and the remaining terminals are not processed in
-				' this run.
-				Using conexion As New SqlConnection(cadenaConexion)
-					conexion.Open()
-					conexion.Close()
-					conexion.Dispose()
-				End Using
+				' credentials are accepted. If Open throws, this terminal gets the error status and
+				' the loop moves on to the next terminal.
+				Try
+					Using conexion As New SqlConnection(cadenaConexion)
+						conexion.Open()
+						conexion.Close()
+						conexion.Dispose()
+					End Using
+				Catch ex As Exception
+					logFile("Error: " & ex.ToString)
+					sql.Reset()
+					sql.CreateUpdate("terminales", "terminal = '" & SqlTexto(terminal) & "'")
+					sql.AddField("status", "Error: " & ex.ToString)
+					sql.Exec()
+					Continue For
+				End Try
 
 				' A linked server is added only when none with this terminal name exists. An
 				' existing entry keeps its data source and login even if the terminales row has
@@ -850,9 +858,12 @@ Public Class MainClass
 			cQuerySKUS += "FROM comppart WHERE articulo IN " & cCondicionSKU & " "
 			cQuerySKUS += "GROUP BY componente "
 			cQuerySKUS += "FOR XML PATH('')), 1, 2, '') AS articulos_concatenados; "
-			' Sends the kit components too, even when they have no task of their own. The return
-			' value is ignored.
-			Call SalvaProds2(sBase, terminal, nVersion, cQuerySKUS)
+			' Sends the kit components too, even when they have no task of their own. A failed
+			' copy stops the pass with an Error return.
+			Mensaje = SalvaProds2(sBase, terminal, nVersion, cQuerySKUS)
+			If Mensaje <> "Ok." Then
+				Return "Error: componentes " & Mensaje
+			End If
 
 			' Kit options are linked through comppart.idpartida matching compopt.id, not through
 			' the product code.
@@ -886,7 +897,10 @@ Public Class MainClass
 			cQueryOpt += "FOR XML PATH('')), 1, 2, '') AS articulos_concatenados; "
 
 			' Sends the products referenced by those options, through the same routine.
-			Call SalvaProds2(sBase, terminal, nVersion, cQueryOpt)
+			Mensaje = SalvaProds2(sBase, terminal, nVersion, cQueryOpt)
+			If Mensaje <> "Ok." Then
+				Return "Error: opciones " & Mensaje
+			End If
 
 			Return "Ok."
 
@@ -1175,13 +1189,15 @@ Public Class MainClass
 
 			sql.SQLExec("DELETE FROM " & sBase & "componen WHERE articulo IN " & cCondicionSKU)
 
-			' Unlike SalvaProds, this copy of componen does not carry Coment.
+			' As in SalvaProds, this copy of componen carries Coment.
 			cQuery = "INSERT INTO " & sBase & "componen( "
 			cQuery += "articulo, "
+			cQuery += "Coment, "
 			cQuery += "minimo ) "
 
 			cQuery += "SELECT "
 			cQuery += "l.articulo, "
+			cQuery += "l.Coment, "
 			cQuery += "l.minimo "
 
 			cQuery += "FROM componen l "
@@ -1231,7 +1247,10 @@ Public Class MainClass
 			cQuerySKUS += "FROM comppart WHERE articulo IN " & cCondicionSKU & " "
 			cQuerySKUS += "GROUP BY componente "
 			cQuerySKUS += "FOR XML PATH('')), 1, 2, '') AS articulos_concatenados; "
-			Call SalvaProds2(sBase, terminal, nVersion, cQuerySKUS)
+			Mensaje = SalvaProds2(sBase, terminal, nVersion, cQuerySKUS)
+			If Mensaje <> "Ok." Then
+				Return "Error: componentes " & Mensaje
+			End If
 
 			Dim cCondicionOPT As String = "(SELECT idpartida FROM comppart WHERE articulo IN " & cCondicionSKU & ")"
 			sql.SQLExec("DELETE FROM " & sBase & "compopt WHERE id IN " & cCondicionOPT)
@@ -1262,7 +1281,11 @@ Public Class MainClass
 			cQueryOpt += "GROUP BY articulo "
 			cQueryOpt += "FOR XML PATH('')), 1, 2, '') AS articulos_concatenados; "
 
-			Call SalvaProds2(sBase, terminal, nVersion, cQueryOpt)
+			Mensaje = SalvaProds2(sBase, terminal, nVersion, cQueryOpt)
+			If Mensaje <> "Ok." Then
+				Return "Error: opciones " & Mensaje
+			End If
+			Return "Ok."
 
 		Catch ex As Exception
 			logFile("Error: prods2: " & ex.ToString)
