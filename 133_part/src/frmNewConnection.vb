@@ -201,17 +201,25 @@ Public Class frmNewConnection
     ''' <summary>
     ''' AppendLine ends each pair with a line break. For ("srv", "pos", "usr", "pw") the result
     ''' starts "Provider=SQLNCLI;" and then has one line each for "Data Source=srv;", "Initial
-    ''' catalog=pos;", "User Id=usr;" and "Password=pw;". Values are inserted as typed.
+    ''' catalog=pos;", "User Id=usr;" and "Password=pw;". A value holding ;, = or a quote is
+    ''' enclosed in double quotes, with inner double quotes doubled; other values are inserted as typed.
     ''' </summary>
     Public Function cadenaConexion(ByVal dataSource As String, ByVal databaseName As String, ByVal login As String, ByVal password As String) As String
         Dim sb As New Text.StringBuilder
         sb.AppendLine("Provider=SQLNCLI;")
-        sb.AppendLine("Data Source=" & dataSource & ";")
-        sb.AppendLine("Initial catalog=" & databaseName & ";")
-        sb.AppendLine("User Id=" & login & ";")
-        sb.AppendLine("Password=" & password & ";")
+        sb.AppendLine("Data Source=" & valorCadena(dataSource) & ";")
+        sb.AppendLine("Initial catalog=" & valorCadena(databaseName) & ";")
+        sb.AppendLine("User Id=" & valorCadena(login) & ";")
+        sb.AppendLine("Password=" & valorCadena(password) & ";")
         sb.AppendLine("Persist Security Info=True;")
         Return sb.ToString
+    End Function
+
+    Private Function valorCadena(ByVal valor As String) As String
+        If valor Is Nothing OrElse valor.IndexOfAny(New Char() {";"c, "="c, """"c, "'"c}) < 0 Then
+            Return valor
+        End If
+        Return """" & valor.Replace("""", """""") & """"
     End Function
 
 End Class
