@@ -11,7 +11,7 @@ Public Class Part134Tests
 
     Public Sub Dispose() Implements IDisposable.Dispose
         Db("DELETE FROM usuarios WHERE usuario = 'P134U'; DELETE FROM barras WHERE usuario = 'P134U'; DELETE FROM opcionesBarra WHERE usuario = 'P134U'; " &
-           "DELETE FROM derechos WHERE usuario = 'P134U'; DELETE FROM usurep WHERE usuario = 'P134U'; DELETE FROM formatosdelta WHERE formato = 'P134REP'")
+           "DELETE FROM derechos WHERE usuario = 'P134U'; DELETE FROM usurep WHERE usuario = 'P134U'; DELETE FROM usuventas WHERE usuario = 'P134U'; DELETE FROM formatosdelta WHERE formato = 'P134REP'")
     End Sub
 
     ' Runs the script's MainClass for user P134U as the host would hand it the role.
@@ -44,6 +44,9 @@ Public Class Part134Tests
         Assert.Equal({"P134REP|Ventas del dia"}, Filas("SELECT formato, descrip FROM usurep WHERE usuario = 'P134U'"))
         Assert.Equal({"1"}, Filas("SELECT supervisor FROM usuarios WHERE usuario = 'P134U'"))
         Assert.Equal({"Business|1"}, Filas("SELECT LLAVE, PERMISO FROM derechos WHERE usuario = 'P134U'"))
+        ' The purchases bar is made once, and the sales rights are the user's own.
+        Assert.Equal({"compras"}, Filas("SELECT barra FROM barras WHERE usuario = 'P134U' AND barra = 'compras'"))
+        Assert.Equal({"1"}, Filas("SELECT precio FROM usuventas WHERE usuario = 'P134U'"))
     End Sub
 
     <Fact>

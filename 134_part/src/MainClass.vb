@@ -346,6 +346,7 @@ Public Class MainClass
     Public Sub asginaDerechosVenta(ByVal CambioDePrecio As Boolean, ByVal CambiarAlmacenVenta As Boolean, ByVal CambiarVendedor As Boolean, ByVal Descuentos As Boolean, ByVal VenderSinExistencia As Boolean, ByVal CorteX As Boolean, ByVal CorteZ As Boolean, ByVal PuedeDevolver As Boolean)
         sql.Reset()
         sql.CreateInsert("usuventas")
+        sql.AddField("usuario", Uid)
         If CambioDePrecio Then
             sql.AddField("precio", 1)
         Else
@@ -472,7 +473,6 @@ Public Class MainClass
 
 
                 Case Else
-                    creaBarra("compras", "Compras", 1, 2, 0, 0)
                     creaOpcionesBarra("Ordenes", "Órdenes de compra", "compras", 1, "ordenescompra.png", 1, "Programa", "EJECUTAOPCIONESBARRA", 0)
                     creaOpcionesBarra("Compras", "Compras", "compras", 1, "compras.jpg", 2, "Programa", "EJECUTAOPCIONESBARRA", 0)
                     creaOpcionesBarra("DevolucionCompras", "Devolución de compras", "compras", 1, "devoluciones.png", 3, "Programa", "EJECUTAOPCIONESBARRA", 0)
