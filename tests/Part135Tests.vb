@@ -15,12 +15,13 @@ Public Class Part135Tests
     End Sub
 
     ' The station's plan, then Main as the host runs it; its thread is waited for. Answers the files made.
-    Private Function Run(hora As String) As String()
+    Private Function Run(hora As String, Optional servidor As String = Nothing) As String()
         Db("INSERT INTO respaldos (estacion, nombre, ubicacionEnElServidor, ubicacionLocal1, ubicacionLocal2, unaVez, horaDelRespaldo) VALUES ('P135CAJA', 'P135 pos', @p0, @p1, @p2, 1, @p3)",
-           Path.Combine(Carpeta, "servidor"), Path.Combine(Carpeta, "local1"), Path.Combine(Carpeta, "no existe"), hora)
+           If(servidor, Path.Combine(Carpeta, "servidor")), Path.Combine(Carpeta, "local1"), Path.Combine(Carpeta, "no existe"), hora)
         Dim s As Object = Activator.CreateInstance(Reflection.Assembly.LoadFile(Path.Combine(AppPath, "SourceScript", "135_part.dll")).GetType("MainClass"))
         s.ConnectionString = ConnectionString
         s.Estacion = "P135CAJA"
+        s.AppPath = Carpeta
         s.Main()
         s.tr.Join()
         Return Directory.GetFiles(Carpeta, "*", SearchOption.AllDirectories).Select(Function(f) f.Substring(Carpeta.Length + 1)).OrderBy(Function(f) f).ToArray
@@ -35,5 +36,12 @@ Public Class Part135Tests
     <Fact>
     Public Sub At_another_minute_nothing_is_made()
         Assert.Empty(Run(Now.AddMinutes(-5).ToString("HH:mm")))
+    End Sub
+
+    <Fact>
+    Public Sub A_plan_without_the_server_folder_makes_nothing_and_leaves_the_error_in_the_log()
+        Dim log = "Log" & Now.ToString("yyyyMMdd") & ".txt"
+        Assert.Equal({log}, Run(Now.ToString("HH:mm"), ""))
+        Assert.Contains("Respaldo P135 pos", File.ReadAllText(Path.Combine(Carpeta, log)))
     End Sub
 End Class

@@ -131,10 +131,10 @@ Public Class MainClass
         Dim conn As New SqlConnection(ConnectionString)
         Dim DestinoDelBackup As String = ""
         Dim sentencia As New System.Text.StringBuilder()
-        If Ubicacion.Substring(Len(Ubicacion) - 1) <> "\" Then Ubicacion += "\"
-        ' Every failure, from the backup, a copy or a bad path, is swallowed and nothing is
-        ' logged.
+        ' Every failure, from the backup, a copy or a bad path, is caught and written to the
+        ' log.
         Try
+            If Ubicacion.Substring(Len(Ubicacion) - 1) <> "\" Then Ubicacion += "\"
 
             ' Today's file already exists, so the backup is not repeated. Only missing local
             ' copies are made, and then the method exits.
@@ -249,7 +249,9 @@ Public Class MainClass
                 End If
             End If
         Catch ex As Exception
-
+            logErrorFile("Respaldo " & Nombre & ": " & ex.Message)
+        Finally
+            conn.Close()
         End Try
     End Sub
 
