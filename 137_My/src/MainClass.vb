@@ -226,7 +226,7 @@ Public Class MainClass
                 End If
                 ' Types outside this list are written quoted, with single quotes escaped as \'.
                 ' Types in the list are written bare, as numbers.
-                If c.DataType.ToString <> "System.Double" And c.DataType.ToString <> "System.Decimal" And c.DataType.ToString <> "System.Integer" Then
+                If c.DataType.ToString <> "System.Double" And c.DataType.ToString <> "System.Decimal" And c.DataType.ToString <> "System.Int32" Then
                     If c.DataType.ToString = "System.DateTime" Then
                         ' Keeps only the first 10 characters of the date text.
                         fila = fila & "'" & Replace(r(c.ColumnName).ToString, "'", "\'").ToString.Substring(0, 10) & "'"
