@@ -188,7 +188,7 @@ Public Class cReporte
         strHTML += "				downloadLink = document.createElement('a');" & vbCrLf
         strHTML += "					document.body.appendChild(downloadLink);" & vbCrLf
         strHTML += "						if(navigator.msSaveOrOpenBlob){" & vbCrLf
-        strHTML += "							var blob = new Blob(['ufeff', table_HTML], {" & vbCrLf
+        strHTML += "							var blob = new Blob(['\ufeff', table_Select.outerHTML], {" & vbCrLf
         strHTML += "							type: data_Type" & vbCrLf
         strHTML += "							});" & vbCrLf
         strHTML += "							navigator.msSaveOrOpenBlob( blob, filename);" & vbCrLf
@@ -219,7 +219,7 @@ Public Class cReporte
         strHTML += "" & vbCrLf
         strHTML += "		function downloadCSV(csv, filename) {" & vbCrLf
         strHTML += "			var downloadLink;" & vbCrLf
-        strHTML += "			csvFile = new Blob([csv], {type: 'text/plain; charset=utf-8,%EF%BB%BF'});" & vbCrLf
+        strHTML += "			csvFile = new Blob(['\ufeff' + csv], {type: 'text/plain; charset=utf-8'});" & vbCrLf
         strHTML += "			filename = filename?filename+'.csv':'" & Titulo2 & ".csv';" & vbCrLf
         strHTML += "			downloadLink = document.createElement('a');" & vbCrLf
         strHTML += "			downloadLink.href = window.URL.createObjectURL(csvFile);" & vbCrLf
@@ -749,6 +749,10 @@ Public Class cReporte
             If bChartFilter5 Then
                 strHTML += "			google.visualization.events.addListener(slider5, 'statechange', selectHandler);" & vbCrLf
             End If
+
+            ' The table's ready event fires after each redraw, so the sums then read the rows the
+            ' current filter state leaves.
+            strHTML += "			google.visualization.events.addListener(table, 'ready', selectHandler);" & vbCrLf
 
             ' selectHandler is emitted inside drawMainDashboard, so it can reach table and the
             ' three formatters. The listeners above refer to it before this point, which works
