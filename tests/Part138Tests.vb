@@ -44,10 +44,13 @@ Public Class Part138Tests
     End Sub
 
     <Fact>
-    Public Sub A_terminal_that_does_not_answer_ends_the_pass_and_keeps_its_tasks()
-        Sql(Central, "UPDATE terminales SET data_source = '127.0.0.1,1;Connect Timeout=1'")
+    Public Sub A_terminal_that_does_not_answer_keeps_its_tasks_and_the_next_terminal_is_served()
+        Sql(Central, "UPDATE terminales SET data_source = '127.0.0.1,1;Connect Timeout=1'; " &
+            "INSERT INTO terminales (terminal, data_source, initial_catalog, user_id, password) VALUES ('P138U', '127.0.0.1,1433', 'term138', 'sa', 'pos')")
         Run()
         Assert.Equal(2, Sql(Central, "SELECT guid FROM terminaltareas").Length)
         Assert.Equal({"Forma vieja"}, Sql(Remota, "SELECT descrip FROM formasdelta WHERE forma LIKE 'P138%'"))
+        Assert.StartsWith("Error", Sql(Central, "SELECT status FROM terminales WHERE terminal = 'P138T'").Single)
+        Assert.Equal({"Ok."}, Sql(Central, "SELECT status FROM terminales WHERE terminal = 'P138U'"))
     End Sub
 End Class

@@ -57,13 +57,21 @@ Public Class MainClass
                 logFile(dr("terminal"))
                 Console.WriteLine("Data Source=" & dr("data_source") & ";Initial Catalog=" & dr("initial_catalog"))
                 ' Opening the connection only checks that the terminal can be reached. If it
-                ' throws, the outer handler ends the loop and later terminals are not processed in
-                ' this run.
-                Using oConn As New SqlClient.SqlConnection(ConnectionS)
-                    oConn.Open()
-                    oConn.Close()
-                    oConn.Dispose()
-                End Using
+                ' throws, the error is stored for this terminal and the loop goes on with the next.
+                Try
+                    Using oConn As New SqlClient.SqlConnection(ConnectionS)
+                        oConn.Open()
+                        oConn.Close()
+                        oConn.Dispose()
+                    End Using
+                Catch ex As Exception
+                    sql.Reset()
+                    sql.CreateUpdate("terminales", "terminal = '" & SqlText(dr("terminal")) & "'")
+                    sql.AddField("status", "Error: " & ex.ToString())
+                    sql.Exec()
+                    logFile("Error: " & ex.ToString())
+                    Continue For
+                End Try
 
                 dt2 = sql.SQLTable("SELECT 1 FROM sys.servers WHERE name = '" & SqlText(cNull(dr("terminal"))) & "'")
                 ' The linked server is named after the terminal and is added only once. Later runs
@@ -83,9 +91,9 @@ Public Class MainClass
                     status = EnviaForma(sBase, dr("terminal"))
                     Console.WriteLine(status)
 
-                    ' Only a result starting with "Error:" counts as a failure. Any other result
+                    ' Only a result starting with "Error" counts as a failure. Any other result
                     ' stores "Ok." and updates the last contact time.
-                    If status.StartsWith("Error:") Then
+                    If status.StartsWith("Error") Then
                         sql.AddField("status", status)
                     Else
                         sql.AddField("status", "Ok.")
@@ -119,6 +127,9 @@ Public Class MainClass
                 Return "Ok."
             End If
             dt.Dispose()
+            If Reg = 0 Then
+                Return "Error: consec vProds"
+            End If
 
             ' Every pending forms task of this terminal is tagged with this run's number, so tasks
             ' added later are neither copied nor deleted in this pass.
