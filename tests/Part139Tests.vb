@@ -57,6 +57,13 @@ Public Class Part139Tests
     End Sub
 
     <Fact>
+    Public Sub Without_DiseniandoMe_the_designer_opens()
+        Dim vistas = Ventanas("?Empresa=Cafe 139")
+        Assert.Single(vistas)
+        Assert.Contains("Diseño:", vistas(0))
+    End Sub
+
+    <Fact>
     Public Sub A_sale_number_that_is_not_a_number_makes_no_ticket()
         Assert.Empty(Ventanas("?Empresa=Cafe 139?Venta=9139 OR 1=1?DiseniandoMe=NO?PorPantalla=0?Impresora=P139PRN"))
         Assert.False(File.Exists(Impreso))

@@ -92,7 +92,7 @@ Public sEmpresa, sPorPantalla, sImpresora, sVenta, sDesglosarImpuesto, sTotalCon
             dt.Dispose()
             ' A non-zero orden marks an online order and adds the delivery block. If no delivery
             ' row is found, only the order number and its payment form are shown.
-            If gf.Val2(rVentas.Rows(0).Item("orden")) <> 0 Then
+            If rVentas.Rows.Count > 0 AndAlso gf.Val2(rVentas.Rows(0).Item("orden")) <> 0 Then
                 sFC = "<br><p style=""text-align: center;""><strong>Datos del FreeCommerce</strong></p>"
                 sFC = sFC & "<p style=""text-align: justify;"">Pedido: <strong>" & gf.Val2(rVentas.Rows(0).Item("orden")) & "</strong></p>"
                 sFC = sFC & "<p>F. Pago Pedido: <strong>" & cNull(rVentas.Rows(0).Item("observ1")) & "</strong></p>"
