@@ -61,9 +61,13 @@ Public Class Part140Tests
                 Llena(w, "P140 pos", Path.Combine(Carpeta, "servidor"), Path.Combine(Carpeta, "local"))
                 CType(w.Controls.Find("rdbLosDias", True)(0), RadioButton).Checked = True
                 CType(w.Controls.Find("chkLunes", True)(0), CheckBox).Checked = True
-                CType(w.Controls.Find("btnGuardarYSalir", True)(0), Button).PerformClick()
+                CType(w.Controls.Find("btnGuardar", True)(0), Button).PerformClick()
+                ' Saved again without choosing the station anew: the row just made is updated.
+                CType(w.Controls.Find("chkMartes", True)(0), CheckBox).Checked = True
+                CType(w.Controls.Find("btnGuardar", True)(0), Button).PerformClick()
+                CType(w.Controls.Find("btnSalir", True)(0), Button).PerformClick()
             End Sub)
-        Assert.Equal({"P140 pos|1|1|0|0"}, Db("SELECT nombre, losDias, lunes, martes, unaVez FROM respaldos WHERE estacion = 'P140CAJA'").Rows.Cast(Of DataRow).Select(Function(r) String.Join("|", r.ItemArray)).ToArray)
+        Assert.Equal({"P140 pos|1|1|1|0"}, Db("SELECT nombre, losDias, lunes, martes, unaVez FROM respaldos WHERE estacion = 'P140CAJA'").Rows.Cast(Of DataRow).Select(Function(r) String.Join("|", r.ItemArray)).ToArray)
     End Sub
 
     <Fact>

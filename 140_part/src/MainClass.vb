@@ -13,6 +13,7 @@ Public Class MainClass
     Public Operacion As String = "ALTA"
 
     Private strSBSQL As New System.Text.StringBuilder
+    Private lRespaldoConError As Boolean = False
 
     ''' <summary>
     ''' ConnectionString and AppPath must be set before this call, because InitializeComponent loads
@@ -99,6 +100,19 @@ Public Class MainClass
         ' Operacion becomes MODIFICACION only when a row exists for the selected station.
         ' GuardaDatos chooses INSERT or UPDATE from this value.
         Operacion = "ALTA"
+        txtUbicacionLocal1.Text = ""
+        txtUbicacionLocal2.Text = ""
+        rdbCada.Checked = False
+        rdbLosDias.Checked = False
+        rdbFechas.Checked = False
+        rdbUnaPorDia.Checked = True
+        chkLunes.Checked = False
+        chkMartes.Checked = False
+        chkMiercoles.Checked = False
+        chkJueves.Checked = False
+        chkViernes.Checked = False
+        chkSabado.Checked = False
+        chkDomingo.Checked = False
         ' The backup name and server folder are read from any one row, with no station filter.
         ' GuardaDatos writes them to respaldos without a filter as well.
         Dim dtRespaldos As DataTable = gf.SQLTable("SELECT TOP 1 nombre, ubicacionEnElServidor FROM respaldos", ConnectionString)
@@ -144,7 +158,10 @@ Public Class MainClass
 
                 ' The stored "14:30:00" is placed on today's date and shown as "02:30 PM",
                 ' matching the picker's "hh:mm tt" format.
-                dtpHora.Value = Convert.ToDateTime(Now.ToString("dd-MM-yyyy") & " " & Convert.ToDateTime(dtRespaldos.Rows(0).Item("horaDelRespaldo").ToString).ToString("hh:mm tt"))
+                Dim tsHora As TimeSpan
+                If TimeSpan.TryParse(dtRespaldos.Rows(0).Item("horaDelRespaldo").ToString, tsHora) Then
+                    dtpHora.Value = Now.Date.Add(tsHora)
+                End If
             End If
         End If
         dtRespaldos = Nothing
@@ -185,6 +202,7 @@ Public Class MainClass
         ' path. The folder must not be empty, since Substring(-1) throws here, before the Try.
         ' ValidaDatos rejects an empty server folder before btnCrearRespaldo calls this.
         If Ubicacion.Substring(Len(Ubicacion) - 1) <> "\" Then Ubicacion += "\"
+        lRespaldoConError = False
 
         Try
 
@@ -258,9 +276,10 @@ Public Class MainClass
             Dim comandoRespaldo As New SqlClient.SqlCommand
             comandoRespaldo = objConexion.CreateCommand
             comandoRespaldo.CommandText = strSBSQL.ToString()
-            ' SQL Server writes the file on its own machine. The command uses the default command
-            ' timeout of 30 seconds. Any error from here on ends the method with no message, and
-            ' the caller still shows "Operación concluida".
+            ' SQL Server writes the file on its own machine. The command has no timeout, so a
+            ' long backup runs to the end. Any error from here on ends the method with a message,
+            ' and the caller then does not show "Operación concluida".
+            comandoRespaldo.CommandTimeout = 0
             comandoRespaldo.ExecuteNonQuery()
 
             objConexion.Close()
@@ -308,7 +327,9 @@ Public Class MainClass
             End If
 
         Catch ex As Exception
-
+            objConexion.Close()
+            lRespaldoConError = True
+            MessageBox.Show("No se pudo crear el respaldo: " & ex.Message, "Respaldos", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
         End Try
 
     End Sub
@@ -561,7 +582,7 @@ Public Class MainClass
         ' day uses the same file name.
         CrearRespaldo(Trim(txtUbicacionEnElServidor.Text), Trim(txtNombre.Text) & " " & Now.ToString("ddMMyyyy") + ".bak", ConnectionString)
 
-        MessageBox.Show("Operación concluida", "Respaldos", MessageBoxButtons.OK, MessageBoxIcon.Information)
+        If Not lRespaldoConError Then MessageBox.Show("Operación concluida", "Respaldos", MessageBoxButtons.OK, MessageBoxIcon.Information)
 
         btnCrearRespaldo.Enabled = True
     End Sub
@@ -690,6 +711,8 @@ Public Class MainClass
             MsgBox("No se pudo guardar la información, inténtelo nuevamente")
             Exit Sub
         End If
+
+        Operacion = "MODIFICACION"
 
         If bCerrar Then
             Me.Close()
