@@ -330,6 +330,9 @@ Public Class MainClass
                         sParameters = ""
                     End If
                 End If
+            Else
+                bSigue = False
+                sParameters = ""
             End If
         Loop
         Return sParameters
