@@ -107,7 +107,7 @@ Partial Public Class MainClass
             Select Case e.KeyData
                 Case Keys.Down
                     ' The origin branch is excluded, so it can't be chosen as the destination.
-                    strSQL = "SELECT sucursal, descrip, almacen FROM sucursal WHERE (descrip LIKE '%" + Replace(txtSucursal.Text.Trim.Replace("'", "''"), " ", "%") + "%' OR descrip LIKE '%" + Replace(txtSucursal.Text.Trim.Replace("'", "''"), " ", "%") + "%') AND sucursal <> '" + sSucursalOrigen + "' ORDER BY sucursal"
+                    strSQL = "SELECT sucursal, descrip, almacen FROM sucursal WHERE (descrip LIKE '%" + Replace(txtSucursal.Text.Trim.Replace("'", "''"), " ", "%") + "%' OR sucursal LIKE '%" + Replace(txtSucursal.Text.Trim.Replace("'", "''"), " ", "%") + "%') AND sucursal <> '" + sSucursalOrigen + "' ORDER BY sucursal"
                     sValue = EjecutaNetScript("BUSQUEDA", "", sUsuario, sEstacion, True, "?ConsultaSQL=" + strSQL + "?Titulo=Búsqueda de sucursales?Ancho=500?BusquedaSQLite=No", Nothing)
 
                     If sValue.IndexOf("Error:") >= 0 Then
@@ -184,7 +184,7 @@ Partial Public Class MainClass
                     sValue = EjecutaNetScript("BUSQUEDA", "", sUsuario, sEstacion, True, "?ConsultaSQL=" + strSQL + "?Titulo=Búsqueda de sucursales?Ancho=800", Nothing)
 
                     If sValue.IndexOf("Error:") >= 0 Then
-                        txtSucursal.Text = ""
+                        txtArticulo.Text = ""
                     Else
                         If Not sValue.Trim = "" Then
                             txtArticulo.Text = sValue
@@ -207,7 +207,7 @@ Partial Public Class MainClass
                     sValue = EjecutaNetScript("BUSQUEDA", "", sUsuario, sEstacion, True, "?ConsultaSQL=" + strSQL + "?Titulo=Búsqueda de productos?Ancho=800", Nothing)
 
                     If sValue.IndexOf("Error:") >= 0 Then
-                        txtPRDescrip.Text = ""
+                        txtPresentacion.Text = ""
                     Else
                         If Not sValue.Trim = "" Then
                             txtPresentacion.Text = sValue
@@ -253,7 +253,7 @@ Partial Public Class MainClass
                 ' is treated as not found.
                 Dim dl As DataTable = gf.SQLTable("SELECT prods.descrip, prods.precio1, impuestos.valor AS 'impuesto' FROM prods, impuestos WHERE impuestos.impuesto = prods.impuesto AND prods.articulo = '" & txtArticulo.Text.Replace("'", "''") & "'", ConnectionString)
 
-                If dl Is Nothing Or dl.Rows.Count = 0 Then
+                If dl Is Nothing OrElse dl.Rows.Count = 0 Then
                     txtDescripcion.Text = "ARTICULO NO LOCALIZADO"
                     txtCantidad.Text = "0"
                     txtPrecio.Text = "0.00"
@@ -363,7 +363,7 @@ Partial Public Class MainClass
         s = s.Replace("<", "&lt;")
         s = s.Replace(">", "&gt;")
         s = s.Replace("'", "&apos;")
-        s = s.Replace("\", "&quot;")
+        s = s.Replace(Chr(34), "&quot;")
         s = s.Replace(Chr(34), "")
         Return s
     End Function
