@@ -55,10 +55,10 @@ Partial Public Class MainClass
     ''' an article split over several lines is checked against its stock once.
     ''' </summary>
     Public Function ValidarExistenciaProducto(ByVal producto As String, ByVal existencia As Integer) As Boolean
-        Dim totalCantidad As Integer = 0
+        Dim totalCantidad As Decimal = 0
         For Each fila As DataGridViewRow In dgvDatos.Rows
             If fila.Cells("Artículo").Value IsNot Nothing AndAlso fila.Cells("Artículo").Value.ToString() = producto Then
-                totalCantidad += Convert.ToInt32(fila.Cells("Cantidad").Value)
+                totalCantidad += Val2(fila.Cells("Cantidad").Value)
             End If
         Next
 
@@ -85,7 +85,7 @@ Partial Public Class MainClass
                 Dim Parametros As String, bMuestraPantalla As Boolean
                 bMuestraPantalla = True
 
-                Parametros = "?Empresa=" & dtEmpresa.Rows(0)("empresa") & "?Usuario=" & uid & "?Nombre=" & "Traspasos " & "?Estacion=" & Estacion & "?PorPantalla=" & 0 & "?Impresora=" & dtImpresora.Rows(0)("ImpFact") & "?IdDocumento=" & iSalida
+                Parametros = "?Empresa=" & dtEmpresa.Rows(0)("empresa") & "?Usuario=" & uid & "?Nombre=" & "Traspasos " & "?Estacion=" & Estacion & "?PorPantalla=" & 0 & "?Impresora=" & If(dtImpresora.Rows.Count > 0, dtImpresora.Rows(0)("ImpFact"), "") & "?IdDocumento=" & iSalida
 
                 Call EjecutaNetScript("Salidas NTS", "", ConnectionString, Estacion, bMuestraPantalla, Parametros, Nothing)
             End If
@@ -93,8 +93,8 @@ Partial Public Class MainClass
 
     End Sub
     ''' <summary>
-    ''' Only a match after the first character counts, because the test is IndexOf &gt; 0. Code that
-    ''' starts with ReportesCLOUD returns False, and so does a missing format.
+    ''' Any match counts, including one at the first character, because the test is IndexOf &gt;= 0.
+    ''' A missing format returns False.
     ''' </summary>
     Public Function EsNetScript(ByVal nombreDelFormato As String) As Boolean
         Dim texto As String
@@ -107,7 +107,7 @@ Partial Public Class MainClass
             texto = dt2.Rows(0)("codigo").ToString
             resultado = texto.IndexOf("ReportesCLOUD")
 
-            If resultado > 0 Then
+            If resultado >= 0 Then
                 Return True
             Else
                 Return False
@@ -144,9 +144,10 @@ Partial Public Class MainClass
             End If
         Catch ex As Exception
             MessageBox.Show("Ocurrió un error: " & ex.Message & vbNewLine & ex.StackTrace, "Error", MessageBoxButtons.OK, MessageBoxIcon.Error)
+            Exit Sub
         End Try
 
-        ' An exception during the stock check is only shown, and the save still goes on from here.
+        ' An exception during the stock check is shown and stops the save before this point.
         If Not ValidaCaptura() Then Exit Sub
 
         AsignarAlmacen()
@@ -270,7 +271,7 @@ Partial Public Class MainClass
         xml.AppendLine("horaConfirmacion=''")
         xml.AppendLine("usuario='" & xmlCodes(s.Rows(0)("usuario")) & "'")
         If dtUsuario.Rows.Count > 0 Then
-            xml.AppendLine("usuarioNombre='" & dtUsuario.Rows(0)("nombre") & "'")
+            xml.AppendLine("usuarioNombre='" & xmlCodes(dtUsuario.Rows(0)("nombre")) & "'")
         Else
             xml.AppendLine("usuarioNombre=''")
         End If
