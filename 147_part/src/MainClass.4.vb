@@ -9,7 +9,7 @@ Partial Public Class MainClass
 
     Public Function GuardaSalida() As Boolean
         Dim SQLCommand1 As SqlCommand = Nothing
-        Dim SqlConnection1 As SqlConnection
+        Dim SqlConnection1 As SqlConnection = Nothing
 
         Try
             SqlConnection1 = New SqlConnection
@@ -23,6 +23,7 @@ Partial Public Class MainClass
                 ' A zero from TraeSiguiente means no number was drawn, and the method returns
                 ' False without inserting.
                 If iSalida = 0 Then
+                    SqlConnection1.Close()
                     Return False
                 End If
 
@@ -127,6 +128,7 @@ Partial Public Class MainClass
         Catch ex As Exception
             ' Errors are logged and reported as False. Nothing is rethrown.
             logErrorFile("Error en función GuardaSalida: " & ex.Message)
+            If SqlConnection1 IsNot Nothing Then SqlConnection1.Close()
             Return False
         End Try
     End Function
@@ -134,7 +136,7 @@ Partial Public Class MainClass
     Public Function GuardaPartidas() As Boolean
         Dim ds1 As DataTable, ds2 As DataTable
         Dim SQLCommand1 As SqlCommand = Nothing
-        Dim SqlConnection1 As SqlConnection
+        Dim SqlConnection1 As SqlConnection = Nothing
         Dim id_salida As Integer = 0
 
         Try
@@ -236,6 +238,7 @@ Partial Public Class MainClass
 
         Catch ex As Exception
             logErrorFile("Error en función GuardaPartidas: " & ex.Message)
+            If SqlConnection1 IsNot Nothing Then SqlConnection1.Close()
             Return False
         End Try
 
@@ -321,7 +324,7 @@ Partial Public Class MainClass
 
     Private Sub dgvDatos_CellEndEdit(sender As Object, e As DataGridViewCellEventArgs) Handles dgvDatos.CellEndEdit
         'Validación para evitar que una celda se quede vacia 
-        If dgvDatos.Item(e.ColumnIndex, e.RowIndex).Value Is Nothing OrElse Val(dgvDatos.Item(e.ColumnIndex, e.RowIndex).Value) <= 0 Then ' La celda precisamente se quedó vacía.
+        If dgvDatos.Item(e.ColumnIndex, e.RowIndex).Value Is Nothing OrElse (e.ColumnIndex <> 1 AndAlso e.ColumnIndex <> 2 AndAlso Val(dgvDatos.Item(e.ColumnIndex, e.RowIndex).Value) <= 0) Then ' La celda precisamente se quedó vacía.
             MessageBox.Show("La celda no puede estar vacía, tener un valor de 0 o negativo.", "Error de validación", MessageBoxButtons.OK, MessageBoxIcon.Error)
             ' Puts back the value saved in CellBeginEdit.
             dgvDatos.Item(e.ColumnIndex, e.RowIndex).Value = originalValue
@@ -374,7 +377,7 @@ Partial Public Class MainClass
                     ' Compared with the stock of the article in column 1 at the origin warehouse
                     ' typed in txtAlmacenO.
                     Dim cantidad As Decimal = gf.Val2(e.FormattedValue)
-                    If cantidad > gf.Val2(ds1.Rows(0).Item("existencia")) Then
+                    If e.ColumnIndex = 0 AndAlso cantidad > gf.Val2(ds1.Rows(0).Item("existencia")) Then
                         EjecutaNetScript("MENSAJE", "", sUsuario, sEstacion, True, "?Mensaje=La cantidad es mayor a la existencia?Imagen=1?Titulo=Traspasos entre sucursales")
                         e.Cancel = True
                         Return
