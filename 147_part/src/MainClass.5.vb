@@ -57,7 +57,7 @@ Partial Public Class MainClass
                 ' revisar si el tipo de movimiento entrada afecta costo promedio
                 dtTipoMovi = gf.SQLTable("SELECT * FROM tipominv WHERE tipo_movim = '" & SqlText(TipoMovimiento) & "'", ConnectionString)
                 If dtTipoMovi.Rows.Count > 0 And Not dtTipoMovi Is Nothing Then
-                    If CInt(cNull(dtTipoMovi.Rows(0).Item("afectacosto").ToString)) <> 0 Then
+                    If CInt(Val(cNull(dtTipoMovi.Rows(0).Item("afectacosto").ToString))) <> 0 Then
 
                         afectaCosto = True
 
@@ -160,7 +160,7 @@ Partial Public Class MainClass
             Return nCosto
         Catch ex As Exception
             logErrorFile("Error en función ensamblaProducto: " & ex.ToString)
-            Return 0
+            Throw
         End Try
     End Function
     Public Sub realizaEntrada(cArticulo As String, nCantidad As Decimal, nCosto As Decimal, Fecha As DateTime, iAlmacen As Integer, Usuario As String)
