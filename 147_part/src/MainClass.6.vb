@@ -46,10 +46,10 @@ Partial Public Class MainClass
                 If rowComp.Rows.Count > 0 And Not rowComp Is Nothing Then
                     If System.Convert.ToInt32(Val(cNull(rowComp.Rows(0)("Kit")))) <> 0 Then
                         ' The sub-kit is assembled first, so its own entry puts stock in before
-                        ' this kit takes it out. Its quantity is part cantidad / componen cantidad
+                        ' this kit takes it out. Its quantity is part cantidad / componen minimo
                         ' * nCantidad; for 2 / 1 * 3, 6 sub-kits are built. The returned cost is
                         ' not used here.
-                        EnsambleProducto(cNull(rowComp.Rows(0)("articulo").ToString), System.Convert.ToDecimal(Val(cNull(rowPartes.Rows(i)("cantidad").ToString))) / System.Convert.ToDecimal(Val(cNull(rowComponentes.Rows(0)("cantidad").ToString))) * nCantidad, Fecha, Usuario, 0, "", iAlmacen)
+                        EnsambleProducto(cNull(rowComp.Rows(0)("articulo").ToString), System.Convert.ToDecimal(Val(cNull(rowPartes.Rows(i)("cantidad").ToString))) / System.Convert.ToDecimal(Val(cNull(rowComponentes.Rows(0)("minimo").ToString))) * nCantidad, Fecha, Usuario, 0, "", iAlmacen)
                     End If
                 End If
 
@@ -70,7 +70,10 @@ Partial Public Class MainClass
                 ' The quantity taken from stock divides by componen minimo, not cantidad; for 2 /
                 ' 1 * 3, 6 units leave. A zero or empty minimo throws, and the whole call returns
                 ' 0.
-                AfectaInventario("S", False, System.Convert.ToDecimal(Val(cNull(rowComp.Rows(0)("costo").ToString))), 0, strComponente, System.Convert.ToDecimal(Val(cNull(rowPartes.Rows(i)("cantidad").ToString))) / System.Convert.ToDecimal(Val(cNull(rowComponentes.Rows(0)("minimo").ToString))) * nCantidad, iConsecKit, "DE", "DE", iConsecKit, Fecha, 0, 0, "", 1, iAlmacen, Usuario, "")
+                Dim nCostoParte As Decimal = 0
+                If rowComp.Rows.Count > 0 Then nCostoParte = System.Convert.ToDecimal(Val(cNull(rowComp.Rows(0)("costo").ToString)))
+                Dim nCantParte As Decimal = System.Convert.ToDecimal(Val(cNull(rowPartes.Rows(i)("cantidad").ToString))) / System.Convert.ToDecimal(Val(cNull(rowComponentes.Rows(0)("minimo").ToString))) * nCantidad
+                AfectaInventario("S", False, nCostoParte, 0, strComponente, nCantParte, iConsecKit, "DE", "DE", iConsecKit, Fecha, 0, 0, "", 1, iAlmacen, Usuario, "")
 
                 If rowComp.Rows.Count > 0 And Not rowComp Is Nothing Then strMemo = cNull(rowComp.Rows(0)("Descrip").ToString)
 
@@ -82,11 +85,11 @@ Partial Public Class MainClass
                     If rowPart.Rows.Count = 0 Then Exit Do
                 Loop
 
-                ExecSQL("INSERT INTO salpart (salida, tipo_doc, no_referen, articulo, cantidad, precio, observ, partida, id_salida, usuario, usufecha, usuhora, prcantidad, prdescrip, claveadd, costo, ensamble) VALUES (" & consecSal & ", 'CO', " & consecSal & ", '" & Replace(strComponente, "'", "''") & "', " & nCantidad & ", " & 0 & ", '" & Replace(strMemo, "'", "''") & "', " & 0 & ", " & iConsecartPart & ", '" & "FenriBex" & "', '" & Now.ToString("yyyyMMdd") & "', '" & Now.ToString("HH:mm:ss") & "', " & 1 & ", '" & "" & "', '" & "" & "', " & System.Convert.ToDecimal(cNull(rowComp.Rows(0)("costo").ToString)) & ", 1)", ConnectionString, True)
+                ExecSQL("INSERT INTO salpart (salida, tipo_doc, no_referen, articulo, cantidad, precio, observ, partida, id_salida, usuario, usufecha, usuhora, prcantidad, prdescrip, claveadd, costo, ensamble) VALUES (" & consecSal & ", 'CO', " & consecSal & ", '" & Replace(strComponente, "'", "''") & "', " & nCantParte & ", " & 0 & ", '" & Replace(strMemo, "'", "''") & "', " & 0 & ", " & iConsecartPart & ", '" & "FenriBex" & "', '" & Now.ToString("yyyyMMdd") & "', '" & Now.ToString("HH:mm:ss") & "', " & 1 & ", '" & "" & "', '" & "" & "', " & nCostoParte & ", 1)", ConnectionString, True)
 
                 ' Kit cost adds part cost times the same ratio times nCantidad. A cost of 10 with
                 ' ratio 2 and 3 kits adds 60.
-                nCostoKit += System.Convert.ToDecimal(Val(cNull(rowComp.Rows(0)("costo")))) * (System.Convert.ToDecimal(Val(cNull(rowPartes.Rows(i)("cantidad").ToString))) / System.Convert.ToDecimal(Val(cNull(rowComponentes.Rows(0)("minimo").ToString)))) * nCantidad
+                nCostoKit += nCostoParte * nCantParte
             Next
 
             consecEnt = TraeSiguiente("MovEnt")
@@ -108,7 +111,7 @@ Partial Public Class MainClass
     Public Sub LlenaTiposDeMovimientos(ByVal strMovimiento As String)
         Dim rowTiposMov As DataTable
         rowTiposMov = gf.SQLTable("SELECT descrip FROM tipominv WHERE tipo_movim = '" & Replace(strMovimiento, "'", "''") & "'", ConnectionString)
-        If rowTiposMov Is Nothing Or rowTiposMov.Rows.Count = 0 Then
+        If rowTiposMov Is Nothing OrElse rowTiposMov.Rows.Count = 0 Then
             txtDescrConcepto.Text = "TIPO DE MOVIMIENTO NO LOCALIZADO"
         Else
             txtDescrConcepto.Text = rowTiposMov.Rows(0)("descrip").ToString
@@ -145,16 +148,15 @@ Partial Public Class MainClass
             txtDescrSucursal.Text = "SUCURSAL NO LOCALIZADA"
             lblAlmacen.Text = "Almacén no localizado"
         Else
-            ' Here the not-found message is written into txtAlmacenO itself, replacing the code
+            ' Here the not-found message is written into the description, keeping the code
             ' the user typed.
             If txtAlmacenO.Text.Trim = sSucursalOrigen Then
-                txtAlmacenO.Text = "SUCURSAL NO LOCALIZADA"
+                txtDescrSucursal.Text = "SUCURSAL NO LOCALIZADA"
                 lblAlmacen.Text = "Almacén no localizado"
             Else
                 txtDescrSucursal.Text = rowSucursal.Rows(0)("descrip").ToString
-                ' The warehouse number is appended to whatever the label already holds, so
-                ' repeated calls keep adding to it.
-                lblAlmacen.Text &= rowSucursal.Rows(0)("almacen").ToString
+                ' The label is set to the warehouse number found.
+                lblAlmacen.Text = rowSucursal.Rows(0)("almacen").ToString
             End If
         End If
         rowSucursal = Nothing
@@ -203,13 +205,13 @@ Partial Public Class MainClass
 
     ''' <summary>
     ''' Returns the stored number plus one and saves it back. The first use of a key stores and
-    ''' returns 1, and any error returns 0.
+    ''' returns 1, and any error is raised to the caller.
     ''' </summary>
     Public Function TraeSiguiente(ByVal sDato As String) As Integer
         Dim iReturn As Integer = 0
         Dim CMD As SqlCommand
-        Dim CN As SqlConnection
-        Dim dr As SqlDataReader
+        Dim CN As SqlConnection = Nothing
+        Dim dr As SqlDataReader = Nothing
         Try
             CN = New SqlConnection(ConnectionString)
             CMD = New SqlCommand
@@ -243,7 +245,10 @@ Partial Public Class MainClass
 
             Return iReturn
         Catch ex As Exception
-            Return 0
+            Throw
+        Finally
+            If dr IsNot Nothing AndAlso Not dr.IsClosed Then dr.Close()
+            If CN IsNot Nothing Then CN.Close()
         End Try
     End Function
 
