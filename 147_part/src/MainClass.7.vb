@@ -9,12 +9,13 @@ Partial Public Class MainClass
     ''' The ConnectionString parameter hides the class field, so only the passed value is used.
     ''' </summary>
     Public Function ExecSQL(ByVal SQL As String, ByVal ConnectionString As String, Optional ByVal agregarAlLog As Boolean = True) As String
+        Dim CN As New SqlConnection
+        ' Declared as Object, so CommandText and ExecuteNonQuery are bound at run time.
+        Dim CMM As Object = Nothing
         Try
-            Dim CN As New SqlConnection
             CN.ConnectionString = ConnectionString
             CN.Open()
-            ' Declared as Object, so CommandText and ExecuteNonQuery are bound at run time.
-            Dim CMM As Object = CN.CreateCommand
+            CMM = CN.CreateCommand
             CMM.CommandText = SQL
             CMM.ExecuteNonQuery()
             CMM.Dispose()
@@ -25,6 +26,9 @@ Partial Public Class MainClass
             If agregarAlLog Then logErrorFile("Error en función ExecSQL: " & SQL & " ---- " & ex.Message)
             ' On failure the exception message is returned instead of "Ok.".
             Return ex.Message
+        Finally
+            If CMM IsNot Nothing Then CMM.Dispose()
+            CN.Dispose()
         End Try
     End Function
 
