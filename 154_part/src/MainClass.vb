@@ -314,6 +314,9 @@ Public Class MainClass
                         xxx = ""
                     End If
                 End If
+            Else
+                BUsca = False
+                xxx = ""
             End If
         End While
         ObtieneParametro = xxx
@@ -357,7 +360,7 @@ Public Class MainClass
             dtCode = gf.SQLTable("SELECT codigo, usufecha, referencias FROM formatosdelta WHERE formato = '" & Strings.Replace(Procedimiento, "'", "''") & "'", scriptsConnectionString)
             ' Returns "" when no script has that name. Exceptions come back as text starting with
             ' "Error: " rather than being thrown.
-            If dtCode Is Nothing Or dtCode.Rows.Count = 0 Then
+            If dtCode Is Nothing OrElse dtCode.Rows.Count = 0 Then
                 Return ""
             Else
                 'Asignamos los archivos de referencia necesarios
