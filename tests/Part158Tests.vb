@@ -67,6 +67,8 @@ Public Class Part158Tests
         Db("INSERT INTO secciones (seccion, mesainicial, mesafinal, fumar) VALUES ('P158A', 901, 910, 0)")
         Assert.True(Run("?SECCION=", Sub(w) Captura(w, "P158B", "905", "920")))
         Assert.True(Run("?SECCION=", Sub(w) Captura(w, "P158C", "940", "980")))
+        ' A refused edit leaves the stored section as it was.
+        Assert.True(Run("?SECCION=P158A", Sub(w) Captura(w, Nothing, "905", "905")))
         Assert.Equal({"P158A"}, Db("SELECT seccion FROM secciones WHERE seccion LIKE 'P158%'").Rows.Cast(Of DataRow).Select(Function(r) CStr(r(0))).ToArray)
     End Sub
 End Class

@@ -41,7 +41,7 @@ Public Class MainClass
         txtMesaInicial.Text = dr.Rows(0)("mesainicial")
         txtMesaFinal.Text = dr.Rows(0)("mesafinal")
 
-        ' In edit mode the code cannot change, because save deletes and rewrites by that code.
+        ' In edit mode the code cannot change, because save updates the row by that code.
         txtSeccion.Enabled = False
         chxFumar.CheckState = CheckState.Unchecked
 
@@ -60,13 +60,11 @@ Public Class MainClass
 
     If VerificarLlenado() <> "Ok." Then Return False
 
-    ' Deleting the stored row first keeps verificarRango from comparing an edited section with its
-    ' own old range, and keeps it out of the count of nine.
-    sql.SQLExec("DELETE FROM secciones WHERE seccion ='" & Replace(txtSeccion.Text, "'", "''") & "'")
-
+    ' An edited section is updated in place; verificarRango skips its own code, so it is not
+    ' compared with its own old range, and only a new code is checked against the count of nine.
     estatus = "Ok."
 
-    If txtMesaInicial.Text = txtMesaFinal.Text Then
+    If gf.Val2(txtMesaInicial.Text) >= gf.Val2(txtMesaFinal.Text) Then
       MyMessage("Las mesas no pueden las mismas")
       Return False
     End If
@@ -86,8 +84,8 @@ Public Class MainClass
 
       dr1 = sql.SQLTable("SELECT COUNT(*) As Count FROM secciones", ConnectionString)
 
-      ' The count is read after the delete, so editing a section while nine exist still passes; a
-      ' tenth new code is refused.
+      ' The count is only checked for a new code, so editing a section while nine exist still
+      ' passes; a tenth new code is refused.
       If gf.Val2(dr1.Rows(0)("Count")) >= 9 Then
         MyMessage("Solo es posible dar de alta nueve secciones")
         Return False
@@ -144,7 +142,7 @@ Public Class MainClass
     Dim dr As DataTable
     Dim mesaInicialNew As Integer, mesaFinalNew As Integer, mesaInicialOld As Integer, mesaFinalOld As Integer
 
-    dr = sql.SQLTable("SELECT * FROM secciones ORDER BY seccion")
+    dr = sql.SQLTable("SELECT * FROM secciones WHERE seccion <> '" & Replace(txtSeccion.Text, "'", "''") & "' ORDER BY seccion")
 
     If dr.Rows.Count = 0 Then
       estatus = "Ok."
@@ -228,7 +226,7 @@ Public Class MainClass
       dr = gf.SQLTable("SELECT codigo, usufecha, referencias FROM formatosdelta WHERE formato = '" &
                         Replace(Procedimiento, "'", "''") & "'", scriptsConnectionString)
 
-      If dr Is Nothing Or dr.Rows.Count = 0 Then
+      If dr Is Nothing OrElse dr.Rows.Count = 0 Then
         Return ""
       End If
 
