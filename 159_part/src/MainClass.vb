@@ -323,7 +323,7 @@ Public Class MainClass
     Try
       
       ' dtPlatillos is Nothing until a subcategory is picked, so the dish arrows throw here before
-      ' that. The Catch below is empty, so nothing from this routine is logged.
+      ' that. The Catch below writes any error from this routine to the log file.
       If dtPlatillos.Rows.Count = 0 Then Return
       
       If steps = "" Then
@@ -359,7 +359,7 @@ Public Class MainClass
         End If  
       Next
     Catch ex As Exception
-      
+      logErrorFile("Error: " & ex.ToString())
     End Try
   End Sub
   
@@ -477,6 +477,9 @@ Public Class MainClass
             cadena = ""
           End If
         End If
+      Else
+        vuelta = False
+        cadena = ""
       End If
     
     End While
