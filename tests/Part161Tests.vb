@@ -88,6 +88,17 @@ Public Class Part161Tests
     End Sub
 
     <Fact>
+    Public Sub A_permission_left_empty_in_the_saved_row_does_not_hide_the_others()
+        Dim vistos As Boolean() = Nothing
+        Run(Sub(w)
+                Db("INSERT INTO permisostouchZ (usuario, usuUsuario, usuFecha, usuHora, PERMISO2, PERMISO10) VALUES ('P161U', 'OTRO', '20200101', '10:00:00', 1, 1)")
+                Usuario(w, "P161U")
+                vistos = {Caja(w, "Z1").Checked, Caja(w, "Z2").Checked, Caja(w, "Z10").Checked}
+            End Sub)
+        Assert.Equal({False, True, True}, vistos)
+    End Sub
+
+    <Fact>
     Public Sub An_empty_or_unknown_user_is_not_saved()
         Dim nombre As String = Nothing
         Run(Sub(w)

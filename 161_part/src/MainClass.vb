@@ -139,6 +139,7 @@ Partial Public Class MainClass
         If sValue.IndexOf("Error:") >= 0 Then
             txtUsuario.Text = ""
             txtNomUsuario.Text = ""
+            Exit Sub
         End If
 
         If sValue.Trim <> "" Then
@@ -171,7 +172,7 @@ Partial Public Class MainClass
                     ' The column read is PERMISO plus the command code with its Z removed, so Z7
                     ' reads PERMISO7. The table only has PERMISO1 to PERMISO32, and a stored 1
                     ' means allowed.
-                    chk.Checked = dt.Rows(0)("PERMISO" & gf.Val2(chk.Text.Replace("Z", ""))) = 1
+                    chk.Checked = cNull(dt.Rows(0)("PERMISO" & gf.Val2(chk.Text.Replace("Z", "")))) = "1"
                 Next
             End If
 
@@ -349,6 +350,7 @@ Partial Public Class MainClass
             txtUsuario.Focus()
         Catch ex As Exception
             LogErrorFile("Error al guardar: " & ex.ToString)
+            MsgBox("Error al guardar: " & ex.Message, Title:="Error")
         End Try
 
     End Sub
@@ -389,7 +391,7 @@ Partial Public Class MainClass
             dt = gf.SQLTable("SELECT codigo, usufecha, referencias FROM formatosdelta " & _
                              "WHERE formato = '" & Replace(Procedimiento, "'", "''") & "'", scriptsConnectionString)
             ' An empty string is returned when no script named Procedimiento exists.
-            If dt Is Nothing Or dt.Rows.Count = 0 Then
+            If dt Is Nothing OrElse dt.Rows.Count = 0 Then
                 Return ""
             End If
             If Referencias <> "" Then
