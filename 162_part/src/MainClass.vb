@@ -24,13 +24,13 @@ Public Class MainClass
             Me.Text = "Pregunta"
         End If
         ' 1 focuses Si, 2 focuses No, and any other number falls back to Si.
-        Select Case ObtieneParametro("Boton")
+        Select Case Val(ObtieneParametro("Boton"))
             Case 1
-                btnSi.Focus()
+                Me.ActiveControl = btnSi
             Case 2
-                btnNo.Focus()
+                Me.ActiveControl = btnNo
             Case Else
-                btnSi.Focus()
+                Me.ActiveControl = btnSi
         End Select
     End Sub
 
