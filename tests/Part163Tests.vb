@@ -96,6 +96,17 @@ Public Class Part163Tests
     End Sub
 
     <Fact>
+    Public Sub A_user_without_a_picture_is_saved_whole_and_the_form_cleared()
+        Dim limpio As String = Nothing
+        Run(Sub(w)
+                Captura(w, "P163U", "Ana", "abc", "")
+                limpio = w.Controls("txtUsuario").Text
+            End Sub)
+        Assert.Equal("", limpio)
+        Assert.Equal({"|"}, Db("SELECT rutaImagen, imagen FROM RV_image WHERE usuario = 'P163U'").Rows.Cast(Of DataRow).Select(Function(r) String.Join("|", r.ItemArray)))
+    End Sub
+
+    <Fact>
     Public Sub A_saved_user_is_shown_back_and_saving_again_updates_it_with_the_next_version()
         Dim visto As String = Nothing
         Run(Sub(w)

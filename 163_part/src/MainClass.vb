@@ -176,7 +176,7 @@ Public Class MainClass
         SQL1 &= "SELECT RVU.usuario, RVU.nombre, RVI.rutaImagen FROM RV_usuarios RVU "
         SQL1 &= "LEFT JOIN RV_image RVI ON RVU.usuario = RVI.usuario "
         SQL1 &= "WHERE RVU.usuario LIKE '%" & Replace(Replace(txtUsuario.Text.Trim(), "'", "''"), " ", "%") & "%' "
-        SQL1 &= "OR RVU.usuario LIKE '%" & Replace(Replace(txtUsuario.Text.Trim(), "'", "''"), " ", "%") & "%' ORDER BY RVU.usuario"
+        SQL1 &= "OR RVU.nombre LIKE '%" & Replace(Replace(txtUsuario.Text.Trim(), "'", "''"), " ", "%") & "%' ORDER BY RVU.usuario"
         Res1 = EjecutaNetScript("BUSQUEDA", "", uid, Estacion, True, "?ConsultaSQL=" & SQL1 & "?Titulo=Conceptos de salidas de inventario?Ancho=500")
         If Res1.IndexOf("Error:") >= 0 Then
             txtUsuario.Text = ""
@@ -362,7 +362,7 @@ Public Class MainClass
             sql.AddField("password", Encrypta(UCase(cNull(txtPass.Text)), 777))
             sql.AddField("usuario1", uid)
             sql.AddField("usufecha", Now.ToString("yyyyMMdd"))
-            sql.AddField("usuhora", Now.ToString("hh:mm:ss"))
+            sql.AddField("usuhora", Now.ToString("HH:mm:ss"))
             sql.AddField("version", CDbl(gf.Val2(versions.Rows(0)("version"))))
             sql.AddField("nube", 0)
             R = sql.Exec()
@@ -385,7 +385,7 @@ Public Class MainClass
                 sql.AddField("activareporte", activo)
                 sql.AddField("usuario1", uid)
                 sql.AddField("usufecha", Now.ToString("yyyyMMdd"))
-                sql.AddField("usuhora", Now.ToString("hh:mm:ss"))
+                sql.AddField("usuhora", Now.ToString("HH:mm:ss"))
                 R = sql.Exec()
                 If R <> "Ok." Then
                     logErrorFile("Error al guardar: " & R)
@@ -400,10 +400,10 @@ Public Class MainClass
             sql.CreateInsert("RV_image")
             sql.AddField("usuario", UCase(cNull(txtUsuario.Text)))
             sql.AddField("rutaImagen", cNull(txtImgPerfil.Text))
-            sql.AddField("imagen", cNull(IMGbase64(txtImgPerfil.Text)))
+            sql.AddField("imagen", If(cNull(txtImgPerfil.Text) = "", "", cNull(IMGbase64(txtImgPerfil.Text))))
             sql.AddField("usuUsuario", uid)
             sql.AddField("usufecha", Now.ToString("yyyyMMdd"))
-            sql.AddField("usuhora", Now.ToString("hh:mm:ss"))
+            sql.AddField("usuhora", Now.ToString("HH:mm:ss"))
             R = sql.Exec()
             If R <> "Ok." Then
                 logErrorFile("Error al guardar: " & R)
@@ -416,6 +416,7 @@ Public Class MainClass
             EjecutaNetScript("MENSAJE", "", uid, Estacion, True, "?Mensaje=Proceso completado?Imagen=1?Titulo=FenriBex POS")
         Catch ex As Exception
             logErrorFile("Error al guardar: " & ex.ToString)
+            EjecutaNetScript("MENSAJE", "", uid, Estacion, True, "?Mensaje=Error al guardar: " & ex.Message & "?Imagen=1?Titulo=FenriBex POS")
         End Try
     End Sub
     Public Function IMGbase64(ByVal cRutaImg As String) As String
@@ -499,7 +500,7 @@ Public Class MainClass
         Try
             Dim SQLCloudTools As New SQLCloudV24.SQLCloudTools
             Dim R1 As DataTable = gf.SQLTable("SELECT codigo, usufecha, referencias FROM formatosdelta WHERE formato = '" & Replace(Procedimiento, "'", "''") & "'", scriptsConnectionString)
-            If R1 Is Nothing Or R1.Rows.Count = 0 Then
+            If R1 Is Nothing OrElse R1.Rows.Count = 0 Then
                 Return ""
             End If
             If Referencias <> "" Then
