@@ -38,7 +38,8 @@ Public Class MainClass
     End Sub
 
     Private Sub btnAgregar_Click(sender As System.Object, e As System.EventArgs) Handles btnAgregar.Click
-        EjecutaNetScript("RES_RIMPRESORA", "", Uid, Estacion, True, "")
+        Dim Resultado As String = EjecutaNetScript("RES_RIMPRESORA", "", Uid, Estacion, True, "")
+        If Resultado IsNot Nothing AndAlso Resultado.StartsWith("Error: ") Then MessageBox.Show(Resultado, "Error", MessageBoxButtons.OK, MessageBoxIcon.Error)
         PreparaGrid()
     End Sub
 
@@ -47,7 +48,8 @@ Public Class MainClass
         If DataGridView1.SelectedCells.Count = 0 Then Exit Sub
         ' The same script with no parameter adds a printer; passing IMPRESORA makes it edit that
         ' row.
-        EjecutaNetScript("RES_RIMPRESORA", "", Uid, Estacion, True, "?IMPRESORA=" & DataGridView1.Rows(DataGridView1.CurrentRow.Index).Cells(0).Value)
+        Dim Resultado As String = EjecutaNetScript("RES_RIMPRESORA", "", Uid, Estacion, True, "?IMPRESORA=" & DataGridView1.Rows(DataGridView1.CurrentRow.Index).Cells(0).Value)
+        If Resultado IsNot Nothing AndAlso Resultado.StartsWith("Error: ") Then MessageBox.Show(Resultado, "Error", MessageBoxButtons.OK, MessageBoxIcon.Error)
         PreparaGrid()
     End Sub
 
@@ -154,8 +156,9 @@ Public Class MainClass
             Console.WriteLine(ST.RunAssembly(Row.Rows(0).Item("codigo").ToString(), Procedimiento, CDate(Row.Rows(0).Item("usufecha").ToString()), Referencias, Uid, Estacion, AppPath, ConnectionString, CompileOnMemory, MyParameters, Nothing, "", scriptsConnectionString))
             Return ST.getReturnValue()
         Catch ex As Exception
-            ' Failures come back as text instead of an exception, and the button handlers ignore
-            ' the return value.
+            ' Failures are logged and come back as text instead of an exception; the add and edit
+            ' handlers show that text.
+            logErrorFile("Error: " & ex.ToString())
             Return "Error: " & ex.Message & vbCrLf & vbCrLf & "Verifique que cuenta con la versión correcta de SQLCloud"
         End Try
 
