@@ -7,10 +7,11 @@ Partial Public Class MainClass
 
         Dim DYCancela As Double
         Dim PRCancela As Decimal
-        Dim TotPro As Integer
+        Dim TotPro As Decimal
         Dim cmd As System.Data.DataTable
         Dim dC, tQ, UNIDOS As System.Data.DataTable
         Dim nProp As Double
+        Dim noReferen As Object
 
         Dim Varia As String = ""
 
@@ -54,7 +55,8 @@ Partial Public Class MainClass
         sql.AddField("OCUPADO", 0)
         sql.AddField("TIPO_DOC", "PE")
         sql.AddField("serieDocumento", 0)
-        sql.AddField("NO_REFEREN", TraeSiguiente("ventapendiente"))
+        noReferen = TraeSiguiente("ventapendiente")
+        sql.AddField("NO_REFEREN", noReferen)
         sql.AddField("F_EMISION", Now)
         sql.AddField("F_VENC", Now)
         sql.AddField("CLIENTE", "SYS")
@@ -89,7 +91,7 @@ Partial Public Class MainClass
         sql.AddField("COBRANZA", 0)
         sql.AddField("USUARIO", Uid)
         sql.AddField("USUFECHA", Now)
-        sql.AddField("USUHORA", Format(Now, "hh:mm:ss"))
+        sql.AddField("USUHORA", Format(Now, "HH:mm:ss"))
         sql.AddField("AUTO", 1)
         sql.AddField("Relacion", 0)
         sql.AddField("PEDCLI", "")
@@ -145,7 +147,7 @@ Partial Public Class MainClass
         sql.AddField("propina", nProp)
         sql.Exec()
         nVenta = 0
-        tQ = sql.SQLTable("SELECT MAX(VENTA) As ID FROM ventas")
+        tQ = sql.SQLTable("SELECT MAX(VENTA) As ID FROM ventas WHERE TIPO_DOC = 'PE' AND NO_REFEREN = '" & Replace("" & noReferen, "'", "''") & "' AND estacion = '" & Replace("" & Estacion, "'", "''") & "'")
         nVenta = tQ.Rows(0)("ID")
 
         '' Carga la venta pendiente con la cuenta del comensal
@@ -209,7 +211,7 @@ Partial Public Class MainClass
             sql.AddField("PARTIDA", 0)
             sql.AddField("Usuario", Uid)
             sql.AddField("UsuFecha", Now)
-            sql.AddField("UsuHora", Format(Now, "hh:mm:ss"))
+            sql.AddField("UsuHora", Format(Now, "HH:mm:ss"))
             sql.AddField("ALMACEN", 1)
             sql.AddField("LISTA", 1)
             sql.AddField("Clave", "")
@@ -258,7 +260,7 @@ Partial Public Class MainClass
                 sql.AddField("PARTIDA", 0)
                 sql.AddField("Usuario", Uid)
                 sql.AddField("UsuFecha", Now)
-                sql.AddField("UsuHora", Format(Now, "hh:mm:ss"))
+                sql.AddField("UsuHora", Format(Now, "HH:mm:ss"))
                 sql.AddField("ALMACEN", 1)
                 sql.AddField("LISTA", 1)
                 sql.AddField("Clave", "")
@@ -294,7 +296,7 @@ Partial Public Class MainClass
         End If
 
 
-        sql.SQLExec("UPDATE ventas SET impuestos = totalImpuestos(), importe = totalImporte() WHERE venta = venta")
+        sql.SQLExec("UPDATE ventas SET impuestos = totalImpuestos(), importe = totalImporte() WHERE venta = " & nVenta)
 
 
     End Sub
@@ -366,7 +368,7 @@ Partial Public Class MainClass
                 txtPropina1.Text = dtMesas.Rows(0)("propina_porcentaje")
                 txtPropina2.Text = dtMesas.Rows(0)("propina_importe")
                 txtImpresora.Text = dtMesas.Rows(0)("impresora")
-                txtUnido.Text = dtMesas.Rows(0)("unionmesa").Trim
+                txtUnido.Text = ("" & dtMesas.Rows(0)("unionmesa")).Trim
                 txtMesero.Text = Uid & " M."
 
             End If
@@ -432,6 +434,7 @@ Partial Public Class MainClass
 
         Catch ex As Exception
             logErrorFile("Error Load: " & ex.ToString)
+            MyMessage("Error Load: " & ex.Message)
         End Try
 
     End Sub
