@@ -13,10 +13,10 @@ Partial Public Class MainClass
         Dim cUser As String
         Dim cPass As String
 
-        rstMesas = sql.SQLTable("SELECT * FROM r_mesas WHERE mesa = '" & Replace(Me.lblMesa.Text, "'", "''") & "' AND (mesero <> '' OR mesero IS NOT NULL)")
+        rstMesas = sql.SQLTable("SELECT * FROM r_mesas WHERE mesa = '" & Replace(Me.lblMesa.Text, "'", "''") & "'")
 
         Using rst As DataTable = sql.SQLTable("SELECT area, supervisor FROM usuarios WHERE usuario = '" & Replace(Uid, "'", "''") & "'")
-            If rstMesas.Rows(0)("mesero") = "" Then
+            If cNull(rstMesas.Rows(0)("mesero")) = "" Then
                 If UCase(cNull(rst.Rows(0)("area"))) <> "CAJEROS" Or gf.Val2(rst.Rows(0)("supervisor")) <> 1 Then
                     Dim strMesero As String = EjecutaNetScript("RES_VALIDAUSUARIO", "", Me.Uid, Me.Estacion, True, "?Titulo=Ingrese cuenta de Mesero?Mensaje=Datos del Mesero", Nothing)
 
@@ -177,11 +177,11 @@ Partial Public Class MainClass
                                            "AND r_menu.articulo = r_comandas.articulo " &
                                            "GROUP BY r_comandas.articulo, r_seleccioncomensal.notas")
 
-                    If rstAux3.Rows.Count > 0 Then
+                    If rstAux5.Rows.Count > 0 Then
                         cInstrucciones = cInstrucciones & vbNewLine & "Notas: " & vbNewLine
                     End If
 
-                    rstAux5 = sql.SQLTable("SELECT * FROM r_seleccioncomensal WHERE idcomanda2 = " & gf.Val2(aComandaIDS(cont)) & " OR id_comanda = " & gf.Val2(aComandaIDS(cont)) & " AND (seleccion <> '') ")
+                    rstAux5 = sql.SQLTable("SELECT * FROM r_seleccioncomensal WHERE (idcomanda2 = " & gf.Val2(aComandaIDS(cont)) & " OR id_comanda = " & gf.Val2(aComandaIDS(cont)) & ") AND (seleccion <> '') ")
 
                     For Each rstSelect As DataRow In rstAux5.Rows
                         Nota = ""
@@ -209,6 +209,7 @@ Partial Public Class MainClass
             MyMessage(strMensaje)
         Catch ex As Exception
             logErrorFile("Error confirmarOperracion " & ex.ToString())
+            MyMessage("No se pudo confirmar la orden, verifique la impresora")
         End Try
     End Sub
     Public Sub imprimeComandaEnUnTicket(ByVal cCadenaParaImprimir As String, cIds As String, numeroDeIDs As Integer, cImpresora As String)
@@ -272,6 +273,8 @@ Partial Public Class MainClass
 
         If rst.Rows.Count() <> 0 Then
             rstImp = sql.SQLTable("SELECT * FROM r_impresoras WHERE impresora = '" & Replace(cNull(rst.Rows(0)("impresora")), "'", "''") & "'")
+        Else
+            Exit Sub
         End If
 
         cInstrucciones = ""
