@@ -132,6 +132,13 @@ Public Class Part166Tests
     End Sub
 
     <Fact>
+    Public Sub Closing_keeps_the_cents_of_the_prices_in_the_sale()
+        Db("INSERT INTO r_comandas (mesa, confirmado, confComandera, comensal, articulo, precio) VALUES ('9166', 1, 2, 1, 'P166-COLA', 25.5), ('9166', 1, 2, 1, 'P166-AGUA', 15.25)")
+        Run(Sub(w) Clic(w, "btnCerrar"), "Si", "No")
+        Assert.Equal(40.75D, CDec(Db("SELECT importe FROM ventas WHERE observ LIKE 'Mesa: 9166 %'").Rows(0)(0)))
+    End Sub
+
+    <Fact>
     Public Sub The_whole_bill_prints_on_the_stations_ticket_printer_with_the_tip()
         Comanda(1, "P166-COLA", 25)
         Comanda(2, "P166-AGUA", 15)

@@ -39,9 +39,9 @@ Partial Public Class MainClass
 
         sql.Exec()
 
-        ' The highest id is taken as the row just inserted, and is passed on as the comanda line
-        ' the options belong to.
-        dtData = sql.SQLTable("SELECT MAX(id) As ID FROM r_comandas")
+        ' The highest id among this table's rows is taken as the row just inserted, and is passed
+        ' on as the comanda line the options belong to.
+        dtData = sql.SQLTable("SELECT MAX(id) As ID FROM r_comandas WHERE mesa = '" & Replace(Mesa, "'", "''") & "'")
         nId = dtData.Rows(0)("ID")
 
         idPlatilloEnComandaSend = nId
