@@ -46,10 +46,26 @@ Public Class Part167Tests
                         vistos.Add(CDate(w.Controls("btnFecha1").Tag).ToString("yyyy-MM-dd"))
                         Clic(w, "btnCancelar")
                     End Sub)
-        Dim mes As New Date(Now.Year + 1, Now.Month Mod 12 + 1, 1)
+        Dim mes As Date = New Date(Now.Year, Now.Month, 1).AddMonths(1).AddYears(1)
         Assert.Equal("", r)
         Assert.Equal(mes.ToString("MMMM", Globalization.CultureInfo.GetCultureInfo("es-MX")).ToUpper, vistos(0).Split(" "c)(0).ToUpper)
-        Assert.Equal((Now.Year + 1).ToString, vistos(0).Split(" "c)(1))
+        Assert.Equal(mes.Year.ToString, vistos(0).Split(" "c)(1))
         Assert.Equal(mes.AddDays(-CInt(mes.DayOfWeek)).ToString("yyyy-MM-dd"), vistos(1))
+    End Sub
+
+    <Fact>
+    Public Sub The_month_buttons_change_the_year_between_December_and_January()
+        Dim vistos As New List(Of String)
+        Run(Sub(w)
+                w.Controls("lblYear").Text = "2026"
+                w.Controls("lblMonth").Text = "Diciembre"
+                w.Controls("lblMonth").Tag = 12
+                Clic(w, "btnMesMas")
+                vistos.Add(w.Controls("lblMonth").Text & " " & w.Controls("lblYear").Text & " " & CDate(w.Controls("btnFecha6").Tag).ToString("yyyy-MM-dd"))
+                Clic(w, "btnMesMenos")
+                vistos.Add(w.Controls("lblMonth").Text & " " & w.Controls("lblYear").Text)
+                Clic(w, "btnCancelar")
+            End Sub)
+        Assert.Equal({"Enero 2027 2027-01-01", "Diciembre 2026"}, vistos)
     End Sub
 End Class

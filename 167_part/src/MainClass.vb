@@ -56,17 +56,19 @@ Public Class MainClass
                 CalculaCalendario(gf.Val2(lblYear.Text), gf.Val2(lblMonth.Tag))
 
             Case "btnMesMas"
-                ' The year label is left unchanged when the month wraps between Diciembre and
+                ' The year label moves on when the month wraps between Diciembre and
                 ' Enero.
                 lblMonth.Text = mesAnteriorSiguiente(lblMonth.Text, 1)
                 ' mesEnNumero matches case-sensitively against the mixed-case names that
                 ' mesAnteriorSiguiente returns.
                 lblMonth.Tag = mesEnNumero(lblMonth.Text)
+                If gf.Val2(lblMonth.Tag) = 1 Then lblYear.Text = gf.Val2(lblYear.Text) + 1
                 CalculaCalendario(gf.Val2(lblYear.Text), gf.Val2(lblMonth.Tag))
 
             Case "btnMesMenos"
                 lblMonth.Text = mesAnteriorSiguiente(lblMonth.Text, -1)
                 lblMonth.Tag = mesEnNumero(lblMonth.Text)
+                If gf.Val2(lblMonth.Tag) = 12 Then lblYear.Text = gf.Val2(lblYear.Text) - 1
                 CalculaCalendario(gf.Val2(lblYear.Text), gf.Val2(lblMonth.Tag))
 
             Case "btnCancelar"
@@ -143,6 +145,7 @@ Public Class MainClass
                 Me.Controls("btnFecha" & i).Text = tempDate.ToString("dd-MMM")
                 Me.Controls("btnFecha" & i).Tag = tempDate
                 If tempDate.Month <> nMonth Then
+                    Me.Controls("btnFecha" & i).ForeColor = SystemColors.ControlText
                     Me.Controls("btnFecha" & i).BackColor = Color.FromArgb(223, 230, 233)
                 Else
                     Me.Controls("btnFecha" & i).ForeColor = Color.FromArgb(255, 255, 255)
@@ -392,6 +395,9 @@ Public Class MainClass
                         cPar = ""
                     End If
                 End If
+            Else
+                continuar = False
+                cPar = ""
             End If
         Loop
 
@@ -412,7 +418,7 @@ Public Class MainClass
     Public Function Val3(ByVal s As Object) As Integer
         '---------------------------------------------------------------------------------
         Try
-            Val3 = Int32.Parse(Val(s))
+            Val3 = Int32.Parse(Fix(Val(s)))
         Catch ex As Exception
             MsgBox(ex.ToString)
             Val3 = 0
