@@ -181,6 +181,8 @@ Public Class MainClass
 
         Catch x As Exception
             PruebaConexion = False
+        Finally
+            cn.Dispose()
         End Try
 
     End Function
@@ -323,7 +325,7 @@ Public Class MainClass
     Sub GuardaDatos(Optional bCerrar As Boolean = False)
 
         'Valida que sí se esté definiendo una fecha de respaldo para evitar que el usuario ponga respaldos
-        If Not ValidaDatos(False) Then 'Si no se validó entonces no respaldar
+        If Not ValidaDatos(True) Then 'Si no se validó entonces no respaldar
             Return
         End If
 
@@ -434,7 +436,10 @@ Public Class MainClass
 
     Sub Ejecutarinmediato()
         ' Guardar la nueva tarea
-        EjecutaNetScript("respaldoaut", "", Uid, Estacion, True, "?respaldoManual=Si")
+        Dim sRes As String = EjecutaNetScript("respaldoaut", "", Uid, Estacion, True, "?respaldoManual=Si")
+        If sRes IsNot Nothing AndAlso sRes.StartsWith("Error: ") Then
+            MsgBox(sRes)
+        End If
 
     End Sub
     Public Function EjecutaNetScript(ByVal Procedimiento As String, ByVal Referencias As String, ByVal Uid As String, _
