@@ -101,7 +101,9 @@ Public Class MainClass
                 'en el mismo porceteje del formulario
                 Tamaño = ctrl.Font.Size + ((porWidth * 0.8 * ctrl.Font.Size) / 100)
                 'Finalmente se asigna el tamaño de letra al control 
+                Dim fuenteAnterior As Font = ctrl.Font
                 ctrl.Font = New Font(ctrl.Font.FontFamily, Tamaño, ctrl.Font.Style)
+                If fuenteAnterior IsNot Formulario.Font Then fuenteAnterior.Dispose()
             Next
         End If
     End Sub
@@ -210,9 +212,11 @@ Public Class MainClass
     End Function
     Private Sub Guarda()
         Dim msg As String
+        Dim dtAnterior As DataTable = Nothing
         Try
             ' The table is kept to one row: the old row is removed before the new one is inserted,
             ' and cargaDatos reads only row 0.
+            dtAnterior = sql.SQLTable("SELECT * FROM jsonCaracteres")
             sql.SQLExec("DELETE FROM jsonCaracteres")
             sql.Reset()
             sql.CreateInsert("jsonCaracteres")
@@ -232,16 +236,39 @@ Public Class MainClass
             ' and the window stays open for another try.
             If msg <> "Ok." Then
                 logErrorFile("Error al guardar: " & msg)
+                restauraDatos(dtAnterior)
                 EjecutaNetScript("MENSAJE", "", uid, Estacion, True, "?Mensaje=Error al guardar: " & msg & "?Imagen=1?Titulo=FenriBex POS")
                 Return
             End If
             Me.Close()
         Catch ex As Exception
-            ' An exception is only logged; no message is shown and the window stays open.
+            ' An exception is logged and the previous row put back; no message is shown and the window stays open.
             logErrorFile("Error al guardar: " & ex.ToString)
+            restauraDatos(dtAnterior)
         End Try
 
 
+    End Sub
+
+    Private Sub restauraDatos(dt As DataTable)
+        If dt Is Nothing Then Return
+        Try
+            For Each row As DataRow In dt.Rows
+                sql.Reset()
+                sql.CreateInsert("jsonCaracteres")
+                For Each col As DataColumn In dt.Columns
+                    If IsDBNull(row(col)) Then Continue For
+                    If TypeOf row(col) Is DateTime Then
+                        sql.AddField(col.ColumnName, CDate(row(col)).ToString("yyyyMMdd"))
+                    Else
+                        sql.AddField(col.ColumnName, row(col).ToString())
+                    End If
+                Next
+                logErrorFile(sql.Exec())
+            Next
+        Catch ex As Exception
+            logErrorFile("Error al restaurar: " & ex.ToString)
+        End Try
     End Sub
 
     Private Sub ValidaTabla()
@@ -348,7 +375,7 @@ Public Class MainClass
             ' Quotes in the script name are doubled so the name stays inside its SQL literal.
             Dim dtFormato As DataTable = gf.SQLTable("SELECT codigo, usufecha, referencias FROM formatosdelta WHERE formato = '" & Replace(Procedimiento, "'", "''") & "'", scriptsConnectionString)
             ' With no matching script, nothing is shown and "" is returned.
-            If dtFormato Is Nothing Or dtFormato.Rows.Count = 0 Then
+            If dtFormato Is Nothing OrElse dtFormato.Rows.Count = 0 Then
                 Return ""
             End If
             If Referencias <> "" Then
