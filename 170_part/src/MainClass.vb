@@ -538,9 +538,9 @@ Public Class MainClass
                 Return 1
             End If
         Catch ex As Exception
-            ' Any exception, including a failed read of consec, yields version 0 instead of
-            ' raising.
-            Return 0
+            ' Any exception, including a failed read of consec, is raised to the caller, so no
+            ' version is returned.
+            Throw
         End Try
     End Function
     ''' <summary>
