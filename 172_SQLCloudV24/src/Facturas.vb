@@ -33,8 +33,7 @@ Public Class Facturas
 
 
     Public Sub insertOrUpdate()
-        ' Table is reset to FacturasNew here, because obtenerCancelaciones may have pointed this
-        ' instance at CancelacionesNew.
+        ' Table is set to FacturasNew here before the read.
         Table = tableClient.GetTableReference("FacturasNew")
 
         ' This is a read followed by a separate write, not one atomic upsert.
@@ -57,8 +56,7 @@ Public Class Facturas
         Dim query As TableOperation = TableOperation.Retrieve(Of Facturas)(Me.PartitionKey, Me.RowKey)
         Dim results As TableResult = Table.Execute(query)
         If results.Result IsNot Nothing Then
-            ' Only these nine properties are copied. PAC, importe, impuesto, total, moneda and
-            ' tipoDeCambio keep whatever this instance already held.
+            ' All stored properties are copied.
             Me.Correo = DirectCast(results.Result, Facturas).Correo
             Me.Folio = DirectCast(results.Result, Facturas).Folio
             Me.Serie = DirectCast(results.Result, Facturas).Serie
@@ -68,6 +66,12 @@ Public Class Facturas
             Me.Estado = DirectCast(results.Result, Facturas).Estado
             Me.tipo = DirectCast(results.Result, Facturas).tipo
             Me.correoenviado = DirectCast(results.Result, Facturas).correoenviado
+            Me.PAC = DirectCast(results.Result, Facturas).PAC
+            Me.importe = DirectCast(results.Result, Facturas).importe
+            Me.impuesto = DirectCast(results.Result, Facturas).impuesto
+            Me.total = DirectCast(results.Result, Facturas).total
+            Me.moneda = DirectCast(results.Result, Facturas).moneda
+            Me.tipoDeCambio = DirectCast(results.Result, Facturas).tipoDeCambio
 
             ' Mensaje is the only signal of whether the row was found; no exception is thrown on a
             ' miss.
@@ -144,9 +148,9 @@ Public Class Facturas
             continuationToken = Facturas.DeserializeToken(ContinuationString)
         End If
         Dim segment As TableQuerySegment(Of Facturas)
-        ' A Nothing query reads every row of the table.
+        ' A query without a filter reads every row of the table.
         If String.IsNullOrEmpty(filtro) Then
-            segment = Table.ExecuteQuerySegmented(Of Facturas)(Nothing, continuationToken)
+            segment = Table.ExecuteQuerySegmented(Of Facturas)(New TableQuery(Of Facturas)(), continuationToken)
         Else
             segment = Table.ExecuteQuerySegmented(Of Facturas)(sTable, continuationToken)
         End If
@@ -156,20 +160,20 @@ Public Class Facturas
             salida &= "<factura"
             ' The ampersand must be replaced first, or the entities added by the later
             ' replacements would be escaped again.
-            salida &= " PartitionKey='" & (If(update.PartitionKey, "")).Replace("&", "&amp;").Replace("<", "&lt;").Replace(">", "&gt;").Replace("\", "&quot;").Replace("'", "&apos;") & "'"
+            salida &= " PartitionKey='" & (If(update.PartitionKey, "")).Replace("&", "&amp;").Replace("<", "&lt;").Replace(">", "&gt;").Replace("""", "&quot;").Replace("'", "&apos;") & "'"
             salida &= " RowKey='" & update.RowKey & "'"
             salida &= " Timestamp='" & update.Timestamp.ToString("yyyy-MM-ddTHH:mm:ss.fffffffZ") & "'"
-            salida &= " Correo='" & (If(update.Correo, "")).Replace("&", "&amp;").Replace("<", "&lt;").Replace(">", "&gt;").Replace("\", "&quot;").Replace("'", "&apos;") & "'"
-            salida &= " serie='" & (If(update.Serie, "")).Replace("&", "&amp;").Replace("<", "&lt;").Replace(">", "&gt;").Replace("\", "&quot;").Replace("'", "&apos;") & "'"
-            salida &= " folio='" & update.Folio & "'"
-            salida &= " rfcReceptor='" & (If(update.rfcReceptor, "")).Replace("&", "&amp;").Replace("<", "&lt;").Replace(">", "&gt;").Replace("\", "&quot;").Replace("'", "&apos;") & "'"
-            salida &= " nombreReceptor='" & (If(update.NombreReceptor, "")).Replace("&", "&amp;").Replace("<", "&lt;").Replace(">", "&gt;").Replace("\", "&quot;").Replace("'", "&apos;") & "'"
+            salida &= " Correo='" & (If(update.Correo, "")).Replace("&", "&amp;").Replace("<", "&lt;").Replace(">", "&gt;").Replace("""", "&quot;").Replace("'", "&apos;") & "'"
+            salida &= " serie='" & (If(update.Serie, "")).Replace("&", "&amp;").Replace("<", "&lt;").Replace(">", "&gt;").Replace("""", "&quot;").Replace("'", "&apos;") & "'"
+            salida &= " folio='" & (If(update.Folio, "")).Replace("&", "&amp;").Replace("<", "&lt;").Replace(">", "&gt;").Replace("""", "&quot;").Replace("'", "&apos;") & "'"
+            salida &= " rfcReceptor='" & (If(update.rfcReceptor, "")).Replace("&", "&amp;").Replace("<", "&lt;").Replace(">", "&gt;").Replace("""", "&quot;").Replace("'", "&apos;") & "'"
+            salida &= " nombreReceptor='" & (If(update.NombreReceptor, "")).Replace("&", "&amp;").Replace("<", "&lt;").Replace(">", "&gt;").Replace("""", "&quot;").Replace("'", "&apos;") & "'"
 
 
-            salida &= " fechaTimbrado='" & (If(update.fechaTimbrado, "")).Replace("&", "&amp;").Replace("<", "&lt;").Replace(">", "&gt;").Replace("\", "&quot;").Replace("'", "&apos;") & "'"
+            salida &= " fechaTimbrado='" & (If(update.fechaTimbrado, "")).Replace("&", "&amp;").Replace("<", "&lt;").Replace(">", "&gt;").Replace("""", "&quot;").Replace("'", "&apos;") & "'"
 
-            salida &= " PAC='" & update.PAC & "'"
-            salida &= " tipo='" & update.tipo & "'"
+            salida &= " PAC='" & (If(update.PAC, "")).Replace("&", "&amp;").Replace("<", "&lt;").Replace(">", "&gt;").Replace("""", "&quot;").Replace("'", "&apos;") & "'"
+            salida &= " tipo='" & (If(update.tipo, "")).Replace("&", "&amp;").Replace("<", "&lt;").Replace(">", "&gt;").Replace("""", "&quot;").Replace("'", "&apos;") & "'"
             salida &= " />" & vbCrLf
 
         Next
@@ -214,7 +218,7 @@ Public Class Facturas
         End If
         Dim segment As TableQuerySegment(Of Facturas)
         If String.IsNullOrEmpty(filtro) Then
-            segment = Table.ExecuteQuerySegmented(Of Facturas)(Nothing, continuationToken)
+            segment = Table.ExecuteQuerySegmented(Of Facturas)(New TableQuery(Of Facturas)(), continuationToken)
         Else
             segment = Table.ExecuteQuerySegmented(Of Facturas)(sTable, continuationToken)
         End If
@@ -222,7 +226,7 @@ Public Class Facturas
         continuationToken = segment.ContinuationToken
         For Each update As Facturas In segment.Results
             salida &= "<factura"
-            salida &= " PartitionKey='" & update.PartitionKey & "'"
+            salida &= " PartitionKey='" & (If(update.PartitionKey, "")).Replace("&", "&amp;").Replace("<", "&lt;").Replace(">", "&gt;").Replace("""", "&quot;").Replace("'", "&apos;") & "'"
             salida &= " RowKey='" & update.RowKey & "'"
             salida &= " Timestamp='" & update.Timestamp.ToString("yyyy-MM-ddTHH:mm:ss.fffffffZ") & "'"
 
@@ -246,8 +250,8 @@ Public Class Facturas
     End Function
 
     ''' <summary>
-    ''' This leaves Table pointing at CancelacionesNew, so later insertar, update or obtenerFactura
-    ''' calls on this instance use that table until insertOrUpdate resets it.
+    ''' Reads CancelacionesNew through a local table reference; the Table field of this instance
+    ''' keeps pointing at its own table.
     ''' </summary>
     Public Function obtenerCancelaciones(filtro As String, ContinuationString As String) As String
 
@@ -255,7 +259,7 @@ Public Class Facturas
         Dim tableClient = storageAccount.CreateCloudTableClient()
 
         ' Retrieve a reference to the table.
-        Table = tableClient.GetTableReference("CancelacionesNew")
+        Dim Table As CloudTable = tableClient.GetTableReference("CancelacionesNew")
         Dim sTable As TableQuery(Of Facturas)
         sTable = New TableQuery(Of Facturas)().Where(filtro)
         Dim contador As Integer = 0
@@ -274,7 +278,7 @@ Public Class Facturas
         continuationToken = segment.ContinuationToken
         For Each update As Facturas In segment.Results
             salida &= "<cancelacion"
-            salida &= " PartitionKey='" & update.PartitionKey & "'"
+            salida &= " PartitionKey='" & (If(update.PartitionKey, "")).Replace("&", "&amp;").Replace("<", "&lt;").Replace(">", "&gt;").Replace("""", "&quot;").Replace("'", "&apos;") & "'"
             salida &= " RowKey='" & update.RowKey & "'"
             salida &= " Timestamp='" & update.Timestamp.ToString("yyyy-MM-ddTHH:mm:ss.fffffffZ") & "'"
             salida &= " />" & vbCrLf
