@@ -104,6 +104,8 @@ Public Class Facturasporfecha : Inherits TableEntity
             Me.Correo = CType(retrievedResult.Result, Facturasporfecha).Correo
             Me.Folio = CType(retrievedResult.Result, Facturasporfecha).Folio
             Me.Serie = CType(retrievedResult.Result, Facturasporfecha).Serie
+            Me.rfcEmisor = CType(retrievedResult.Result, Facturasporfecha).rfcEmisor
+            Me.NombreEmisor = CType(retrievedResult.Result, Facturasporfecha).NombreEmisor
             Me.rfcReceptor = CType(retrievedResult.Result, Facturasporfecha).rfcReceptor
             Me.NombreReceptor = CType(retrievedResult.Result, Facturasporfecha).NombreReceptor
             Me.fechaTimbrado = CType(retrievedResult.Result, Facturasporfecha).fechaTimbrado
@@ -177,7 +179,7 @@ Public Class Facturasporfecha : Inherits TableEntity
         End If
         Dim queryResult As TableQuerySegment(Of Facturasporfecha)
         If String.IsNullOrEmpty(filtro) Then
-            queryResult = Me.Table.ExecuteQuerySegmented(Of Facturasporfecha)(Nothing, token)
+            queryResult = Me.Table.ExecuteQuerySegmented(Of Facturasporfecha)(New TableQuery(Of Facturasporfecha)(), token)
         Else
             queryResult = Me.Table.ExecuteQuerySegmented(Of Facturasporfecha)(peticion, token)
         End If
@@ -239,7 +241,7 @@ Public Class Facturasporfecha : Inherits TableEntity
         End If
         Dim queryResult As TableQuerySegment(Of Facturasporfecha)
         If String.IsNullOrEmpty(filtro) Then
-            queryResult = Me.Table.ExecuteQuerySegmented(Of Facturasporfecha)(Nothing, token)
+            queryResult = Me.Table.ExecuteQuerySegmented(Of Facturasporfecha)(New TableQuery(Of Facturasporfecha)(), token)
         Else
             queryResult = Me.Table.ExecuteQuerySegmented(Of Facturasporfecha)(peticion, token)
         End If
@@ -271,7 +273,7 @@ Public Class Facturasporfecha : Inherits TableEntity
     ''' </summary>
     Public Function obtenerCancelaciones(ByVal filtro As String, ByVal ContinuationString As String) As String
         Dim cliente As CloudTableClient = storageAccount.CreateCloudTableClient()
-        Me.Table = cliente.GetTableReference("CancelacionesNew")
+        Dim tabla As CloudTable = cliente.GetTableReference("CancelacionesNew")
         Dim peticion As New TableQuery(Of Facturasporfecha)
         peticion = peticion.Where(filtro)
         Dim contador As Integer = 0
@@ -282,7 +284,7 @@ Public Class Facturasporfecha : Inherits TableEntity
             token = DeserializeToken(ContinuationString)
         End If
         Dim queryResult As TableQuerySegment(Of Facturasporfecha)
-        queryResult = Me.Table.ExecuteQuerySegmented(Of Facturasporfecha)(peticion, token)
+        queryResult = tabla.ExecuteQuerySegmented(Of Facturasporfecha)(peticion, token)
         token = queryResult.ContinuationToken
         For Each entidad As Facturasporfecha In queryResult.Results
             xml += "<cancelacion"
