@@ -223,12 +223,13 @@ Public Class Certificado
     Public x509 As X509Certificate2 = New X509Certificate2
     Public CertificadoBase64 As String
     ''' <summary>
-    ''' Invalid Base64 is caught and returned as "Error: ...". This path leaves
-    ''' CertificadoBase64 unchanged.
+    ''' Invalid Base64 is caught and returned as "Error: ...". On success this path also
+    ''' sets CertificadoBase64 from the imported certificate.
     ''' </summary>
     Public Function leerDeBase64(sBase64 As String)
         Try
             x509.Import(Convert.FromBase64String(sBase64))
+            CertificadoBase64 = System.Convert.ToBase64String(x509.GetRawCertData())
             Return "Ok."
         Catch ex As Exception
             Return "Error: " & ex.Message
@@ -242,8 +243,9 @@ Public Class Certificado
 
         Dim vCertificate As FileStream = New FileStream(fileName, FileMode.Open, FileAccess.Read)
         Dim fLength As Integer = CInt(Fix(vCertificate.Length))
-        Dim n() As Byte = New Byte(fLength) {}
+        Dim n() As Byte = New Byte(fLength - 1) {}
         fLength = vCertificate.Read(n, 0, fLength)
+        ReDim Preserve n(fLength - 1)
         vCertificate.Close()
         Try
             x509.Import(n)
