@@ -23,7 +23,7 @@ Partial Public Class SQLCloud
 
         End If
 
-        Dim s As String = "PartitionKey eq '" + rfcFacturacion().Trim.ToUpper() + "' and RowKey gt '" + RowKey + "'"
+        Dim s As String = "PartitionKey eq '" + rfcFacturacion().Trim.ToUpper() + "' and RowKey gt '" + RowKey.Replace("'", "''") + "'"
 
         Try
             Dim l As New descargaFactura
@@ -125,7 +125,7 @@ Partial Public Class SQLCloud
 
             Dim myClient As WebClient = New WebClient
             Dim STORAGE As String = storageName(getAccount())
-            Dim url As String = "https://" + STORAGE + ".blob.core.windows.net/pedidos-" + getAccount().ToLower + "/" + getAccount().ToLower + "-" + Guid + ".xml"
+            Dim url As String = "https://" + STORAGE + ".blob.core.windows.net/pedidos-" + getAccount().Trim.ToLower + "/pedido-" + Guid.Trim.ToLower + ".xml"
             Return myClient.DownloadString(url)
 
         Catch ex As Exception
@@ -448,7 +448,7 @@ Partial Public Class SQLCloud
             s += "<pago>" + vbCrLf
             s += "   <cuenta>" + r.PartitionKey + "</cuenta>" + vbCrLf
             s += "   <guid>" + r.RowKey + "</guid>" + vbCrLf
-            s += "   <descripcion>" + r.descripcion + "</descripcion>" + vbCrLf
+            s += "   <descripcion>" + System.Security.SecurityElement.Escape(r.descripcion) + "</descripcion>" + vbCrLf
             s += "   <fecha>" + r.fecha + "</fecha>" + vbCrLf
             s += "   <hora>" + r.hora + "</hora>" + vbCrLf
             s += "   <importe>" + r.importe + "</importe>" + vbCrLf
@@ -490,7 +490,7 @@ Partial Public Class SQLCloud
 
     Function insertPOSString(ByVal guid As String, ByVal xmlVenta As String) As String
         Dim p As New POS
-        Return p.insertarPOSString("ventas-" + getAccount.Trim.ToLower, getAccount.Trim.Replace("&", "0-0") + "-" + guid.ToString.Trim.ToLower + "33.xml", xmlVenta)
+        Return p.insertarPOSString("ventas-" + getAccount.Trim.ToLower, getAccount.ToLower.Trim.Replace("&", "0-0") + "-" + guid.ToString.Trim.ToLower + "33.xml", xmlVenta)
     End Function
 
     Function getPOSString(ByVal guid As String) As String
@@ -522,7 +522,7 @@ Partial Public Class SQLCloud
         Dim rfc_facturacion As String = rfcFacturacion()
 
         Console.WriteLine("PartitionKey eq '" & rfc_facturacion & "' and RowKey eq '" + guid + "'")
-        Dim data As String = pedidos.obtenerventas("PartitionKey eq '" & rfc_facturacion & "' and RowKey eq '" + guid + "'", "")
+        Dim data As String = pedidos.obtenerventas("PartitionKey eq '" & rfc_facturacion & "' and RowKey eq '" + guid.Replace("'", "''") + "'", "")
 
         If data.IndexOf("Error:") >= 0 Then
 
@@ -572,12 +572,12 @@ Partial Public Class SQLCloud
         Try
             Dim xml As New StringBuilder
             xml.AppendLine("<sqlcloud>")
-            xml.AppendLine("<account>" + getAccount() + "</account>")
+            xml.AppendLine("<account>" + System.Security.SecurityElement.Escape(getAccount()) + "</account>")
             xml.AppendLine("<AccessWebMi>" & AccessWebMi & "</AccessWebMi>")
             xml.AppendLine("<AccessWebMiAdmin>" & AccessWebMiAdmin & "</AccessWebMiAdmin>")
-            xml.AppendLine("<rfc>" + rfc + "</rfc>")
+            xml.AppendLine("<rfc>" + System.Security.SecurityElement.Escape(rfc) + "</rfc>")
             xml.AppendLine("<AccessGranted>" & AccessGranted & "</AccessGranted>")
-            xml.AppendLine("<url>" + m_url + "</url>")
+            xml.AppendLine("<url>" + System.Security.SecurityElement.Escape(m_url) + "</url>")
             xml.AppendLine("<ServidorCassandra>" + ServidorCassandra + "</ServidorCassandra>")
             xml.AppendLine("<servidorAzure>" + servidorAzure + "</servidorAzure>")
             xml.AppendLine("<POSServer>" + POSServer + "</POSServer>")
