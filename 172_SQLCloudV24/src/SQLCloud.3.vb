@@ -103,7 +103,12 @@ Partial Public Class SQLCloud
 
             ms.Position = 0
             Using zip As New GZipStream(ms, CompressionMode.Decompress)
-                zip.Read(buffer, 0, buffer.Length)
+                Dim totalRead As Integer = 0
+                Do While totalRead < buffer.Length
+                    Dim bytesRead As Integer = zip.Read(buffer, totalRead, buffer.Length - totalRead)
+                    If bytesRead = 0 Then Exit Do
+                    totalRead += bytesRead
+                Loop
             End Using
 
             Return System.Text.Encoding.Unicode.GetString(buffer, 0, buffer.Length)
