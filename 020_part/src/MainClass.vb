@@ -207,8 +207,8 @@ Public Class MainClass
             For Each col As DataColumn In rstDatos.Columns
                 iC = iC + 1
                 If iC = 1 Then Sx = Sx & "["
-                ' Numeric values are written unquoted. Everything else is quoted, with single
-                ' quotes escaped for the script literal.
+                ' Numeric values are written unquoted. Everything else is quoted, with \, single
+                ' quotes and line breaks escaped for the script literal.
                 If Not col.DataType.ToString = "System.Double" And
                    Not col.DataType.ToString = "System.Decimal" And
                    Not col.DataType.ToString = "System.Int32" Then
@@ -218,7 +218,7 @@ Public Class MainClass
                         Sx = Sx & "'" & Replace(If(IsDBNull(drw(col.ColumnName)), "", CDate(drw(col.ColumnName)).ToShortDateString), "'", "\'") & "'"
                     Else
                         If Not drw(col.ColumnName).ToString = "" Then
-                            Sx = Sx & "'" & Replace(drw(col.ColumnName).ToString, "'", "\'").ToString & "'"
+                            Sx = Sx & "'" & Replace(Replace(Replace(Replace(drw(col.ColumnName).ToString, "\", "\\"), "'", "\'"), vbCr, "\r"), vbLf, "\n").ToString & "'"
                         Else
                             Sx = Sx & "'" & drw(col.ColumnName).ToString & "'"
                         End If

@@ -160,7 +160,7 @@ Public Class MainClass
 				iCol += 1
 				If iCol = 1 Then sLinea &= "["
 				' Only Double, Decimal and Int32 values are written unquoted; every other type
-				' becomes a single-quoted string with apostrophes escaped.
+				' becomes a single-quoted string with \, apostrophes and line breaks escaped.
 				If column.DataType.ToString <> "System.Double" And column.DataType.ToString <> "System.Decimal" And column.DataType.ToString <> "System.Int32" Then
 					If column.DataType.ToString = "System.DateTime" Then
 						sLinea &= "'" & Replace(row(column.ColumnName).ToString, "'", "\'").ToString.Substring(0, 10) & "'"

@@ -273,9 +273,9 @@ Public Class MainClass
                             sRowData = sRowData & "'" & Replace(iReg(rstField.ColumnName).ToString(), "'", "\'").ToString.Substring(0, 10) & "'"
                         Else
                             If Not (iReg(rstField.ColumnName).ToString() = "") Then
-                                ' Single quotes are escaped because each value sits inside a
-                                ' single-quoted script string.
-                                sRowData = sRowData & "'" & Replace(Replace(iReg(rstField.ColumnName).ToString(), "\", "\\"), "'", "\'").ToString() & "'"
+                                ' \, single quotes and line breaks are escaped because each value
+                                ' sits inside a single-quoted script string.
+                                sRowData = sRowData & "'" & Replace(Replace(Replace(Replace(iReg(rstField.ColumnName).ToString(), "\", "\\"), "'", "\'"), vbCr, "\r"), vbLf, "\n").ToString() & "'"
                             Else
                                 sRowData = sRowData & "'" & iReg(rstField.ColumnName).ToString() & "'"
                             End If

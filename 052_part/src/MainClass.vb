@@ -194,7 +194,7 @@ Public Class MainClass
                         sRow &= "'" & Replace(dRow(ocol.ColumnName).ToString, "'", "\'").ToString.Substring(0, 10) & "'"
                     Else
                         If dRow(ocol.ColumnName).ToString <> "" Then
-                            sRow &= "'" & Replace(dRow(ocol.ColumnName).ToString, "'", "\'").ToString & "'"
+                            sRow &= "'" & Replace(Replace(Replace(Replace(dRow(ocol.ColumnName).ToString, "\", "\\"), "'", "\'"), vbCr, "\r"), vbLf, "\n").ToString & "'"
                         Else
                             sRow &= "'" & dRow(ocol.ColumnName).ToString & "'"
                         End If

@@ -213,9 +213,9 @@ Public Class MainClass
                         sData = sData & "'" & Replace(row.Item(column.ColumnName).ToString, "'", "\'").ToString.Substring(0, 10) & "'"
                     Else
                         If Not row.Item(column.ColumnName).ToString = "" Then
-                            ' Single quotes are escaped because each value sits inside a
-                            ' single-quoted literal.
-                            sData = sData & "'" & Replace(row.Item(column.ColumnName).ToString, "'", "\'").ToString & "'"
+                            ' \, single quotes and line breaks are escaped because each value
+                            ' sits inside a single-quoted literal.
+                            sData = sData & "'" & Replace(Replace(Replace(Replace(row.Item(column.ColumnName).ToString, "\", "\\"), "'", "\'"), vbCr, "\r"), vbLf, "\n").ToString & "'"
                         Else
                             sData = sData & "'" & row.Item(column.ColumnName).ToString & "'"
                         End If

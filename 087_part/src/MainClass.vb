@@ -243,10 +243,10 @@ Public Class MainClass
                     If column.DataType.ToString = "System.DateTime" Then
                         sRec = sRec & "'" & Replace(rowTablacfd_datos.Item(column.ColumnName).ToString, "'", "\'").ToString.Substring(0, 10) & "'"
                     Else
-                        ' Single quotes are backslash-escaped to keep the string literal intact.
-                        ' Empty and null values are written as ''.
+                        ' \, single quotes and line breaks are backslash-escaped to keep the
+                        ' string literal intact. Empty and null values are written as ''.
                         If Not rowTablacfd_datos.Item(column.ColumnName).ToString = "" Then
-                            sRec = sRec & "'" & Replace(rowTablacfd_datos.Item(column.ColumnName).ToString, "'", "\'").ToString & "'"
+                            sRec = sRec & "'" & Replace(Replace(Replace(Replace(rowTablacfd_datos.Item(column.ColumnName).ToString, "\", "\\"), "'", "\'"), vbCr, "\r"), vbLf, "\n").ToString & "'"
                         Else
                             sRec = sRec & "'" & rowTablacfd_datos.Item(column.ColumnName).ToString & "'"
                         End If

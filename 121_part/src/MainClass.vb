@@ -174,8 +174,8 @@ Public Class MainClass
                 If iFields = 1 Then
                     sRow += "["
                 End If
-                ' Numeric columns go in unquoted and all others single-quoted with embedded quotes
-                ' escaped, so the text parses as a JavaScript array literal.
+                ' Numeric columns go in unquoted and all others single-quoted with embedded \,
+                ' quotes and line breaks escaped, so the text parses as a JavaScript array literal.
                 If oColumn.DataType.ToString <> "System.Double" And oColumn.DataType.ToString <> "System.Decimal" And oColumn.DataType.ToString <> "System.Integer" Then
                     If oColumn.DataType.ToString = "System.DateTime" Then
                         ' Keeps the first 10 characters of the culture-formatted date to drop the
@@ -183,7 +183,7 @@ Public Class MainClass
                         sRow += "'" & Replace(oRow.Item(oColumn.ColumnName).ToString, "'", "\'").ToString.Substring(0, 10) & "'"
                     Else
                         If oRow(oColumn.ColumnName).ToString <> "" Then
-                            sRow += "'" & Replace(oRow.Item(oColumn.ColumnName).ToString, "'", "\'").ToString & "'"
+                            sRow += "'" & Replace(Replace(Replace(Replace(oRow.Item(oColumn.ColumnName).ToString, "\", "\\"), "'", "\'"), vbCr, "\r"), vbLf, "\n").ToString & "'"
                         Else
                             sRow += "'" & oRow(oColumn.ColumnName).ToString & "'"
                         End If

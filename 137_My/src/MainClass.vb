@@ -224,7 +224,8 @@ Public Class MainClass
                 If Contador2 = 1 Then
                     fila = fila & "["
                 End If
-                ' Types outside this list are written quoted, with single quotes escaped as \'.
+                ' Types outside this list are written quoted, with \, single quotes and line
+                ' breaks escaped.
                 ' Types in the list are written bare, as numbers.
                 If c.DataType.ToString <> "System.Double" And c.DataType.ToString <> "System.Decimal" And c.DataType.ToString <> "System.Int32" Then
                     If c.DataType.ToString = "System.DateTime" Then
@@ -232,7 +233,7 @@ Public Class MainClass
                         fila = fila & "'" & Replace(r(c.ColumnName).ToString, "'", "\'").ToString.Substring(0, 10) & "'"
                     Else
                         If r(c.ColumnName).ToString <> "" Then
-                            fila = fila & "'" & Replace(r(c.ColumnName).ToString, "'", "\'").ToString & "'"
+                            fila = fila & "'" & Replace(Replace(Replace(Replace(r(c.ColumnName).ToString, "\", "\\"), "'", "\'"), vbCr, "\r"), vbLf, "\n").ToString & "'"
                         Else
                             fila = fila & "'" & r(c.ColumnName).ToString & "'"
                         End If

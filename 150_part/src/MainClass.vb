@@ -204,14 +204,14 @@ Public Class MainClass
                 k = k + 1
                 If k = 1 Then cad1 &= "["
                 ' Double, Decimal and Int32 values are written unquoted. All other values are
-                ' quoted, with embedded single quotes escaped as \'.
+                ' quoted, with embedded \, single quotes and line breaks escaped.
                 If column.DataType.ToString <> "System.Double" And column.DataType.ToString <> "System.Decimal" And column.DataType.ToString <> "System.Int32" Then
                     If column.DataType.ToString = "System.DateTime" Then
                         ' Only the first 10 characters of a DateTime's text are kept.
                         cad1 &= "'" & Replace(row(column.ColumnName).ToString, "'", "\'").ToString.Substring(0, 10) & "'"
                     Else
                         If row(column.ColumnName).ToString <> "" Then
-                            cad1 &= "'" & Replace(row(column.ColumnName).ToString, "'", "\'").ToString & "'"
+                            cad1 &= "'" & Replace(Replace(Replace(Replace(row(column.ColumnName).ToString, "\", "\\"), "'", "\'"), vbCr, "\r"), vbLf, "\n").ToString & "'"
                         Else
                             cad1 &= "'" & row(column.ColumnName).ToString & "'"
                         End If
