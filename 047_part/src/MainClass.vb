@@ -218,8 +218,7 @@ Public Class MainClass
                         command.Parameters.Clear()
                         command.Parameters.AddWithValue("cliente", Cliente)
                         command.Parameters.AddWithValue("Usuario", sUsuario)
-                        ' "hh" is a 12-hour clock with no AM/PM marker.
-                        command.Parameters.AddWithValue("usuhora", Now.ToString("hh:mm:ss"))
+                        command.Parameters.AddWithValue("usuhora", Now.ToString("HH:mm:ss"))
                         command.Parameters.AddWithValue("usufecha", Now.Date.ToString("yyyyMMdd"))
                         command.Parameters.AddWithValue("correo", Correo)
                         command.ExecuteNonQuery()
