@@ -85,6 +85,11 @@ public class MainClass
             string text = "";
             DataTable dataTable = sql.SQLTable("SELECT * FROM terminales");
             int nVersion = TraeSiguiente("vMoneda");
+            if (nVersion == 0)
+            {
+                logFile("Error: no se pudo obtener la version de moneda");
+                return;
+            }
             // Every pending 'moneda' task, for all terminals, is stamped with this run's version
             // number. EnviaMoneda(int, DataRow) then selects and deletes tasks only by this
             // number, so tasks queued after this statement wait for the next run.

@@ -62,6 +62,10 @@ Public Class MainClass
             logFile("Buscando clientes a enviar")
 
             Dim nVersion As Integer = TraeSiguiente("vClientes")
+            If nVersion = 0 Then
+                logFile("Error: no se pudo obtener la version de clientes")
+                Return
+            End If
             ' Stamps every pending 'clientes' task with this run's version. Only rows carrying
             ' nVersion are read and later deleted for each terminal, so a task that arrives during
             ' the run with another tipo is not removed unsent, and tasks left behind by a failed
