@@ -172,7 +172,7 @@ Public Class UUIDS
 
         Dim Respuesta As TableQuerySegment(Of UUIDS)
         If String.IsNullOrEmpty(filtro) Then
-            Respuesta = Table.ExecuteQuerySegmented(Of UUIDS)(Nothing, Token, Nothing, Nothing)
+            Respuesta = Table.ExecuteQuerySegmented(Of UUIDS)(New TableQuery(Of UUIDS)(), Token, Nothing, Nothing)
         Else
 
             Respuesta = Table.ExecuteQuerySegmented(Of UUIDS)(consulta, Token, Nothing, Nothing)
@@ -183,20 +183,20 @@ Public Class UUIDS
         For Each UUID As UUIDS In Respuesta.Results
 
             xml += "<factura"
-            xml += " PartitionKey='" & If(UUID.PartitionKey, "").Replace("&", "&amp;").Replace("<", "&lt;").Replace(">", "&gt;").Replace("\", "&quot;").Replace("'", "&apos;") & "'"
+            xml += " PartitionKey='" & If(UUID.PartitionKey, "").Replace("&", "&amp;").Replace("<", "&lt;").Replace(">", "&gt;").Replace("""", "&quot;").Replace("'", "&apos;") & "'"
             xml += " RowKey='" & UUID.RowKey & "'"
-            xml += " rfc='" & If(UUID.rfc, "").Replace("&", "&amp;").Replace("<", "&lt;").Replace(">", "&gt;").Replace("\", "&quot;").Replace("'", "&apos;") & "'"
+            xml += " rfc='" & If(UUID.rfc, "").Replace("&", "&amp;").Replace("<", "&lt;").Replace(">", "&gt;").Replace("""", "&quot;").Replace("'", "&apos;") & "'"
             xml += " Timestamp='" & UUID.Timestamp.ToString("yyyy-MM-ddTHH:mm:ss.fffffffZ") & "'"
-            xml += " Correo='" & If(UUID.Correo, "").Replace("&", "&amp;").Replace("<", "&lt;").Replace(">", "&gt;").Replace("\", "&quot;").Replace("'", "&apos;") & "'"
-            xml += " serie='" & If(UUID.Serie, "").Replace("&", "&amp;").Replace("<", "&lt;").Replace(">", "&gt;").Replace("\", "&quot;").Replace("'", "&apos;") & "'"
+            xml += " Correo='" & If(UUID.Correo, "").Replace("&", "&amp;").Replace("<", "&lt;").Replace(">", "&gt;").Replace("""", "&quot;").Replace("'", "&apos;") & "'"
+            xml += " serie='" & If(UUID.Serie, "").Replace("&", "&amp;").Replace("<", "&lt;").Replace(">", "&gt;").Replace("""", "&quot;").Replace("'", "&apos;") & "'"
             xml += " folio='" & UUID.Folio & "'"
-            xml += " rfcReceptor='" & If(UUID.rfcReceptor, "").Replace("&", "&amp;").Replace("<", "&lt;").Replace(">", "&gt;").Replace("\", "&quot;").Replace("'", "&apos;") & "'"
-            xml += " nombreReceptor='" & If(UUID.NombreReceptor, "").Replace("&", "&amp;").Replace("<", "&lt;").Replace(">", "&gt;").Replace("\", "&quot;").Replace("'", "&apos;") & "'"
-            xml += " fechaTimbrado='" & If(UUID.fechaTimbrado, "").Replace("&", "&amp;").Replace("<", "&lt;").Replace(">", "&gt;").Replace("\", "&quot;").Replace("'", "&apos;") & "'"
-            xml += " estado='" & If(UUID.Estado, "").Replace("&", "&amp;").Replace("<", "&lt;").Replace(">", "&gt;").Replace("\", "&quot;").Replace("'", "&apos;") & "'"
-            xml += " total='" & If(UUID.Total, "").Replace("&", "&amp;").Replace("<", "&lt;").Replace(">", "&gt;").Replace("\", "&quot;").Replace("'", "&apos;") & "'"
-            xml += " tipoDeCambio='" & If(UUID.tipoDeCambio, "").Replace("&", "&amp;").Replace("<", "&lt;").Replace(">", "&gt;").Replace("\", "&quot;").Replace("'", "&apos;") & "'"
-            xml += " moneda='" & If(UUID.Moneda, "").Replace("&", "&amp;").Replace("<", "&lt;").Replace(">", "&gt;").Replace("\", "&quot;").Replace("'", "&apos;") & "'"
+            xml += " rfcReceptor='" & If(UUID.rfcReceptor, "").Replace("&", "&amp;").Replace("<", "&lt;").Replace(">", "&gt;").Replace("""", "&quot;").Replace("'", "&apos;") & "'"
+            xml += " nombreReceptor='" & If(UUID.NombreReceptor, "").Replace("&", "&amp;").Replace("<", "&lt;").Replace(">", "&gt;").Replace("""", "&quot;").Replace("'", "&apos;") & "'"
+            xml += " fechaTimbrado='" & If(UUID.fechaTimbrado, "").Replace("&", "&amp;").Replace("<", "&lt;").Replace(">", "&gt;").Replace("""", "&quot;").Replace("'", "&apos;") & "'"
+            xml += " estado='" & If(UUID.Estado, "").Replace("&", "&amp;").Replace("<", "&lt;").Replace(">", "&gt;").Replace("""", "&quot;").Replace("'", "&apos;") & "'"
+            xml += " total='" & If(UUID.Total, "").Replace("&", "&amp;").Replace("<", "&lt;").Replace(">", "&gt;").Replace("""", "&quot;").Replace("'", "&apos;") & "'"
+            xml += " tipoDeCambio='" & If(UUID.tipoDeCambio, "").Replace("&", "&amp;").Replace("<", "&lt;").Replace(">", "&gt;").Replace("""", "&quot;").Replace("'", "&apos;") & "'"
+            xml += " moneda='" & If(UUID.Moneda, "").Replace("&", "&amp;").Replace("<", "&lt;").Replace(">", "&gt;").Replace("""", "&quot;").Replace("'", "&apos;") & "'"
             xml += " PAC='" & UUID.PAC & "'"
             xml += " tipo='" & UUID.tipo & "'"
             xml += " />" & vbCrLf
@@ -233,7 +233,7 @@ Public Class UUIDS
 
         Dim Respuesta As TableQuerySegment(Of UUIDS)
         If String.IsNullOrEmpty(filtro) Then
-            Respuesta = Table.ExecuteQuerySegmented(Of UUIDS)(Nothing, Token, Nothing, Nothing)
+            Respuesta = Table.ExecuteQuerySegmented(Of UUIDS)(New TableQuery(Of UUIDS)(), Token, Nothing, Nothing)
         Else
 
             Respuesta = Table.ExecuteQuerySegmented(Of UUIDS)(consulta, Token, Nothing, Nothing)
@@ -267,7 +267,7 @@ Public Class UUIDS
     End Function
     Public Function obtenerCancelaciones(filtro As String, ContinuationString As String) As String
         Dim tableClient As CloudTableClient = storageAccount.CreateCloudTableClient()
-        Me.Table = tableClient.GetTableReference("Cancelaciones")
+        Dim Table As CloudTable = tableClient.GetTableReference("Cancelaciones")
 
         Dim consulta As TableQuery(Of UUIDS) = New TableQuery(Of UUIDS)().Where(filtro)
         Dim registros As Integer = 0

@@ -218,7 +218,7 @@ Public Class UUIDS33
 
         Dim quotes As TableQuerySegment(Of UUIDS33)
         If String.IsNullOrEmpty(filtro) Then
-            quotes = Table.ExecuteQuerySegmented(Of UUIDS33)(Nothing, continuationToken, Nothing, Nothing)
+            quotes = Table.ExecuteQuerySegmented(Of UUIDS33)(New TableQuery(Of UUIDS33)(), continuationToken, Nothing, Nothing)
         Else
             quotes = Table.ExecuteQuerySegmented(Of UUIDS33)(query, continuationToken, Nothing, Nothing)
         End If
@@ -289,7 +289,7 @@ Public Class UUIDS33
 
         Dim quotes As TableQuerySegment(Of UUIDS33)
         If String.IsNullOrEmpty(filtro) Then
-            quotes = Table.ExecuteQuerySegmented(Of UUIDS33)(Nothing, continuationToken, Nothing, Nothing)
+            quotes = Table.ExecuteQuerySegmented(Of UUIDS33)(New TableQuery(Of UUIDS33)(), continuationToken, Nothing, Nothing)
         Else
             quotes = Table.ExecuteQuerySegmented(Of UUIDS33)(query, continuationToken, Nothing, Nothing)
         End If
@@ -317,14 +317,13 @@ Public Class UUIDS33
     End Function
 
     ''' <summary>
-    ''' Reads the Cancelaciones table of the same account and maps its rows to UUIDS33. This leaves
-    ''' the Table field pointing at Cancelaciones, so later insertar, update or obtenerFactura on
-    ''' this instance act on that table until another query method resets it.
+    ''' Reads the Cancelaciones table of the same account through a local table reference and maps
+    ''' its rows to UUIDS33; the Table field keeps pointing at UUIDS33.
     ''' </summary>
     Public Function obtenerCancelaciones(filtro As String, ContinuationString As String) As String
         Dim tableClient As CloudTableClient
         tableClient = storageAccount.CreateCloudTableClient
-        Table = tableClient.GetTableReference("Cancelaciones")
+        Dim Table As CloudTable = tableClient.GetTableReference("Cancelaciones")
 
         Dim query As TableQuery(Of UUIDS33)
         query = New TableQuery(Of UUIDS33)().Where(filtro)

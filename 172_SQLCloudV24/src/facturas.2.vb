@@ -89,7 +89,7 @@ Public Class Facturas33
 
     Public Sub insertOrUpdate()
 
-        ' This resets Table because the listing methods repoint it to other tables. The read and
+        ' This sets Table to Facturas33 before the read. The read and
         ' the write are two separate calls: if another writer inserts the same keys between them,
         ' insertar fails with a conflict.
         Table = tableClient.GetTableReference("Facturas33")
@@ -189,7 +189,7 @@ Public Class Facturas33
         End If
         Dim tabla As TableQuerySegment(Of Facturas33)
         If String.IsNullOrEmpty(filtro) Then
-            tabla = Table.ExecuteQuerySegmented(Of Facturas33)(Nothing, token, Nothing, Nothing)
+            tabla = Table.ExecuteQuerySegmented(Of Facturas33)(New TableQuery(Of Facturas33)(), token, Nothing, Nothing)
         Else
             tabla = Table.ExecuteQuerySegmented(Of Facturas33)(rangeQuery, token, Nothing, Nothing)
         End If
@@ -200,16 +200,16 @@ Public Class Facturas33
             ' "&" is replaced first so the entities added by the later replacements are not
             ' escaped again. Values sit inside single quotes, which is why the apostrophe must
             ' become &apos;.
-            xml += " PartitionKey='" & (If(c.PartitionKey, "").Replace("&", "&amp;").Replace("<", "&lt;").Replace(">", "&gt;").Replace("\", "&quot;").Replace("'", "&apos;")) & "'"
+            xml += " PartitionKey='" & (If(c.PartitionKey, "").Replace("&", "&amp;").Replace("<", "&lt;").Replace(">", "&gt;").Replace("""", "&quot;").Replace("'", "&apos;")) & "'"
             xml += " RowKey='" & c.RowKey & "'"
             ' The Z is copied as text and is not computed from the offset.
             xml += " Timestamp='" & c.Timestamp.ToString("yyyy-MM-ddTHH:mm:ss.fffffffZ") & "'"
-            xml += " Correo='" & (If(c.Correo, "").Replace("&", "&amp;").Replace("<", "&lt;").Replace(">", "&gt;").Replace("\", "&quot;").Replace("'", "&apos;")) & "'"
-            xml += " serie='" & (If(c.Serie, "").Replace("&", "&amp;").Replace("<", "&lt;").Replace(">", "&gt;").Replace("\", "&quot;").Replace("'", "&apos;")) & "'"
+            xml += " Correo='" & (If(c.Correo, "").Replace("&", "&amp;").Replace("<", "&lt;").Replace(">", "&gt;").Replace("""", "&quot;").Replace("'", "&apos;")) & "'"
+            xml += " serie='" & (If(c.Serie, "").Replace("&", "&amp;").Replace("<", "&lt;").Replace(">", "&gt;").Replace("""", "&quot;").Replace("'", "&apos;")) & "'"
             xml += " folio='" & c.Folio & "'"
-            xml += " rfcReceptor='" & (If(c.rfcReceptor, "").Replace("&", "&amp;").Replace("<", "&lt;").Replace(">", "&gt;").Replace("\", "&quot;").Replace("'", "&apos;")) & "'"
-            xml += " nombreReceptor='" & (If(c.NombreReceptor, "").Replace("&", "&amp;").Replace("<", "&lt;").Replace(">", "&gt;").Replace("\", "&quot;").Replace("'", "&apos;")) & "'"
-            xml += " fechaTimbrado='" & (If(c.fechaTimbrado, "").Replace("&", "&amp;").Replace("<", "&lt;").Replace(">", "&gt;").Replace("\", "&quot;").Replace("'", "&apos;")) & "'"
+            xml += " rfcReceptor='" & (If(c.rfcReceptor, "").Replace("&", "&amp;").Replace("<", "&lt;").Replace(">", "&gt;").Replace("""", "&quot;").Replace("'", "&apos;")) & "'"
+            xml += " nombreReceptor='" & (If(c.NombreReceptor, "").Replace("&", "&amp;").Replace("<", "&lt;").Replace(">", "&gt;").Replace("""", "&quot;").Replace("'", "&apos;")) & "'"
+            xml += " fechaTimbrado='" & (If(c.fechaTimbrado, "").Replace("&", "&amp;").Replace("<", "&lt;").Replace(">", "&gt;").Replace("""", "&quot;").Replace("'", "&apos;")) & "'"
             xml += " PAC='" & c.PAC & "'"
             xml += " tipo='" & c.tipo & "'"
             xml += " />" + vbCrLf
@@ -234,9 +234,9 @@ Public Class Facturas33
     Public Function obtenerFacturas(filtro As String, ContinuationString As String) As String
 
         Dim tableClient As CloudTableClient = storageAccount.CreateCloudTableClient()
-        ' This repoints the instance's Table to FacturasNew for every later call on this instance.
+        ' FacturasNew is read through a local table; the instance's Table keeps its own table.
         ' Only the keys and the Timestamp are listed.
-        Table = tableClient.GetTableReference("FacturasNew")
+        Dim Table As CloudTable = tableClient.GetTableReference("FacturasNew")
         Dim rangeQuery As TableQuery(Of Facturas33) = New TableQuery(Of Facturas33)().Where(filtro)
 
         'Linea de codigo para hacer que 
@@ -252,7 +252,7 @@ Public Class Facturas33
         End If
         Dim tabla As TableQuerySegment(Of Facturas33)
         If String.IsNullOrEmpty(filtro) Then
-            tabla = Table.ExecuteQuerySegmented(Of Facturas33)(Nothing, token, Nothing, Nothing)
+            tabla = Table.ExecuteQuerySegmented(Of Facturas33)(New TableQuery(Of Facturas33)(), token, Nothing, Nothing)
         Else
             tabla = Table.ExecuteQuerySegmented(Of Facturas33)(rangeQuery, token, Nothing, Nothing)
         End If
@@ -280,9 +280,8 @@ Public Class Facturas33
 
     Public Function obtenerCancelaciones(filtro As String, ContinuationString As String) As String
         Dim tableClient As CloudTableClient = storageAccount.CreateCloudTableClient()
-        ' This repoints the instance's Table to CancelacionesNew for every later call on this
-        ' instance.
-        Table = tableClient.GetTableReference("CancelacionesNew")
+        ' CancelacionesNew is read through a local table; the instance's Table keeps its own table.
+        Dim Table As CloudTable = tableClient.GetTableReference("CancelacionesNew")
         Dim rangeQuery As TableQuery(Of Facturas33) = New TableQuery(Of Facturas33)().Where(filtro)
 
         'Linea de codigo para hacer que 
