@@ -34,4 +34,15 @@ Public Class Part118Tests
         Assert.Equal({"FenriBex POS: Error, no se puede mostrar el reporte"}, mensajes)
         Assert.False(File.Exists(Impreso))
     End Sub
+
+    <Fact>
+    Public Sub Parameters_without_a_question_mark_read_as_empty_instead_of_hanging()
+        Dim s As Object = Activator.CreateInstance(Reflection.Assembly.LoadFile(Path.Combine(AppPath, "SourceScript", "118_part.dll")).GetType("MainClass"))
+        s.MyParameters = "IdDocumento=90118"
+        Dim valor As String = Nothing
+        Dim t As New Threading.Thread(Sub() valor = s.ObtieneParametro("IdDocumento")) With {.IsBackground = True}
+        t.Start()
+        Assert.True(t.Join(5000))
+        Assert.Equal("", valor)
+    End Sub
 End Class

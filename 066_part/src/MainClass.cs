@@ -308,6 +308,11 @@ public class MainClass
                     }
                 }
             }
+            else
+            {
+                blnParametro = false;
+                strRegreso = "";
+            }
         }
 
         return strRegreso;

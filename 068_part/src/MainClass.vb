@@ -664,6 +664,9 @@ Public Class MainClass
                             str = ""
                         End If
                     End If
+                Else
+                    seguir = False
+                    str = ""
                 End If
             Loop
             ObtieneParametro = str

@@ -313,6 +313,9 @@ Public Class MainClass
                             strCadena = ""
                         End If
                     End If
+                Else
+                    iIgual = False
+                    strCadena = ""
                 End If
             End While
             Return strCadena

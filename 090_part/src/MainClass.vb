@@ -451,6 +451,9 @@ Public Class MainClass
                     End If
 
                 End If
+            Else
+                dblControl = False
+                strRetorno = ""
             End If
 
         Loop

@@ -119,6 +119,9 @@ Public Class MainClass
                         ObtieneParametro = ""
                     End If
                 End If
+            Else
+                blnOK = False
+                ObtieneParametro = ""
             End If
         End While
     End Function

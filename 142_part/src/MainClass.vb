@@ -619,6 +619,9 @@ Public Class MainClass
                         cDatos = ""
                     End If
                 End If
+            Else
+                lContinuar = False
+                cDatos = ""
             End If
         Loop
         Return cDatos
