@@ -72,6 +72,14 @@ Public Class Part081Tests
     End Sub
 
     <Fact>
+    Public Sub A_table_never_joined_lists_its_unprinted_bills()
+        Db("UPDATE r_mesas SET unionmesa = NULL WHERE mesa = '8101'")
+        Dim lista As String() = Nothing
+        Run(Sub(w) lista = Botones(w))
+        Assert.Equal({"btnVenta1 Comensal: 1,  Importe: $200.00", "btnVenta2 Comensal: 2,  Importe: $50.00"}, lista)
+    End Sub
+
+    <Fact>
     Public Sub A_bill_is_marked_printed_with_its_discount_and_printed_with_the_percent_tip_and_the_last_one_closes_the_form()
         Dim abierta As New List(Of Boolean)
         Dim cerrada = Run(Sub(w)

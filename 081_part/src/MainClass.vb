@@ -171,7 +171,7 @@ Public Class MainClass
 
         Dim dtX As DataTable = sql.SQLTable("SELECT comensal, importe FROM r_cuentasPorComensal WHERE mesa = '" & Mesax & "' AND impresa = 0") 'Aquello que no está impreso
         ' A non-blank unionmesa means a joined table, so its unprinted bills are listed too.
-        If Me.cNull(dt.Rows(0)("unionmesa")) <> "" Then
+        If Me.cNull(dt.Rows(0)("unionmesa").ToString) <> "" Then
             dtX = sql.SQLTable("SELECT comensal, importe FROM r_cuentasPorComensal WHERE (mesa = '" & Mesax & "' OR mesa = '" & Replace(dt.Rows(0)("unionmesa").ToString(), "'", "''") & "') AND impresa = 0") 'Aquello que no está impreso
         End If
         ' With nothing unprinted, the buttons and var stay as they were. On load that means every
@@ -222,7 +222,7 @@ Public Class MainClass
         End If
 
         dt = sql.SQLTable("SELECT unionmesa FROM r_mesas WHERE mesa = '" & Mesax & "'")
-        If Me.cNull(dt.Rows(0)("unionmesa")) <> "" Then
+        If Me.cNull(dt.Rows(0)("unionmesa").ToString) <> "" Then
             ' Marks this diner's bill printed with the chosen discount on both joined tables.
             sql.SQLExec("UPDATE r_cuentasPorComensal SET descuento = " & Descuento & ", impresa = 1 WHERE (mesa = '" & Mesax & "' OR mesa = '" & Replace(dt.Rows(0)("unionmesa").ToString(), "'", "''") & "') AND comensal = " & Val(Comensal)) 'Para cerrar todas las cuentas de la las mesas que están unidas
             dt = sql.SQLTable("SELECT COUNT(comensal) AS 'cuantas' FROM r_cuentasPorComensal WHERE (mesa = '" & Mesax & "' OR mesa = '" & Replace(dt.Rows(0)("unionmesa").ToString(), "'", "''") & "') AND impresa = 0") 'Mesa real unida
@@ -271,7 +271,7 @@ Public Class MainClass
         rec.AddVariable("Comensal", nComensal)
         ' Diner "0" prints every item of the table and gets no tip line.
         If nComensal = 0 Then
-            If Me.cNull(dt3.Rows(0)("unionmesa")) <> "" Then
+            If Me.cNull(dt3.Rows(0)("unionmesa").ToString) <> "" Then
                 dt = sql.SQLTable("SELECT * FROM r_comandas WHERE mesa = '" & Mesax & "' OR mesa = '" & Replace(dt3.Rows(0)("unionmesa").ToString(), "'", "''") & "'")
                 ' The report query must stay identical to the one above. The items the report
                 ' prints and the total summed here come from separate reads.
@@ -281,7 +281,7 @@ Public Class MainClass
                 recX = rec.ReportQuery("Comandas", "SELECT * FROM r_comandas WHERE mesa = '" & Mesax & "'", ConnectionString)
             End If
         Else
-            If Me.cNull(dt3.Rows(0)("unionmesa")) <> "" Then
+            If Me.cNull(dt3.Rows(0)("unionmesa").ToString) <> "" Then
                 dt = sql.SQLTable("SELECT * FROM r_comandas WHERE (mesa = '" & Mesax & "' OR mesa = '" & Replace(dt3.Rows(0)("unionmesa").ToString(), "'", "''") & "') AND comensal = " & nComensal)
                 recX = rec.ReportQuery("Comandas", "SELECT * FROM r_comandas WHERE (mesa = '" & Mesax & "' OR mesa = '" & Replace(dt3.Rows(0)("unionmesa").ToString(), "'", "''") & "') AND comensal = " & nComensal, ConnectionString)
             Else
@@ -314,7 +314,7 @@ Public Class MainClass
 
         iPropina = 0
 
-        If Me.cNull(dt3.Rows(0)("unionmesa")) <> "" Then
+        If Me.cNull(dt3.Rows(0)("unionmesa").ToString) <> "" Then
             dt = sql.SQLTable("SELECT COUNT(DISTINCT comensal) AS 'cuantos' FROM r_comandas WHERE mesa = '" & Mesax & "' OR mesa = '" & Replace(dt3.Rows(0)("unionmesa").ToString().Trim, "'", "''") & "'")
         Else
             dt = sql.SQLTable("SELECT COUNT(DISTINCT comensal) AS 'cuantos' FROM r_comandas WHERE mesa = '" & Mesax & "'")
@@ -411,6 +411,9 @@ Public Class MainClass
                         MyParams = ""
                     End If
                 End If
+            Else
+                lMore = False
+                MyParams = ""
             End If
         End While
 
