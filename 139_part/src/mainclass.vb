@@ -55,7 +55,7 @@ Public sEmpresa, sPorPantalla, sImpresora, sVenta, sDesglosarImpuesto, sTotalCon
             Dim rVentas As DataTable
             rVentas = st.SQLTable("SELECT * FROM ventas WHERE venta = " & sVenta, ConnectionString)
             pTextos = st.SQLTable("SELECT * FROM tickettext", ConnectionString)
-            If sDiseniandoMe = "NO" Then
+            If sDiseniandoMe <> "SI" Then
                 ' Rows(0) throws when the sale does not exist. The outer Catch then only logs it
                 ' and nothing is shown.
                 sqlHeaders = "SELECT usuario, nombre FROM usuarios WHERE usuario = '" & rVentas.Rows(0).Item("usuario").ToString.Trim.Replace("'", "''") & "'"
@@ -126,7 +126,7 @@ Public sEmpresa, sPorPantalla, sImpresora, sVenta, sDesglosarImpuesto, sTotalCon
             resultado = r.ReportQuery("DatosLotes", "SELECT lote FROM lotes where numerooperacion = " & sVenta, ConnectionString)
             resultado = r.ReportQuery("Datosseries", "SELECT serie FROM series where numerooperacion = " & sVenta, ConnectionString)
             Console.WriteLine(sDiseniandoMe)
-            If sDiseniandoMe = "NO" Then
+            If sDiseniandoMe <> "SI" Then
                 resultado = r.ReportQuery("clientes", "SELECT * FROM clients WHERE cliente = '" & rVentas.Rows(0).Item("cliente").ToString.Trim.Replace("'", "''") & "'", ConnectionString)
             End If
             resultado = r.ReportQuery("usuario", sqlHeaders, ConnectionString)
@@ -288,6 +288,9 @@ Public sEmpresa, sPorPantalla, sImpresora, sVenta, sDesglosarImpuesto, sTotalCon
                             Resultado = ""
                         End If
                     End If
+                Else
+                    SinProcesar = False
+                    Resultado = ""
                 End If
             End While
             Return Resultado
