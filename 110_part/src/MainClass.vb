@@ -391,7 +391,7 @@ Partial Public Class MainClass
         End If
 
         ' Paging left from the first page gives 1 - 35 = -34, which is reset to 1.
-        If mov < 0 Then
+        If mov < 1 Then
             mov = 1
         End If
     End Sub
@@ -433,8 +433,8 @@ Partial Public Class MainClass
 
     ''' <summary>
     ''' Upper bound of the window. Minutes read from the fourth character on are compared with 30. A
-    ''' value of 30 moves to the next hour's :00, wrapping 23 to 00, and anything else gives :30 of
-    ''' the same hour.
+    ''' value of 30 or more moves to the next hour's :00, ending at 23:59 after hour 23, and anything
+    ''' else gives :30 of the same hour.
     ''' </summary>
     Public Function horasMas(ByVal cHora As String) As String
         Try
@@ -447,11 +447,12 @@ Partial Public Class MainClass
             numHora = Convert.ToInt32(gf.Val2(Mid(cHora, 1, 2)))
             minutos = Convert.ToInt32(gf.Val2(Mid(cHora, 4)))
 
-            If minutos = 30 Then
+            If minutos >= 30 Then
                 minutos = 0
                 numHora = numHora + 1
                 If numHora > 23 Then
-                    numHora = 0
+                    numHora = 23
+                    minutos = 59
                 End If
             Else
                 minutos = 30

@@ -267,8 +267,8 @@ Public Class MainClass
 
     ''' <summary>
     ''' Upper edge of the clash window. At half past it moves to the next hour (14:30 gives 15:00);
-    ''' any other minute gives half past (14:00 or 14:15 give 14:30). 23:30 gives 00:00 on the same
-    ''' date text.
+    ''' any other minute gives half past (14:00 or 14:15 give 14:30). 23:30 gives 23:59 of the same
+    ''' date.
     ''' </summary>
     Function horasMas(ByVal cHora As String) As String
 
@@ -287,7 +287,8 @@ Public Class MainClass
                 minutos = 0
                 horas = horas + 1
                 If horas > 23 Then
-                    horas = 0
+                    horas = 23
+                    minutos = 59
                 End If
             Else
                 minutos = 30
