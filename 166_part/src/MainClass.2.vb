@@ -56,6 +56,11 @@ Partial Public Class MainClass
                     cambiaEstadoMesasUnidas("SUCIA", txtUnido.Text)
                     If EjecutaNetScript("PREGUNTA", "", Uid, Estacion, True, "?Mensaje=Cuenta cerrada" & vbNewLine & "Desea cobrar en este momento la venta") = "Si" Then
                         imprimeCuenta()
+                        If cNull(tmesas.Rows(0).Item("unionmesa")) <> "" Then
+                            sql.SQLExec("UPDATE r_mesas SET activa = 0, mesero = '', propina_porcentaje = 0, propina_importe = 0 WHERE (mesa = '" & Mesa & "' OR mesa = '" & Replace(CStr(tmesas.Rows(0).Item("unionmesa")), "'", "''") & "')")
+                        Else
+                            sql.SQLExec("UPDATE r_mesas SET activa = 0, mesero = '', propina_porcentaje = 0, propina_importe = 0 WHERE mesa = '" & Mesa & "'")
+                        End If
                     End If
                     Me.Close()
                 End If
