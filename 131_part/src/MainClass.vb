@@ -92,6 +92,13 @@ Public Class MainClass
 				' Draws a new batch number for each terminal. TraeSiguiente returns 0 when it
 				' fails.
 				nVersion = TraeSiguiente("vProds")
+				If nVersion = 0 Then
+					sql.Reset()
+					sql.CreateUpdate("terminales", "terminal = '" & SqlTexto(terminal) & "'")
+					sql.AddField("status", "Error: consec vProds")
+					sql.Exec()
+					Continue For
+				End If
 
 				' Stamps every pending 'sku' task of this terminal with the batch number. Only
 				' rows with this tipo are sent and later deleted, so rows added after this point
