@@ -267,20 +267,7 @@ Public Class MainClass
             dataFound = sqlDestino.SQLTable(sSQL)
 
             If dataFound.Rows.Count = 0 Then
-                tipoCampo = campo("type")
-                ' The "char" match covers char, varchar, nchar and nvarchar. decimal and numeric
-                ' take their precision and scale. Other types are used by name alone.
-                If tipoCampo.ToLower.Trim.IndexOf("char") >= 0 Then
-                    If campo("length") = 0 Then
-                        tipoCampo += " (MAX)"
-                    Else
-                        tipoCampo = tipoCampo & " (" & campo("length") & ")"
-                    End If
-                End If
-                If tipoCampo.ToLower.Trim = "decimal" Or tipoCampo.ToLower.Trim = "numeric" Then
-                    Dim escala As DataTable = sqlFuente.SQLTable("select c.precision, c.scale from sys.columns c WHERE object_NAME(c.object_id) = '" & tablaOrigen & "' and c.name = '" & campo("name") & "'")
-                    tipoCampo &= " (" & escala.Rows(0)("precision") & ", " & escala.Rows(0)("scale") & ")"
-                End If
+                tipoCampo = TipoDeCampo(tablaOrigen, campo)
 
                 Dim alterSQL As String = sqlDestino.SQLExec("ALTER TABLE [" & tablaOrigen & "] ADD [" & campo("name") & "] " & tipoCampo)
                 If alterSQL = "Ok." Then
@@ -302,6 +289,27 @@ Public Class MainClass
         Return "Ok."
     End Function
 
+    ''' <summary>
+    ''' The column's type as a declaration: the "char" match covers char, varchar, nchar and
+    ''' nvarchar and takes the length ((MAX) for 0); decimal and numeric take their precision and
+    ''' scale from the source. Other types are used by name alone.
+    ''' </summary>
+    Function TipoDeCampo(tablaOrigen As String, campo As DataRow) As String
+        Dim tipoCampo As String = campo("type")
+        If tipoCampo.ToLower.Trim.IndexOf("char") >= 0 Then
+            If campo("length") = 0 Then
+                tipoCampo &= " (MAX)"
+            Else
+                tipoCampo &= " (" & campo("length") & ")"
+            End If
+        End If
+        If tipoCampo.ToLower.Trim = "decimal" Or tipoCampo.ToLower.Trim = "numeric" Then
+            Dim escala As DataTable = sqlFuente.SQLTable("select c.precision, c.scale from sys.columns c WHERE object_NAME(c.object_id) = '" & tablaOrigen & "' and c.name = '" & campo("name") & "'")
+            tipoCampo &= " (" & escala.Rows(0)("precision") & ", " & escala.Rows(0)("scale") & ")"
+        End If
+        Return tipoCampo
+    End Function
+
     Public Function creaTablaDestino(tablaOrigen As String, tEstructuraOrigen As DataTable, llavePrimaria As String, llavePrimaria2 As String, llavePrimariaTipo As String, autoIncremental As Boolean)
         Dim sSQL As New StringBuilder
         sSQL.AppendLine("CREATE TABLE " + tablaOrigen + " (")
@@ -318,18 +326,7 @@ Public Class MainClass
                 coma = ""
             End If
 
-            Dim tipoCampo As String = campo("type")
-            If tipoCampo.ToLower.Trim.IndexOf("char") >= 0 Then
-                If campo("length") = 0 Then
-                    tipoCampo &= " (MAX)"
-                Else
-                    tipoCampo &= " (" & campo("length") & ")"
-                End If
-            End If
-            If tipoCampo.ToLower.Trim = "decimal" Or tipoCampo.ToLower.Trim = "numeric" Then
-                Dim escala As DataTable = sqlFuente.SQLTable("select c.precision, c.scale from sys.columns c WHERE object_NAME(c.object_id) = '" & tablaOrigen & "' and c.name = '" & campo("name") & "'")
-                tipoCampo &= " (" & escala.Rows(0)("precision") & ", " & escala.Rows(0)("scale") & ")"
-            End If
+            Dim tipoCampo As String = TipoDeCampo(tablaOrigen, campo)
 
             If campo("name").ToString.Trim.ToLower = llavePrimaria.Trim.ToLower Then
                 If autoIncremental And llavePrimariaTipo = "INTEGER" Then
