@@ -54,11 +54,7 @@ Public Class MainClass
 						connection.Dispose()
 					End Using
 				Catch ex As Exception
-					sql.Reset()
-					sql.CreateUpdate("terminales", "terminal = '" & Replace(row("terminal").ToString(), "'", "''") & "'")
-					sql.AddField("status", "Error: " & ex.ToString)
-					sql.Exec()
-					logFile("Error: " & ex.ToString)
+					GuardaError(row, ex)
 					Continue For
 				End Try
 
@@ -90,11 +86,7 @@ Public Class MainClass
 					End If
 					sql.Exec()
 				Catch ex As Exception
-					sql.Reset()
-					sql.CreateUpdate("terminales", "terminal = '" & Replace(row("terminal").ToString(), "'", "''") & "'")
-					sql.AddField("status", "Error: " & ex.ToString)
-					sql.Exec()
-					logFile("Error: " & ex.ToString)
+					GuardaError(row, ex)
 				End Try
 			Next
 			dt.Dispose()
@@ -236,6 +228,15 @@ Public Class MainClass
 			Return "Error al guardar formato: " & ex.ToString
 		End Try
 	End Function
+
+	''' <summary>Writes the exception as the terminal's status and to the log.</summary>
+	Sub GuardaError(row As DataRow, ex As Exception)
+		sql.Reset()
+		sql.CreateUpdate("terminales", "terminal = '" & Replace(row("terminal").ToString(), "'", "''") & "'")
+		sql.AddField("status", "Error: " & ex.ToString)
+		sql.Exec()
+		logFile("Error: " & ex.ToString)
+	End Sub
 
 	''' <summary>
 	''' Returns "" when the value is Nothing or when ToString fails.

@@ -65,11 +65,7 @@ Public Class MainClass
                         oConn.Dispose()
                     End Using
                 Catch ex As Exception
-                    sql.Reset()
-                    sql.CreateUpdate("terminales", "terminal = '" & SqlText(dr("terminal")) & "'")
-                    sql.AddField("status", "Error: " & ex.ToString())
-                    sql.Exec()
-                    logFile("Error: " & ex.ToString())
+                    GuardaError(dr, ex)
                     Continue For
                 End Try
 
@@ -101,11 +97,7 @@ Public Class MainClass
                     End If
                     sql.Exec()
                 Catch ex As Exception
-                    sql.Reset()
-                    sql.CreateUpdate("terminales", "terminal = '" & SqlText(dr("terminal")) & "'")
-                    sql.AddField("status", "Error: " & ex.ToString())
-                    sql.Exec()
-                    logFile("Error: " & ex.ToString())
+                    GuardaError(dr, ex)
                 End Try
             Next
             dt.Dispose()
@@ -222,6 +214,15 @@ Public Class MainClass
             Return ("Error al guardar formasdelta: " & ex.ToString())
         End Try
     End Function
+
+    ''' <summary>Writes the exception as the terminal's status and to the log.</summary>
+    Sub GuardaError(dr As DataRow, ex As Exception)
+        sql.Reset()
+        sql.CreateUpdate("terminales", "terminal = '" & SqlText(dr("terminal")) & "'")
+        sql.AddField("status", "Error: " & ex.ToString())
+        sql.Exec()
+        logFile("Error: " & ex.ToString())
+    End Sub
 
     ''' <summary>
     ''' On Nothing, ToString throws, and the catch turns that into an empty string.
