@@ -78,6 +78,8 @@ Partial Public Class SQLCloud
                 Return "Ok."
             Catch ex As Exception
                 Return ex.ToString
+            Finally
+                If msgMail IsNot Nothing Then msgMail.Dispose()
             End Try
         End Function
         Public Function insertaFactura(ByVal rfc As String, ByVal serie As String, ByVal folio As String, ByVal MyTimeStamp As String, ByVal uuid As String, ByVal pac As String, ByVal rfcReceptor As String, ByVal nombreReceptor As String, ByVal Estado As String, ByVal Tipo As String, ByVal nTotal As Decimal, ByVal nTipoDeCambio As Decimal, ByVal sMoneda As String, ByVal xml As String) As String
@@ -303,9 +305,11 @@ Partial Public Class SQLCloud
             Dim up As New upgrades()
             Return up.getUpgrades(filtro)
         End Function
+        Private Shared ReadOnly generator As New System.Random()
         Public Function GetRandom(Min As Integer, Max As Integer) As Integer
-            Dim generator As New System.Random()
-            Return generator.Next(Min, Max)
+            SyncLock generator
+                Return generator.Next(Min, Max)
+            End SyncLock
         End Function
 
         Public Function SendMessageWA(sAccount As String, sAccountKey As String, sKey As String, sNumber As String, sMessage As String, sFileName As String, sfile As String) As String
