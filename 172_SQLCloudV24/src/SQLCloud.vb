@@ -35,6 +35,7 @@ Partial Public Class SQLCloud
     Public permisos As String = ""
 
     Public Sub New()
+        RemoveHandler AppDomain.CurrentDomain.AssemblyResolve, AddressOf CurrentDomain_AssemblyResolve
         AddHandler AppDomain.CurrentDomain.AssemblyResolve, AddressOf CurrentDomain_AssemblyResolve
     End Sub
 
@@ -42,7 +43,7 @@ Partial Public Class SQLCloud
         Return m_url
     End Function
 
-    Private Function CurrentDomain_AssemblyResolve(sender As Object, args As ResolveEventArgs) As Assembly
+    Private Shared Function CurrentDomain_AssemblyResolve(sender As Object, args As ResolveEventArgs) As Assembly
         Dim myDomain As AppDomain = CType(sender, AppDomain)
         Dim AsmName() As String = args.Name.Split(CChar(","))
         Dim runtimePath As String = System.Runtime.InteropServices.RuntimeEnvironment.GetRuntimeDirectory()
@@ -659,9 +660,9 @@ Partial Public Class SQLCloud
 
         Dim args As String
         If Not String.IsNullOrEmpty(scriptsConnection) Then
-            args = "'" + Formato + "' '" + Uid + "' '" + Estacion + "' '" + AppPath + "' '" + "' '" + sct.SQLNetConnection(ConnectionString) + "' '" + sct.SQLNetConnection(scriptsConnection) + "'"
+            args = "'" + Formato + "' '" + Uid + "' '" + Estacion + "' '" + AppPath + "' '" + Referencias + "' '" + sct.SQLNetConnection(ConnectionString) + "' '" + sct.SQLNetConnection(scriptsConnection) + "'"
         Else
-            args = "'" + Formato + "' '" + Uid + "' '" + Estacion + "' '" + AppPath + "' '" + "' '" + sct.SQLNetConnection(ConnectionString) + "' '" + sct.SQLNetConnection(ConnectionString) + "'"
+            args = "'" + Formato + "' '" + Uid + "' '" + Estacion + "' '" + AppPath + "' '" + Referencias + "' '" + sct.SQLNetConnection(ConnectionString) + "' '" + sct.SQLNetConnection(ConnectionString) + "'"
         End If
 
         args = args.Replace("'", Chr(34))
