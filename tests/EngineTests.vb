@@ -27,6 +27,25 @@ Public Class EngineTests
     End Sub
 
     <Fact>
+    Public Sub A_script_without_ReturnValue_after_another_on_the_same_engine_answers_empty()
+        Db("DELETE FROM formatosdelta WHERE formato IN ('T_CAMPOS', 'T_SINVALOR'); INSERT INTO formatosdelta (formato, codigo, referencias, csharp, usufecha, usuhora) VALUES ('T_CAMPOS', @p0, '', '0', @p2, '00:00:00'), ('T_SINVALOR', @p1, '', '0', @p2, '00:00:00')",
+           Fields, "Public Class MainClass" & vbLf & "    Public Sub Main()" & vbLf & "    End Sub" & vbLf & "End Class", Date.Today)
+        Dim tools As New SQLCloudTools
+        Assert.Equal("SUP|CAJA1||GlobalFunctions|True", tools.RunFromDatabase("T_CAMPOS", ConnectionString, "", "SUP", "CAJA1", AppPath, Nothing, ConnectionString))
+        Assert.Equal("", tools.RunFromDatabase("T_SINVALOR", ConnectionString, "", "SUP", "CAJA1", AppPath, Nothing, ConnectionString))
+    End Sub
+
+    <Fact>
+    Public Sub RunFromDatabase2_reports_a_compile_error_and_RunAssembly2_runs_a_script_whose_dll_is_missing()
+        Db("DELETE FROM formatosdelta WHERE formato = 'T_MAL'; INSERT INTO formatosdelta (formato, codigo, referencias, csharp, usufecha, usuhora) VALUES ('T_MAL', @p0, '', '0', @p1, '00:00:00')", Fields.Replace("ReturnValue =", "NoDeclarado ="), Date.Today)
+        Assert.StartsWith("Error", New SQLCloudTools().RunFromDatabase2("T_MAL", ConnectionString, "", "SUP", "CAJA1", AppPath, ConnectionString))
+        Dim tools As New SQLCloudTools
+        Dim codigo = "Public Class MainClass" & vbLf & "    Public Uid, ReturnValue As String" & vbLf & "    Public Sub Main()" & vbLf & "        ReturnValue = Uid" & vbLf & "    End Sub" & vbLf & "End Class"
+        Assert.Equal("Ok.", tools.RunAssembly2(codigo, "T_SIN_DLL", Now, "", "U1", "E1", AppPath, ConnectionString, False, ""))
+        Assert.Equal("U1", tools.getReturnValue)
+    End Sub
+
+    <Fact>
     Public Sub RunFromDatabase_answers_an_unknown_script()
         Assert.Equal("Error script no localizado", RunScript("NO_EXISTE"))
     End Sub

@@ -55,7 +55,7 @@ Public Class SQLCloudTools
         'Buscar en Referencias 
         Dim sFile As String
         For Each sFile In oArr
-            If sFile.IndexOf(oArgArr(0).Trim.ToLower) > 0 Then
+            If sFile.ToLower.IndexOf(oArgArr(0).Trim.ToLower) > 0 Then
                 If File.Exists(sFile) Then
                     Dim myAssembly As Assembly = Assembly.LoadFile(sFile)
                     Return myAssembly
@@ -158,7 +158,7 @@ Public Class SQLCloudTools
                 If sError <> "Ok." Then
                     Return sError
                 End If
-                Dim oAssembly As Assembly = Assembly.LoadFile(AssemblyName)
+                Dim oAssembly As Assembly = cr.CompiledAssembly
                 Try
                     Me.oExecInstance = oAssembly.CreateInstance("MainClass")
                 Catch ex2 As Exception
@@ -220,6 +220,7 @@ Public Class SQLCloudTools
             Try
                 Me.ReturnValue = Me.oExecInstance.ReturnValue
             Catch ex As Exception
+                Me.ReturnValue = ""
             End Try
             Me.oExecInstance = Nothing
         Catch ex As Exception
@@ -360,6 +361,7 @@ Public Class SQLCloudTools
             Try
                 Me.ReturnValue = Me.oExecInstance.ReturnValue
             Catch ex As Exception
+                Me.ReturnValue = ""
             End Try
             Me.oExecInstance = Nothing
             GC.Collect()
@@ -462,6 +464,7 @@ Public Class SQLCloudTools
             Try
                 Me.ReturnValue = Me.oExecInstance.ReturnValue
             Catch ex As Exception
+                Me.ReturnValue = ""
             End Try
             Me.oExecInstance = Nothing
         Catch ex As Exception
@@ -512,9 +515,9 @@ Public Class SQLCloudTools
         End If
 
         csc.GenerateInMemory = False
-        csc.TempFiles = New TempFileCollection(System.Environment.GetEnvironmentVariable("TEMP"), True)
+        csc.TempFiles = New TempFileCollection(System.Environment.GetEnvironmentVariable("TEMP"), False)
         csc.IncludeDebugInformation = True
-        csc.TempFiles.KeepFiles = True
+        csc.TempFiles.KeepFiles = False
         If String.IsNullOrEmpty(fileSource) Then
             cr = comp.CompileAssemblyFromSource(csc, Codigos)
         Else
@@ -582,9 +585,9 @@ Public Class SQLCloudTools
         End If
 
         csc.GenerateInMemory = False
-        csc.TempFiles = New TempFileCollection(System.Environment.GetEnvironmentVariable("TEMP"), True)
+        csc.TempFiles = New TempFileCollection(System.Environment.GetEnvironmentVariable("TEMP"), False)
         csc.IncludeDebugInformation = True
-        csc.TempFiles.KeepFiles = True
+        csc.TempFiles.KeepFiles = False
         If Not String.IsNullOrEmpty(Codigo) Then
             cr = comp.CompileAssemblyFromSource(csc, Codigos)
         Else
@@ -653,9 +656,9 @@ Public Class SQLCloudTools
         End If
 
         csc.GenerateInMemory = False
-        csc.TempFiles = New TempFileCollection(System.Environment.GetEnvironmentVariable("TEMP"), True)
+        csc.TempFiles = New TempFileCollection(System.Environment.GetEnvironmentVariable("TEMP"), False)
         csc.IncludeDebugInformation = True
-        csc.TempFiles.KeepFiles = True
+        csc.TempFiles.KeepFiles = False
         If Not String.IsNullOrEmpty(Codigo) Then
             cr = comp.CompileAssemblyFromSource(csc, Codigos)
         Else
@@ -671,7 +674,7 @@ Public Class SQLCloudTools
                 ce.Line, ce.Column, ce.ErrorText, ControlChars.NewLine)
             Next
             cr.TempFiles.Delete()
-            Return sErrores
+            Return "Error: " & sErrores
         Else
             oExecInstance = cr.CompiledAssembly.CreateInstance("MainClass")
             Return "Ok."
@@ -929,17 +932,19 @@ Public Class SQLCloudTools
                 'Use UTF8Encoding for XML data
                 Dim postByteArray() As Byte = encoding.GetBytes(POSTdata)
                 hwrequest.ContentLength = postByteArray.Length
-                Dim postStream As System.IO.Stream = hwrequest.GetRequestStream()
-                postStream.Write(postByteArray, 0, postByteArray.Length)
-                postStream.Close()
+                Using postStream As System.IO.Stream = hwrequest.GetRequestStream()
+                    postStream.Write(postByteArray, 0, postByteArray.Length)
+                    postStream.Close()
+                End Using
             End If
 
-            Dim hwresponse As HttpWebResponse = CType(hwrequest.GetResponse(), HttpWebResponse)
-            If hwresponse.StatusCode = HttpStatusCode.OK Then
-                Dim responseStream As StreamReader = New StreamReader(hwresponse.GetResponseStream())
-                responseData = responseStream.ReadToEnd()
-            End If
-            hwresponse.Close()
+            Using hwresponse As HttpWebResponse = CType(hwrequest.GetResponse(), HttpWebResponse)
+                If hwresponse.StatusCode = HttpStatusCode.OK Then
+                    Dim responseStream As StreamReader = New StreamReader(hwresponse.GetResponseStream())
+                    responseData = responseStream.ReadToEnd()
+                End If
+                hwresponse.Close()
+            End Using
         Catch e As Exception
             responseData = "Error: " & e.Message
         End Try
@@ -966,17 +971,19 @@ Public Class SQLCloudTools
                 'Use UTF8Encoding for XML data
                 Dim postByteArray() As Byte = encoding.GetBytes(POSTdata)
                 hwrequest.ContentLength = postByteArray.Length
-                Dim postStream As System.IO.Stream = hwrequest.GetRequestStream()
-                postStream.Write(postByteArray, 0, postByteArray.Length)
-                postStream.Close()
+                Using postStream As System.IO.Stream = hwrequest.GetRequestStream()
+                    postStream.Write(postByteArray, 0, postByteArray.Length)
+                    postStream.Close()
+                End Using
             End If
 
-            Dim hwresponse As HttpWebResponse = TryCast(hwrequest.GetResponse(), HttpWebResponse)
-            If hwresponse.StatusCode = HttpStatusCode.OK Then
-                Dim responseStream As StreamReader = New StreamReader(hwresponse.GetResponseStream())
-                responseData = responseStream.ReadToEnd()
-            End If
-            hwresponse.Close()
+            Using hwresponse As HttpWebResponse = TryCast(hwrequest.GetResponse(), HttpWebResponse)
+                If hwresponse.StatusCode = HttpStatusCode.OK Then
+                    Dim responseStream As StreamReader = New StreamReader(hwresponse.GetResponseStream())
+                    responseData = responseStream.ReadToEnd()
+                End If
+                hwresponse.Close()
+            End Using
         Catch e As Exception
             responseData = "Error: " & e.ToString()
         End Try
