@@ -34,9 +34,10 @@ Public Class UUIDS33
     ''' sort by time, and the first 10 characters of RowKey match PartitionKey.
     ''' </summary>
     Public Sub New(UUID As String, RFC As String, correo As String, folio As String, serie As String, rfcReceptor As String, nombreReceptor As String, fechaTimbrado As String, PAC As String, estado As String, Total As String, Moneda As String, TipoDeCambio As String, tipo As String)
-        MyBase.PartitionKey = Now.ToString("yyyy-MM-dd")
+        Dim ahora As DateTime = Now
+        MyBase.PartitionKey = ahora.ToString("yyyy-MM-dd")
         ' The Z in the format string is copied as a literal character; Now is local time, not UTC.
-        MyBase.RowKey = Now.ToString("yyyy-MM-ddTHH:mm:ss.fffffffZ") + UUID
+        MyBase.RowKey = ahora.ToString("yyyy-MM-ddTHH:mm:ss.fffffffZ") + UUID
         Me.rfc = RFC
         Me.Correo = correo
         Me.Folio = folio
@@ -235,7 +236,7 @@ Public Class UUIDS33
             xmlUUIDS33 += " Timestamp='" + r.Timestamp.ToString("yyyy-MM-ddTHH:mm:ss.fffffffZ") + "'"
             xmlUUIDS33 += " Correo='" & (If(r.Correo, "").Replace("&", "&amp;").Replace("<", "&lt;").Replace(">", "&gt;").Replace("""", "&quot;").Replace("'", "&apos;")) & "'"
             xmlUUIDS33 += " serie='" & (If(r.Serie, "").Replace("&", "&amp;").Replace("<", "&lt;").Replace(">", "&gt;").Replace("""", "&quot;").Replace("'", "&apos;")) & "'"
-            xmlUUIDS33 += " folio='" + r.Folio + "'"
+            xmlUUIDS33 += " folio='" & (If(r.Folio, "").Replace("&", "&amp;").Replace("<", "&lt;").Replace(">", "&gt;").Replace("""", "&quot;").Replace("'", "&apos;")) & "'"
             xmlUUIDS33 += " rfcReceptor='" & (If(r.rfcReceptor, "").Replace("&", "&amp;").Replace("<", "&lt;").Replace(">", "&gt;").Replace("""", "&quot;").Replace("'", "&apos;")) & "'"
             xmlUUIDS33 += " nombreReceptor='" & (If(r.NombreReceptor, "").Replace("&", "&amp;").Replace("<", "&lt;").Replace(">", "&gt;").Replace("""", "&quot;").Replace("'", "&apos;")) & "'"
             xmlUUIDS33 += " fechaTimbrado='" & (If(r.fechaTimbrado, "").Replace("&", "&amp;").Replace("<", "&lt;").Replace(">", "&gt;").Replace("""", "&quot;").Replace("'", "&apos;")) & "'"
@@ -243,8 +244,8 @@ Public Class UUIDS33
             xmlUUIDS33 += " total='" & (If(r.Total, "").Replace("&", "&amp;").Replace("<", "&lt;").Replace(">", "&gt;").Replace("""", "&quot;").Replace("'", "&apos;")) & "'"
             xmlUUIDS33 += " tipoDeCambio='" & (If(r.tipoDeCambio, "").Replace("&", "&amp;").Replace("<", "&lt;").Replace(">", "&gt;").Replace("""", "&quot;").Replace("'", "&apos;")) & "'"
             xmlUUIDS33 += " moneda='" & (If(r.Moneda, "").Replace("&", "&amp;").Replace("<", "&lt;").Replace(">", "&gt;").Replace("""", "&quot;").Replace("'", "&apos;")) & "'"
-            xmlUUIDS33 += " PAC='" & r.PAC & "'"
-            xmlUUIDS33 += " tipo='" & r.tipo & "'"
+            xmlUUIDS33 += " PAC='" & (If(r.PAC, "").Replace("&", "&amp;").Replace("<", "&lt;").Replace(">", "&gt;").Replace("""", "&quot;").Replace("'", "&apos;")) & "'"
+            xmlUUIDS33 += " tipo='" & (If(r.tipo, "").Replace("&", "&amp;").Replace("<", "&lt;").Replace(">", "&gt;").Replace("""", "&quot;").Replace("'", "&apos;")) & "'"
             xmlUUIDS33 &= " />" & vbCrLf
         Next
         ' The token is the value of the tocken attribute, between line breaks. On the last page
