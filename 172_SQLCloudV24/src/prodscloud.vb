@@ -96,7 +96,7 @@ Public Class prodscloud
         Dim gf As New GlobalFunctions
         Try
             If Not Me.SQLCloud.authorizedAccess() Then Return "Error: You can not enter this application, you need to enter your cydaro credentials"
-            If Me.message <> "Ok." Then Return Me.message
+            Me.message = "Ok."
             sku = sku.Trim.ToUpper
             Dim p As New prods(Me.SQLCloud, sku)
             p.precio1 = precio
@@ -109,7 +109,7 @@ Public Class prodscloud
             If String.IsNullOrEmpty(fabricante) Then p.fabricante = "SYS"
             If String.IsNullOrEmpty(impuestos) Then p.impuestos = "SYS:0,1"
 
-            p.descripcion = descripcion
+            p.descripcion = description
             p.lineaDescripcion = lineaDescripcion
             p.marcaDescripcion = marcaDescripcion
             p.precio1 = gf.FormatoDecimal(gf.Val2(precio))
@@ -130,7 +130,7 @@ Public Class prodscloud
             p.costo = gf.FormatoDecimal(gf.Val2(costo))
             p.costo_u = gf.FormatoDecimal(gf.Val2(costo_u))
             p.unidad = unidad
-            p.impuestos = impuestos
+            If Not String.IsNullOrEmpty(impuestos) Then p.impuestos = impuestos
             p.minimo = gf.FormatoDecimal(gf.Val2(minimo))
             p.maximo = gf.FormatoDecimal(gf.Val2(maximo))
             p.observ = observ
@@ -178,7 +178,7 @@ Public Class prodscloud
             p.guid = guid
             p.claveprodser = claveprodser
             p.claveunidad = claveunidad
-            p.WebPrice = WebPrice
+            p.WebPrice = precioWeb
             p.WebInfo = skuinfo
             p.fijoEnLaWeb = fijoEnLaWeb
             p.webmi = If(webenabled, "1", "0")
@@ -226,8 +226,10 @@ Public Class prodscloud
     End Function
     Public Function eliminaSku(sku As String) As String
         Try
+            If Not Me.SQLCloud.authorizedAccess() Then Return "Error: You can not enter this application you need to enter your cydaro credentials"
             Dim p As New prods(Me.SQLCloud, sku)
             p.getProd()
+            If p.Mensaje <> "Ok." Then Return "Error: Sku not found"
             p.bloqueado = "1"
             p.insertOrUpdate()
             Dim dc As New downloadprodsgeneral(Me.SQLCloud.getAccount, sku.Trim.ToUpper)
