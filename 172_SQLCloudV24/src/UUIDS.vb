@@ -30,8 +30,9 @@ Public Class UUIDS
     Public Sub New(UUID As String, RFC As String, correo As String, folio As String, serie As String, rfcReceptor As String, nombreReceptor As String, fechaTimbrado As String, PAC As String, estado As String, Total As String, Moneda As String, TipoDeCambio As String, tipo As String)
 
 
-        PartitionKey = Now.ToString("yyyy-MM-dd")
-        RowKey = Now.ToString("yyyy-MM-ddTHH:mm:ss.fffffffZ") + UUID
+        Dim ahora As DateTime = Now
+        PartitionKey = ahora.ToString("yyyy-MM-dd")
+        RowKey = ahora.ToString("yyyy-MM-ddTHH:mm:ss.fffffffZ") + UUID
         Me.rfc = RFC
         Me.Correo = correo
         Me.Folio = folio
@@ -121,6 +122,11 @@ Public Class UUIDS
             fechaTimbrado = CType(retrievedResult.Result, UUIDS).fechaTimbrado
             Estado = CType(retrievedResult.Result, UUIDS).Estado
             tipo = CType(retrievedResult.Result, UUIDS).tipo
+            Total = CType(retrievedResult.Result, UUIDS).Total
+            Moneda = CType(retrievedResult.Result, UUIDS).Moneda
+            tipoDeCambio = CType(retrievedResult.Result, UUIDS).tipoDeCambio
+            PAC = CType(retrievedResult.Result, UUIDS).PAC
+            rfc = CType(retrievedResult.Result, UUIDS).rfc
             Mensaje = "Ok."
 
         Else
@@ -189,7 +195,7 @@ Public Class UUIDS
             xml += " Timestamp='" & UUID.Timestamp.ToString("yyyy-MM-ddTHH:mm:ss.fffffffZ") & "'"
             xml += " Correo='" & If(UUID.Correo, "").Replace("&", "&amp;").Replace("<", "&lt;").Replace(">", "&gt;").Replace("""", "&quot;").Replace("'", "&apos;") & "'"
             xml += " serie='" & If(UUID.Serie, "").Replace("&", "&amp;").Replace("<", "&lt;").Replace(">", "&gt;").Replace("""", "&quot;").Replace("'", "&apos;") & "'"
-            xml += " folio='" & UUID.Folio & "'"
+            xml += " folio='" & If(UUID.Folio, "").Replace("&", "&amp;").Replace("<", "&lt;").Replace(">", "&gt;").Replace("""", "&quot;").Replace("'", "&apos;") & "'"
             xml += " rfcReceptor='" & If(UUID.rfcReceptor, "").Replace("&", "&amp;").Replace("<", "&lt;").Replace(">", "&gt;").Replace("""", "&quot;").Replace("'", "&apos;") & "'"
             xml += " nombreReceptor='" & If(UUID.NombreReceptor, "").Replace("&", "&amp;").Replace("<", "&lt;").Replace(">", "&gt;").Replace("""", "&quot;").Replace("'", "&apos;") & "'"
             xml += " fechaTimbrado='" & If(UUID.fechaTimbrado, "").Replace("&", "&amp;").Replace("<", "&lt;").Replace(">", "&gt;").Replace("""", "&quot;").Replace("'", "&apos;") & "'"
@@ -197,8 +203,8 @@ Public Class UUIDS
             xml += " total='" & If(UUID.Total, "").Replace("&", "&amp;").Replace("<", "&lt;").Replace(">", "&gt;").Replace("""", "&quot;").Replace("'", "&apos;") & "'"
             xml += " tipoDeCambio='" & If(UUID.tipoDeCambio, "").Replace("&", "&amp;").Replace("<", "&lt;").Replace(">", "&gt;").Replace("""", "&quot;").Replace("'", "&apos;") & "'"
             xml += " moneda='" & If(UUID.Moneda, "").Replace("&", "&amp;").Replace("<", "&lt;").Replace(">", "&gt;").Replace("""", "&quot;").Replace("'", "&apos;") & "'"
-            xml += " PAC='" & UUID.PAC & "'"
-            xml += " tipo='" & UUID.tipo & "'"
+            xml += " PAC='" & If(UUID.PAC, "").Replace("&", "&amp;").Replace("<", "&lt;").Replace(">", "&gt;").Replace("""", "&quot;").Replace("'", "&apos;") & "'"
+            xml += " tipo='" & If(UUID.tipo, "").Replace("&", "&amp;").Replace("<", "&lt;").Replace(">", "&gt;").Replace("""", "&quot;").Replace("'", "&apos;") & "'"
             xml += " />" & vbCrLf
 
         Next
