@@ -206,12 +206,12 @@ Public Class Facturas33
             xml += " Timestamp='" & c.Timestamp.ToString("yyyy-MM-ddTHH:mm:ss.fffffffZ") & "'"
             xml += " Correo='" & (If(c.Correo, "").Replace("&", "&amp;").Replace("<", "&lt;").Replace(">", "&gt;").Replace("""", "&quot;").Replace("'", "&apos;")) & "'"
             xml += " serie='" & (If(c.Serie, "").Replace("&", "&amp;").Replace("<", "&lt;").Replace(">", "&gt;").Replace("""", "&quot;").Replace("'", "&apos;")) & "'"
-            xml += " folio='" & c.Folio & "'"
+            xml += " folio='" & (If(c.Folio, "").Replace("&", "&amp;").Replace("<", "&lt;").Replace(">", "&gt;").Replace("""", "&quot;").Replace("'", "&apos;")) & "'"
             xml += " rfcReceptor='" & (If(c.rfcReceptor, "").Replace("&", "&amp;").Replace("<", "&lt;").Replace(">", "&gt;").Replace("""", "&quot;").Replace("'", "&apos;")) & "'"
             xml += " nombreReceptor='" & (If(c.NombreReceptor, "").Replace("&", "&amp;").Replace("<", "&lt;").Replace(">", "&gt;").Replace("""", "&quot;").Replace("'", "&apos;")) & "'"
             xml += " fechaTimbrado='" & (If(c.fechaTimbrado, "").Replace("&", "&amp;").Replace("<", "&lt;").Replace(">", "&gt;").Replace("""", "&quot;").Replace("'", "&apos;")) & "'"
-            xml += " PAC='" & c.PAC & "'"
-            xml += " tipo='" & c.tipo & "'"
+            xml += " PAC='" & (If(c.PAC, "").Replace("&", "&amp;").Replace("<", "&lt;").Replace(">", "&gt;").Replace("""", "&quot;").Replace("'", "&apos;")) & "'"
+            xml += " tipo='" & (If(c.tipo, "").Replace("&", "&amp;").Replace("<", "&lt;").Replace(">", "&gt;").Replace("""", "&quot;").Replace("'", "&apos;")) & "'"
             xml += " />" + vbCrLf
         Next
 
@@ -260,7 +260,7 @@ Public Class Facturas33
 
         For Each c As Facturas33 In tabla.Results
             xml += "<factura"
-            xml += " PartitionKey='" & c.PartitionKey & "'"
+            xml += " PartitionKey='" & (If(c.PartitionKey, "").Replace("&", "&amp;").Replace("<", "&lt;").Replace(">", "&gt;").Replace("""", "&quot;").Replace("'", "&apos;")) & "'"
             xml += " RowKey='" & c.RowKey & "'"
             xml += " Timestamp='" & c.Timestamp.ToString("yyyy-MM-ddTHH:mm:ss.fffffffZ") & "'"
             xml += " />" + vbCrLf
@@ -300,7 +300,7 @@ Public Class Facturas33
 
         For Each c As Facturas33 In tabla.Results
             xml += "<cancelacion"
-            xml += " PartitionKey='" & c.PartitionKey & "'"
+            xml += " PartitionKey='" & (If(c.PartitionKey, "").Replace("&", "&amp;").Replace("<", "&lt;").Replace(">", "&gt;").Replace("""", "&quot;").Replace("'", "&apos;")) & "'"
             xml += " RowKey='" & c.RowKey & "'"
             xml += " Timestamp='" & c.Timestamp.ToString("yyyy-MM-ddTHH:mm:ss.fffffffZ") & "'"
             xml += " />" + vbCrLf
