@@ -63,15 +63,15 @@ Public Class MainClass
         ' a name with lowercase "bitacora" and ".zip".
         Dim xmlFile As String = Path.GetTempPath() & Path.GetFileName(txtBitacora.Text).Replace("bitacora", "bitacoraskus").Replace(".zip", ".xml")
         Dim xmlFileSchema As String = Path.GetTempPath() & Path.GetFileName(txtBitacora.Text).Replace("bitacora", "bitacoraskusschema").Replace(".zip", ".xml")
-        Dim xmlFileProds As String = Path.GetTempPath() & Path.GetFileName(txtBitacora.Text).Replace("bitacora", "bitacorazonas").Replace(".zip", ".xml")
-        Dim xmlFileProdsSchema As String = Path.GetTempPath() & Path.GetFileName(txtBitacora.Text).Replace("bitacora", "bitacorazonasschema").Replace(".zip", ".xml")
+        Dim xmlFileZonas As String = Path.GetTempPath() & Path.GetFileName(txtBitacora.Text).Replace("bitacora", "bitacorazonas").Replace(".zip", ".xml")
+        Dim xmlFileZonasSchema As String = Path.GetTempPath() & Path.GetFileName(txtBitacora.Text).Replace("bitacora", "bitacorazonasschema").Replace(".zip", ".xml")
 
         If Not IO.File.Exists(xmlFile) Then
             MessageBox.Show("El archivo de bitacora no fue extraido correctamente", "", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
             Return
         End If
 
-        If Not IO.File.Exists(xmlFileProds) Then
+        If Not IO.File.Exists(xmlFileZonas) Then
             MessageBox.Show("El archivo de bitacora no fue extraido correctamente", "", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
             Return
         End If
@@ -90,13 +90,13 @@ Public Class MainClass
             Application.DoEvents()
         Next
 
-        Dim prods As New DataTable()
+        Dim zonas As New DataTable()
 
-        prods.ReadXmlSchema(xmlFileProdsSchema)
-        prods.ReadXml(xmlFileProds)
+        zonas.ReadXmlSchema(xmlFileZonasSchema)
+        zonas.ReadXml(xmlFileZonas)
 
         Dim p As DataRow
-        For Each p In prods.Rows
+        For Each p In zonas.Rows
             Label2.Text = p("zona")
             Application.DoEvents()
         Next
