@@ -189,8 +189,7 @@ Public Class MainClass
 
     Public Sub creaTabla()
         'Creamos la tabla en la Base de Datos
-        Dim resulta = sqlite.Execute("CREATE TABLE IF NOT EXISTS act (ID INTEGER PRIMARY KEY ASC, 'name' TETX, 'description' TEXT, 'code' TEXT, 'frm' TEXT, 'referen' TEXT, type TEXT, result TEXT, autostart TEXT)")
-        Console.WriteLine(resulta)
+        Console.WriteLine(sqlite.Execute("CREATE TABLE IF NOT EXISTS act (ID INTEGER PRIMARY KEY ASC, 'name' TETX, 'description' TEXT, 'code' TEXT, 'frm' TEXT, 'referen' TEXT, type TEXT, result TEXT, autostart TEXT)"))
     End Sub
 
     ''' <summary>
