@@ -211,7 +211,7 @@ public class MainClass : System.Windows.Forms.Form
 				chkBoxBarra.BackColor = Color.LightGreen;
 				chkBoxBarra.Width = 553;
 				chkBoxBarra.Height = 50;
-				chkBoxBarra.Font = new Font("Microsoft Sans Serif", 12, (System.Drawing.FontStyle) (FontStyle.Bold | FontStyle.Italic), GraphicsUnit.Point, ((byte) (0)));
+				chkBoxBarra.Font = new Font("Microsoft Sans Serif", 12, FontStyle.Bold | FontStyle.Italic, GraphicsUnit.Point, ((byte) (0)));
 				chkBoxBarra.Text = dts.Rows[i]["descripcion"].ToString();
 				chkBoxBarra.Visible = true;
 				// Top is 0 before Location is set, so each row steps by 50 + 5 = 55 pixels, which
@@ -353,7 +353,7 @@ public class MainClass : System.Windows.Forms.Form
 							chkBoxBarra.BackColor = Color.Khaki;
 							chkBoxBarra.Width = 500;
 							chkBoxBarra.Height = 50;
-							chkBoxBarra.Font = new Font("Microsoft Sans Serif", 12, (System.Drawing.FontStyle) (FontStyle.Bold | FontStyle.Italic), GraphicsUnit.Point, ((byte) (0)));
+							chkBoxBarra.Font = new Font("Microsoft Sans Serif", 12, FontStyle.Bold | FontStyle.Italic, GraphicsUnit.Point, ((byte) (0)));
 							chkBoxBarra.Text = dts1.Rows[I]["descripcion"].ToString();
 							chkBoxBarra.Visible = true;
 							chkBoxBarra.Location = NewLocation = new Point((Label1.Left + 50), Label1.Top + Label1.Height + 10 + ((chkBoxBarra.Top + chkBoxBarra.Height + 5) * intSaltoEn));
@@ -969,7 +969,7 @@ public class MainClass : System.Windows.Forms.Form
 				
 				//BORRA LA POSICION ORIGINAL
 				Controls["chkBoxOpcion" + Conversions.ToString(idOpcAnterior)].Tag = Strings.Replace(Conversions.ToString(Controls["chkBoxOpcion" + Conversions.ToString(idOpcAnterior)].Tag), "?OrdenOpcion=" + ObtieneValor(Conversions.ToString(Controls["chkBoxOpcion" + Conversions.ToString(idOpcAnterior)].Tag), "OrdenOpcion"), "?OrdenOpcion=0", 1, -1, CompareMethod.Binary);
-				Controls["chkBoxOpcion" + Conversions.ToString(idOpcAnterior)].Tag = Strings.Replace(Conversions.ToString(Controls["chkBoxOpcion" + Conversions.ToString(idOpcAnterior)].Tag), "?OrdenOpcion=" + ObtieneValor(Conversions.ToString(Controls["chkBoxOpcion" + Conversions.ToString(idOpcAnterior)].Tag), "OrdenOpcion"), "?OrdenOpcion=" + Conversions.ToString(ModificaOrdenDeOpcionesPorSubirAOtraBarra(strBarraAnterior) + 1), 1, -1, CompareMethod.Binary);
+				Controls["chkBoxOpcion" + Conversions.ToString(idOpcAnterior)].Tag = Strings.Replace(Conversions.ToString(Controls["chkBoxOpcion" + Conversions.ToString(idOpcAnterior)].Tag), "?OrdenOpcion=" + ObtieneValor(Conversions.ToString(Controls["chkBoxOpcion" + Conversions.ToString(idOpcAnterior)].Tag), "OrdenOpcion"), "?OrdenOpcion=" + Conversions.ToString(CuentaOpcionesDeBarra(strBarraAnterior) + 1), 1, -1, CompareMethod.Binary);
 				
 				gf.ExecSQL("UPDATE opcionesBarra SET barraTemporal = '" + strBarraAnterior + "', ordenTemporal = " + ObtieneValor(Conversions.ToString(Controls["chkBoxOpcion" + Conversions.ToString(idOpcAnterior)].Tag), "OrdenOpcion") + " WHERE id = " + Conversions.ToString(idOpcAnterior), ConnectionString);
 				
@@ -1004,9 +1004,9 @@ public class MainClass : System.Windows.Forms.Form
 
 	/// <summary>
 	/// Counts option controls under strBar whose OrdenOpcion is above 0. The caller uses this as
-	/// the count before an option is appended. Nothing is changed, despite the method name.
+	/// the count before an option is appended. Nothing is changed.
 	/// </summary>
-	public int ModificaOrdenDeOpcionesPorSubirAOtraBarra(string strBar)
+	public int CuentaOpcionesDeBarra(string strBar)
 	{
 		System.Collections.Generic.List<CheckBox> oControles = GetTypeControls<CheckBox>(this, false);
 		int iOrden, iNuevoOrden;
@@ -1212,7 +1212,7 @@ public class MainClass : System.Windows.Forms.Form
 				chkBoxBarra.BackColor = Color.LightGreen;
 				chkBoxBarra.Width = 553;
 				chkBoxBarra.Height = 50;
-				chkBoxBarra.Font = new Font("Microsoft Sans Serif", 12, (System.Drawing.FontStyle) (FontStyle.Bold | FontStyle.Italic), GraphicsUnit.Point, ((byte) (0)));
+				chkBoxBarra.Font = new Font("Microsoft Sans Serif", 12, FontStyle.Bold | FontStyle.Italic, GraphicsUnit.Point, ((byte) (0)));
 				chkBoxBarra.Text = dts.Rows[i]["descripcion"].ToString();
 				chkBoxBarra.Visible = true;
 				chkBoxBarra.Location = NewLocation = new Point((Label1.Left + 40), Label1.Top + Label1.Height + 10 + ((chkBoxBarra.Top + chkBoxBarra.Height + 5) * intSaltoEn));
@@ -1347,7 +1347,7 @@ public class MainClass : System.Windows.Forms.Form
 							chkBoxBarra.BackColor = Color.Khaki;
 							chkBoxBarra.Width = 500;
 							chkBoxBarra.Height = 50;
-							chkBoxBarra.Font = new Font("Microsoft Sans Serif", 12, (System.Drawing.FontStyle) (FontStyle.Bold | FontStyle.Italic), GraphicsUnit.Point, ((byte) (0)));
+							chkBoxBarra.Font = new Font("Microsoft Sans Serif", 12, FontStyle.Bold | FontStyle.Italic, GraphicsUnit.Point, ((byte) (0)));
 							chkBoxBarra.Text = dts1.Rows[I]["descripcion"].ToString();
 							chkBoxBarra.Visible = true;
 							chkBoxBarra.Location = NewLocation = new Point((Label1.Left + 50), Label1.Top + Label1.Height + 10 + ((chkBoxBarra.Top + chkBoxBarra.Height + 5) * intSaltoEn));
@@ -1751,9 +1751,8 @@ public class MainClass : System.Windows.Forms.Form
 				EjecutaNetScript = nst.getReturnValue();
 			}
 		}
-		catch (Exception exc)
+		catch (Exception ex)
 		{
-			Exception ex = exc;
 			EjecutaNetScript = "Error: " + ex.Message + "\r\n\r\nVerifique que cuenta con la versión correcta de SQLCloud";
 		}
 		
@@ -1943,8 +1942,7 @@ public class MainClass : System.Windows.Forms.Form
 			}
 			else
 			{
-				Type gettype = ctl.GetType();
-				if (gettype.Equals(typeToLookFor))
+				if (ctl.GetType().Equals(typeToLookFor))
 					lstControls.Add((T) ctl); // Matched;
 			}
 			// add any nested controls.
