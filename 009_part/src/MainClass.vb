@@ -75,11 +75,11 @@ Public Class MainClass
         Dim dtCompras As DataTable
         Dim dtPartCompras As DataTable
         Dim dtExistentes As DataTable
-        Dim strGUID As String = "", strGUIDPart As String = ""
+        Dim strGUID As String = "", strResultado As String = ""
         Dim i As Integer
         Dim j As Integer
         Try
-            strGUIDPart = ""
+            strResultado = ""
             strGUID = ""
             ' Pending means statusazure is NULL and GUID is set. A NULL estado also excludes the
             ' row, because estado <> 'PE' is not true for NULL in SQL.
@@ -176,10 +176,10 @@ Public Class MainClass
 
 
                 ' Exec returns "Ok." on success and error text otherwise.
-                strGUIDPart = sqlite.Exec
-                If strGUIDPart <> "Ok." Then
+                strResultado = sqlite.Exec
+                If strResultado <> "Ok." Then
                     dtCompras = Nothing
-                    logErrorFile("Error al salvar el registro de la tabla comprasAcumuladas: " & strGUIDPart)
+                    logErrorFile("Error al salvar el registro de la tabla comprasAcumuladas: " & strResultado)
                     Return False
                 End If
                 
@@ -246,11 +246,11 @@ Public Class MainClass
 
                     sqlite.AddField("piezas", Val2(cNull(dtPartCompras.Rows(j)("piezas").ToString)))
 
-                    strGUIDPart = sqlite.Exec
-                    If strGUIDPart <> "Ok." Then
+                    strResultado = sqlite.Exec
+                    If strResultado <> "Ok." Then
                         dtPartCompras = Nothing
                         dtCompras = Nothing
-                        logErrorFile("Error al salvar el registro de la tabla partcompAcumuladas: " & strGUIDPart)
+                        logErrorFile("Error al salvar el registro de la tabla partcompAcumuladas: " & strResultado)
                         Return False
                     End If
 
