@@ -169,8 +169,8 @@ Public Class MainClass
     End Function
     Private Function cNull(ByVal dato As String) As String
         Try
-            ' A Nothing argument throws on ToString and yields "".
-            Return dato.ToString.Trim
+            ' A Nothing argument throws on Trim and yields "".
+            Return dato.Trim
         Catch
             Return ""
         End Try
