@@ -694,7 +694,7 @@ public class MainClass : Form
 	private void txtFormato_KeyDown(object sender, KeyEventArgs e)
 	{
 		// Enter is accepted by key code or by key value 13.
-		if (e.KeyCode == Keys.Return | e.KeyValue == 13) {
+		if (e.KeyCode == Keys.Return | e.KeyValue == (int)Keys.Return) {
 			LlenaFormato(cNull(txtFormato.Text));
 			btnAgregar.Focus();
 		} else if ((e.KeyData) == (Keys.Down)) {
@@ -953,9 +953,7 @@ public class MainClass : Form
 				logErrorFile("El formato " + cNull(r["guid"]) + " no existe localmente");
 				return;
 			}
-			var dataRow = dtRow.Rows[0];
-
-			val = SalvaPaquete(dataRow, sql2);
+			val = SalvaPaquete(dtRow.Rows[0], sql2);
 			if (val != "Ok.") {
 				return;
 			}
@@ -1081,7 +1079,7 @@ public class MainClass : Form
 	/// <summary>
 	/// Does the same work as EjecutaNetScript with the same arguments and results.
 	/// </summary>
-	public string ioneta(string Procedimiento, string Referencias, string Uid, string Estacion, bool CompileOnMemory, string MyParameters, object NetObject = null)
+	public string EjecutaNetScriptCopia(string Procedimiento, string Referencias, string Uid, string Estacion, bool CompileOnMemory, string MyParameters, object NetObject = null)
 	{
 		try
 		{
