@@ -94,7 +94,7 @@ Public Class MainClass
     Private Function cNull(ByVal dato As String) As String
         Try
             ' A Nothing argument throws here and becomes "".
-            cNull = dato.ToString.Trim
+            cNull = dato.Trim
         Catch
             cNull = ""
         End Try
