@@ -187,9 +187,7 @@ Public Class MainClass
     End Sub
 
     Sub enviaHTML(strName As String, strHTML As String)
-        Dim a As String
-        a = sq.SetDescriptionCloudBlob("" & strName, "" & strHTML, "Ventas últimos 8 días")
-        log("SetBlob: " & a.ToString)
+        log("SetBlob: " & sq.SetDescriptionCloudBlob("" & strName, "" & strHTML, "Ventas últimos 8 días"))
     End Sub
 
     Sub log(sData As String)
@@ -238,10 +236,10 @@ Public Class MainClass
                     If col.DataType.ToString = "System.DateTime" Then
                         ' Keeps only the first 10 characters of the culture's date text. It throws
                         ' if that text is shorter.
-                        cad &= "'" & Replace(row.Item(col.ColumnName).ToString, "'", "\'", 1, -1, CompareMethod.Binary).ToString.Substring(0, 10) & "'"
+                        cad &= "'" & Replace(row.Item(col.ColumnName).ToString, "'", "\'", 1, -1, CompareMethod.Binary).Substring(0, 10) & "'"
                     Else
                         If row.Item(col.ColumnName).ToString <> "" Then
-                            cad &= "'" & Replace(row.Item(col.ColumnName).ToString, "'", "\'", 1, -1, CompareMethod.Binary).ToString & "'"
+                            cad &= "'" & Replace(row.Item(col.ColumnName).ToString, "'", "\'", 1, -1, CompareMethod.Binary) & "'"
                         Else
                             cad &= "'" & row.Item(col.ColumnName).ToString & "'"
                         End If
