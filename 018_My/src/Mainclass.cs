@@ -100,7 +100,7 @@ public class MainClass
 					msg = EnviaFPago(nVersion, row_terminal);
 					logFile(msg);
 					sql.Reset();
-					sql.CreateUpdate("terminales", Conversions.ToString("terminal = '" + sqlText(row_terminal["terminal"]) + "'"));
+					sql.CreateUpdate("terminales", "terminal = '" + sqlText(row_terminal["terminal"]) + "'");
 					// On error the message itself becomes the status and ultimocontacto keeps its
 					// old value; only success refreshes the contact time.
 					if (msg.StartsWith("Error"))
@@ -116,7 +116,7 @@ public class MainClass
 				{
 					Microsoft.VisualBasic.CompilerServices.ProjectData.SetProjectError(exSQL);
 					sql.Reset();
-					sql.CreateUpdate("terminales", Conversions.ToString("terminal = '" + sqlText(row_terminal["terminal"]) + "'"));
+					sql.CreateUpdate("terminales", "terminal = '" + sqlText(row_terminal["terminal"]) + "'");
 					sql.AddField("status", "Error: " + exSQL.ToString());
 					sql.Exec();
 					logFile("Error: " + exSQL.ToString());
@@ -160,7 +160,7 @@ public class MainClass
 				return EnviaFPagoRet;
 			}
 
-			sServer = Conversions.ToString("Data Source=" + terminal["data_source"] + ";Initial Catalog=" + terminal["initial_catalog"] + ";User ID=" + terminal["user_id"] + ";Password=" + terminal["password"] + ";Persist Security Info=True");
+			sServer = "Data Source=" + terminal["data_source"] + ";Initial Catalog=" + terminal["initial_catalog"] + ";User ID=" + terminal["user_id"] + ";Password=" + terminal["password"] + ";Persist Security Info=True";
 			logFile(Conversions.ToString(terminal["terminal"]));
 			Console.WriteLine("Data Source=" + terminal["data_source"] + ";Initial Catalog=" + terminal["initial_catalog"] + ";User ID=" + terminal["user_id"]);
 			cnTemp = new SqlConnection(sServer);
