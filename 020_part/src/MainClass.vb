@@ -163,13 +163,11 @@ Public Class MainClass
 
     End Sub
     Public Sub enviaHTML(ByVal strName As String, ByVal strHTML As String)
-        Dim a As String
-        a = Me.sq.SetDescriptionCloudBlob("" & strName, "" & strHTML, "Antiguedad de saldos")
-        log("SetBlob: " & a.ToString)
+        log("SetBlob: " & Me.sq.SetDescriptionCloudBlob("" & strName, "" & strHTML, "Antiguedad de saldos"))
     End Sub
     Public Sub log(ByVal sData As String)
         Dim logfile As String
-        sData = sData & Chr(13) & Chr(10)
+        sData = sData & vbCrLf
         ' There is one log file per day under AppPath\Temp, e.g. WR_Cobranza20240325.txt.
         logfile = String.Format("{0}\Temp\WR_Cobranza{1:yyyyMMdd}.txt", AppPath, Now)
         ' Write failures are ignored so logging never stops the run. The console still receives
@@ -218,7 +216,7 @@ Public Class MainClass
                         Sx = Sx & "'" & Replace(If(IsDBNull(drw(col.ColumnName)), "", CDate(drw(col.ColumnName)).ToShortDateString), "'", "\'") & "'"
                     Else
                         If Not drw(col.ColumnName).ToString = "" Then
-                            Sx = Sx & "'" & Replace(Replace(Replace(Replace(drw(col.ColumnName).ToString, "\", "\\"), "'", "\'"), vbCr, "\r"), vbLf, "\n").ToString & "'"
+                            Sx = Sx & "'" & Replace(Replace(Replace(Replace(drw(col.ColumnName).ToString, "\", "\\"), "'", "\'"), vbCr, "\r"), vbLf, "\n") & "'"
                         Else
                             Sx = Sx & "'" & drw(col.ColumnName).ToString & "'"
                         End If
@@ -236,7 +234,7 @@ Public Class MainClass
             End If
             ' Substring(1) drops the "[" added at the start of Sx, leaving the one added for the
             ' first column. Each row is written as [v1,v2,...].
-            rString = rString & Sx.Substring(1) & Chr(13) & Chr(10)
+            rString = rString & Sx.Substring(1) & vbCrLf
         Next
         rString = rString & "]);"
         Return rString
