@@ -193,7 +193,7 @@ Public Class MainClass
     Private Function cNull(ByVal dato As String) As String
         Dim s As String
         Try
-            s = dato.ToString.Trim
+            s = dato.Trim
         Catch
             s = ""
         End Try
