@@ -108,8 +108,7 @@ Public function update(Almacen as Integer ,ARTICULO as String ,CANTIDAD as Decim
      sql.addfield("usuario",Usuario)
      sql.addfield("usufecha",UsuFecha)
      sql.addfield("usuhora",UsuHora)
-    dim Result as String = sql.Exec()
-    return Result
+    return sql.Exec()
 end function
 
 Public function insertOrUpdate(Almacen as Integer ,ARTICULO as String ,CANTIDAD as Decimal ,Clave as String ,DESCUENTO as Decimal ,ID_SALIDA as Integer ,IMPUESTO as Object ,Lista as Integer ,OBSERV as String ,pedido as Integer ,POR_SURT as Decimal ,PRCANTIDAD as Integer ,PRDESCRIP as String ,PRECIO as Decimal ,PUID as String ,SURTIDO as Decimal ,Usuario as String ,UsuFecha as Date ,UsuHora as String ) as String

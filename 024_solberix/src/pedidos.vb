@@ -180,8 +180,7 @@ Public Class pedidos
         sql.AddField("usufecha", USUFECHA)
         sql.AddField("usuhora", USUHORA)
         sql.AddField("vend", VEND)
-        Dim ret As String = sql.Exec()
-        Return ret
+        Return sql.Exec()
     End Function
     ''' <summary>
     ''' Looks the order up by guid, then delegates to insert or update and returns that method's
