@@ -615,7 +615,7 @@ Partial Public Class MainClass
                 btnCancelar.Enabled = True
                 dgvPagos.Enabled = True
                 flpbtn.Enabled = True
-            ElseIf e.KeyCode = Keys.F1 Or (e.KeyCode >= 117 And e.KeyCode <= 120) Or (e.KeyCode >= 65 And e.KeyCode <= 90) Then
+            ElseIf e.KeyCode = Keys.F1 Or (e.KeyCode >= Keys.F6 And e.KeyCode <= Keys.F9) Or (e.KeyCode >= Keys.A And e.KeyCode <= Keys.Z) Then
                 txtMPago.Text = LlenaMetodoPagoD(e.KeyValue)
 
                 ' A DEV (voucher) payment must be tied to an unpaid voucher before an amount is
@@ -1610,7 +1610,6 @@ Partial Public Class MainClass
                 sql.CreateUpdate("ventas", "venta = '" & iVenta & "'")
             End If
             sql.AddField("serieDocumento", cSerieDocumento)
-            Dim noDoc As Long = UltimoConsecutivo
             sql.AddField("Tipo_doc", sTipoDocumento)
             sql.AddField("no_referen", UltimoConsecutivo)
             sql.AddField("Ocupado", 1)
