@@ -124,7 +124,7 @@ Public Class MainClass
 	End Sub
 	Public Sub log(sData As String)
 		sData &= vbCrLf
-		Dim path = String.Format("{0}\Temp\WR_Catalogogral{1:yyyyMMdd}.txt", ApppATH, Now())
+		Dim path = String.Format("{0}\Temp\WR_Catalogogral{1:yyyyMMdd}.txt", AppPath, Now())
 		' A failed file write is ignored, and the console line is still written.
 		Try
 			IO.File.AppendAllText(path, Now.ToString & " --- " & sData)
@@ -163,10 +163,10 @@ Public Class MainClass
 				' becomes a single-quoted string with \, apostrophes and line breaks escaped.
 				If column.DataType.ToString <> "System.Double" And column.DataType.ToString <> "System.Decimal" And column.DataType.ToString <> "System.Int32" Then
 					If column.DataType.ToString = "System.DateTime" Then
-						sLinea &= "'" & Replace(row(column.ColumnName).ToString, "'", "\'").ToString.Substring(0, 10) & "'"
+						sLinea &= "'" & Replace(row(column.ColumnName).ToString, "'", "\'").Substring(0, 10) & "'"
 					Else
 						If row(column.ColumnName).ToString <> "" Then
-							sLinea &= "'" & Replace(Replace(Replace(Replace(row(column.ColumnName).ToString, "\", "\\"), "'", "\'"), vbCr, "\r"), vbLf, "\n").ToString & "'"
+							sLinea &= "'" & Replace(Replace(Replace(Replace(row(column.ColumnName).ToString, "\", "\\"), "'", "\'"), vbCr, "\r"), vbLf, "\n") & "'"
 						Else
 							sLinea &= "'" & row(column.ColumnName).ToString & "'"
 						End If
