@@ -155,7 +155,7 @@ Public Class MainClass
         log("SetBlob: " & sResult.ToString)
     End Sub
     Public Sub log(sData As String)
-        sData &= Chr(13) & Chr(10)
+        sData &= vbCrLf
         ' One log file is written per day. AppendAllText does not create the Temp folder, and
         ' write failures are ignored, so the console still gets every line.
         Dim logFl As String = String.Format("{0}\Temp\WR_comprasxmes{1:yyyyMMdd}.txt", AppPath, Now)
@@ -204,12 +204,12 @@ Public Class MainClass
                 ' listed types are written bare.
                 If col.DataType.ToString <> "System.Double" And col.DataType.ToString <> "System.Decimal" And col.DataType.ToString <> "System.Integer" Then
                     If col.DataType.ToString = "System.DateTime" Then
-                        strRow &= "'" & Replace(rows(col.ColumnName).ToString, "'", "\'").ToString.Substring(0, 10) & "'"
+                        strRow &= "'" & Replace(rows(col.ColumnName).ToString, "'", "\'").Substring(0, 10) & "'"
                     Else
                         If rows(col.ColumnName).ToString <> "" Then
                             ' Single quotes are escaped so the value can sit inside a
                             ' single-quoted literal.
-                            strRow &= "'" & Replace(rows(col.ColumnName).ToString, "'", "\'").ToString & "'"
+                            strRow &= "'" & Replace(rows(col.ColumnName).ToString, "'", "\'") & "'"
                         Else
                             strRow &= "'" & rows(col.ColumnName).ToString & "'"
                         End If
@@ -228,7 +228,7 @@ Public Class MainClass
             End If
             ' Each row starts as "[[", and Substring(1) drops one bracket. For example, a row of
             ' "1 ene", 1500.5 and 900 becomes ['1 ene',1500.5,900], followed by a line break.
-            strJSON &= strRow.Substring(1) & Chr(13) & Chr(10)
+            strJSON &= strRow.Substring(1) & vbCrLf
         Next
         strJSON &= "]);"
         Return strJSON
