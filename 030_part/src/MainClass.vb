@@ -197,7 +197,7 @@ Public Class MainClass
 
     Sub logFile(sData As String)
         sData = sData & vbCrLf
-        ' One log file per day under AppPath\Temp (the folder the other logs use; a file system that tells case apart needs the same spelling).
+        ' One log file per day under AppPath\Temp, the folder the other logs use.
         Dim logpath As String = String.Format("{0}\LogMovsinv{1:yyyyMMdd}.txt", AppPath + "\Temp\", Now)
 
         ' A failed write is ignored so logging never stops the upload, and the console still gets
