@@ -107,7 +107,6 @@ Public Class coditable
         End If
     End Sub
     Public Function getItem() As String
-        Dim sResult As String
         Dim retrieveOperation As TableOperation = TableOperation.Retrieve(Of coditable)(PartitionKey, RowKey)
         Dim oCoditable As TableResult = Table.Execute(retrieveOperation)
         ' On a miss the fields keep their current values and only the message changes.
@@ -121,7 +120,6 @@ Public Class coditable
         Else
             Me._mensaje = "No se encontro registro"
         End If
-        sResult = Me._mensaje
-        Return sResult
+        Return Me._mensaje
     End Function
 End Class
