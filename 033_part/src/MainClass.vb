@@ -270,12 +270,12 @@ Public Class MainClass
                         If rstField.DataType.ToString() = "System.DateTime" Then
                             ' Only the first ten characters of the date's text are kept, and this
                             ' throws if that text is shorter.
-                            sRowData = sRowData & "'" & Replace(iReg(rstField.ColumnName).ToString(), "'", "\'").ToString.Substring(0, 10) & "'"
+                            sRowData = sRowData & "'" & Replace(iReg(rstField.ColumnName).ToString(), "'", "\'").Substring(0, 10) & "'"
                         Else
                             If Not (iReg(rstField.ColumnName).ToString() = "") Then
                                 ' \, single quotes and line breaks are escaped because each value
                                 ' sits inside a single-quoted script string.
-                                sRowData = sRowData & "'" & Replace(Replace(Replace(Replace(iReg(rstField.ColumnName).ToString(), "\", "\\"), "'", "\'"), vbCr, "\r"), vbLf, "\n").ToString() & "'"
+                                sRowData = sRowData & "'" & Replace(Replace(Replace(Replace(iReg(rstField.ColumnName).ToString(), "\", "\\"), "'", "\'"), vbCr, "\r"), vbLf, "\n") & "'"
                             Else
                                 sRowData = sRowData & "'" & iReg(rstField.ColumnName).ToString() & "'"
                             End If
