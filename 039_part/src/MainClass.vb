@@ -202,14 +202,14 @@ Public Class MainClass
     End Sub
 
     Private Sub btnCerrar_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles btnCerrar.KeyPress
-        ' Character 13 is Enter, and it triggers the button's click.
-        If e.KeyChar = Convert.ToChar(13) Then
+        ' Enter types a carriage return, and it triggers the button's click.
+        If e.KeyChar = ControlChars.Cr Then
             btnCerrar.PerformClick()
         End If
     End Sub
 
     Private Sub btnBusqueda3_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles btnBusqueda3.KeyPress
-        If e.KeyChar = Convert.ToChar(13) Then
+        If e.KeyChar = ControlChars.Cr Then
             btnBusqueda3.PerformClick()
         End If
     End Sub
@@ -641,16 +641,16 @@ Public Class MainClass
     ''' "" when MyParameters is empty or when no pair matches.
     ''' </summary>
     Public Function ObtieneParametro(ByVal strParametro As String) As String
-        Dim bb As Boolean, strRes As String, j As Integer, i As Integer, strParam As String
+        Dim bBuscando As Boolean, strRes As String, j As Integer, i As Integer, strParam As String
 
         strRes = MyParameters
 
-        bb = True
+        bBuscando = True
         If MyParameters = "" Then
             ObtieneParametro = ""
             Exit Function
         End If
-        Do While bb
+        Do While bBuscando
             i = strRes.IndexOf("?")
             j = strRes.IndexOf("=")
 
@@ -659,7 +659,7 @@ Public Class MainClass
                 ' starting with "?" on every pass.
                 strParam = Mid(strRes, i + 2, j - 1)
                 If UCase(strParam) = UCase(strParametro) Then
-                    bb = False
+                    bBuscando = False
                     i = j + 2
                     strRes = Mid(strRes, i)
 
@@ -675,12 +675,12 @@ Public Class MainClass
                     If i >= 0 And j >= 0 Then
                         strRes = Mid(strRes, i + 1)
                     Else
-                        bb = False
+                        bBuscando = False
                         strRes = ""
                     End If
                 End If
             Else
-                bb = False
+                bBuscando = False
                 strRes = ""
             End If
         Loop
