@@ -116,7 +116,7 @@ Public Class MainClass
 
                     ' Quotes are doubled because the terminal is placed inside SQL string
                     ' literals.
-                    Dim sTerminal As String = CStr("" & row.Item("terminal")).Replace("'", "''")
+                    Dim sTerminal As String = ("" & row.Item("terminal")).Replace("'", "''")
                     Dim sSQL
                     sSQL = "SELECT "
                     'ventas
@@ -297,7 +297,7 @@ Public Class MainClass
         Return s
     End Function
 
-    Private Sub Button1_Click(sender As Object, e As EventArgs) Handles btnActualizar.Click
+    Private Sub btnActualizar_Click(sender As Object, e As EventArgs) Handles btnActualizar.Click
         RefreshGrid()
     End Sub
 
