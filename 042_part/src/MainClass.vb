@@ -448,7 +448,7 @@ Public Class MainClass
         'Function para limpiar espacios.
         Try
             ' Returns "" when dato is Nothing.
-            Return dato.ToString.Trim
+            Return dato.Trim
         Catch
             Return ""
         End Try
@@ -460,50 +460,50 @@ Public Class MainClass
     ''' name gives "".
     ''' </summary>
     Function ObtieneParametro(ByVal strParametro As String) As String
-        Dim lAciertos As Boolean
+        Dim lBuscando As Boolean
         Dim lPosPreg, lPosIgual As Integer
-        Dim cPosPreg As String
-        Dim cContador As String = MyParameters
+        Dim cNombre As String
+        Dim cParametros As String = MyParameters
 
-        lAciertos = True
+        lBuscando = True
 
         If MyParameters = "" Then
             Return ""
         End If
 
-        While lAciertos = True
-            lPosPreg = cContador.IndexOf("?")
-            lPosIgual = cContador.IndexOf("=")
+        While lBuscando = True
+            lPosPreg = cParametros.IndexOf("?")
+            lPosIgual = cParametros.IndexOf("=")
             If lPosPreg >= 0 And lPosIgual >= 0 Then
-                cPosPreg = Mid(cContador, lPosPreg + 2, lPosIgual - 1)
-                If UCase(cPosPreg) = UCase(strParametro) Then
-                    lAciertos = False
+                cNombre = Mid(cParametros, lPosPreg + 2, lPosIgual - 1)
+                If UCase(cNombre) = UCase(strParametro) Then
+                    lBuscando = False
                     lPosPreg = lPosIgual + 2
-                    cContador = Mid(cContador, lPosPreg)
-                    lPosIgual = cContador.IndexOf("?")
+                    cParametros = Mid(cParametros, lPosPreg)
+                    lPosIgual = cParametros.IndexOf("?")
                     If lPosIgual >= 0 Then
-                        cContador = Mid(cContador, 1, lPosIgual)
+                        cParametros = Mid(cParametros, 1, lPosIgual)
                     End If
                 Else
                     ' Each pass trims the text so "?" is first, which makes lPosIgual - 1 the
                     ' length of the name.
-                    cContador = Mid(cContador, lPosIgual + 2)
-                    lPosPreg = cContador.IndexOf("?")
-                    lPosIgual = cContador.IndexOf("=")
+                    cParametros = Mid(cParametros, lPosIgual + 2)
+                    lPosPreg = cParametros.IndexOf("?")
+                    lPosIgual = cParametros.IndexOf("=")
 
                     If lPosPreg >= 0 And lPosIgual >= 0 Then
-                        cContador = Mid(cContador, lPosPreg + 1)
+                        cParametros = Mid(cParametros, lPosPreg + 1)
                     Else
-                        lAciertos = False
-                        cContador = ""
+                        lBuscando = False
+                        cParametros = ""
                     End If
                 End If
             Else
-                lAciertos = False
-                cContador = ""
+                lBuscando = False
+                cParametros = ""
             End If
         End While
-        Return cContador
+        Return cParametros
     End Function
 
     Private Sub MyMessage(ByVal mensaje As String)
