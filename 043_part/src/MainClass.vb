@@ -100,9 +100,7 @@ Public Class MainClass
         If PrinterName <> "" Then
             Me.Text = "Editando impresora: " & PrinterName
 
-            Dim x2 As String = "SELECT  * FROM r_impresoras WHERE Impresora = '" & Replace(PrinterName, "'", "''") & "' ORDER BY  impresora"
-
-            llenaCombo(x2)
+            llenaCombo("SELECT  * FROM r_impresoras WHERE Impresora = '" & Replace(PrinterName, "'", "''") & "' ORDER BY  impresora")
         End If
     End Sub
 
@@ -111,7 +109,7 @@ Public Class MainClass
         ComboBox1.Items.Clear()
 
         For Each printer As String In PrinterSettings.InstalledPrinters
-            ComboBox1.Items.Add(printer.ToString)
+            ComboBox1.Items.Add(printer)
         Next
     End Sub
 
@@ -168,7 +166,7 @@ Public Class MainClass
     Private Function cNull(dato As String) As String
         Try
             ' Nothing throws here and becomes "".
-            cNull = dato.ToString().Trim
+            cNull = dato.Trim
         Catch ex As Exception
             cNull = ""
         End Try
@@ -181,7 +179,7 @@ Public Class MainClass
     Public Function ObtieneParametro(ByVal strParametro As String) As String
         Dim mParam As String = ""
         Dim actParam As String = MyParameters
-        Dim s As Boolean = True
+        Dim bBuscando As Boolean = True
         Dim pSig As Integer = 0
         Dim pIgual As Integer = 0
 
@@ -189,7 +187,7 @@ Public Class MainClass
             Return ""
         End If
 
-        Do While s
+        Do While bBuscando
             pSig = actParam.IndexOf("?")
             pIgual = actParam.IndexOf("=")
 
@@ -199,7 +197,7 @@ Public Class MainClass
                 ' when the string starts with "?".
                 mParam = Mid(actParam, pSig + 2, pIgual - 1)
                 If UCase(mParam) = UCase(strParametro) Then
-                    s = False
+                    bBuscando = False
                     ' Skip past "=" so the text starts at the value. In the example, Mid(s, 12)
                     ' gives "Caja?X=1", which is then cut at the next "?" to give "Caja".
                     pSig = pIgual + 2
@@ -216,12 +214,12 @@ Public Class MainClass
                     If pSig >= 0 And pIgual >= 0 Then
                         actParam = Mid(actParam, pSig + 1)
                     Else
-                        s = False
+                        bBuscando = False
                         actParam = ""
                     End If
                 End If
             Else
-                s = False
+                bBuscando = False
                 actParam = ""
             End If
         Loop
