@@ -67,7 +67,7 @@ Public Class MainClass
     ''' </summary>
     Private Function cNull(dato As String) As String
         Try
-            Return dato.ToString.Trim
+            Return dato.Trim
         Catch
             Return ""
         End Try
