@@ -212,7 +212,7 @@ Public Class MainClass
     ''' </summary>
     Private Function cNull(dato As String) As String
         Try
-            Return CStr(dato.ToString.Trim())
+            Return dato.Trim()
         Catch
             Return ""
         End Try
