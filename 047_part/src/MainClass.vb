@@ -68,13 +68,13 @@ Public Class MainClass
                 Console.WriteLine(dt.Rows(i).Item("emailcobranza").ToString())
                 For Each x In correos
                     Console.WriteLine(x)
-                    If x.ToString.Trim <> "" Then
+                    If x.Trim <> "" Then
                         ' A customer address gets one statement per day. This check matches the
                         ' yyyyMMdd value written at the EdoCuentaEnviado insert, so both formats
                         ' must stay the same.
-                        Dim dtEnviado = SQLTable("select * from EdoCuentaEnviado where usufecha = '" & Now.ToString("yyyyMMdd") & "' and cliente='" & Replace(dt.Rows(i).Item("cliente").ToString(), "'", "''") & "' and correo='" & Replace(x.ToString.Trim, "'", "''") & "'", ConnectionString)
+                        Dim dtEnviado = SQLTable("select * from EdoCuentaEnviado where usufecha = '" & Now.ToString("yyyyMMdd") & "' and cliente='" & Replace(dt.Rows(i).Item("cliente").ToString(), "'", "''") & "' and correo='" & Replace(x.Trim, "'", "''") & "'", ConnectionString)
                         If dtEnviado.Rows.Count = 0 Then
-                            EnviaCliente(dt.Rows(i).Item("cliente"), dt.Rows(i).Item("nombre"), x.ToString.Trim)
+                            EnviaCliente(dt.Rows(i).Item("cliente"), dt.Rows(i).Item("nombre"), x.Trim)
                         End If
                     End If
 
@@ -82,12 +82,12 @@ Public Class MainClass
 
                 For Each z In correosCobranza
                     Console.WriteLine(z)
-                    If z.ToString.Trim <> "" Then
+                    If z.Trim <> "" Then
                         ' If an address appears in both lists, its second pass finds the row
                         ' recorded by the first successful send and is skipped.
-                        Dim dtEnviado = SQLTable("select * from EdoCuentaEnviado where usufecha = '" & Now.ToString("yyyyMMdd") & "' and cliente='" & Replace(dt.Rows(i).Item("cliente").ToString(), "'", "''") & "' and correo='" & Replace(z.ToString.Trim, "'", "''") & "'", ConnectionString)
+                        Dim dtEnviado = SQLTable("select * from EdoCuentaEnviado where usufecha = '" & Now.ToString("yyyyMMdd") & "' and cliente='" & Replace(dt.Rows(i).Item("cliente").ToString(), "'", "''") & "' and correo='" & Replace(z.Trim, "'", "''") & "'", ConnectionString)
                         If dtEnviado.Rows.Count = 0 Then
-                            EnviaCliente(dt.Rows(i).Item("cliente"), dt.Rows(i).Item("nombre"), z.ToString.Trim)
+                            EnviaCliente(dt.Rows(i).Item("cliente"), dt.Rows(i).Item("nombre"), z.Trim)
                         End If
                     End If
                 Next
@@ -108,7 +108,7 @@ Public Class MainClass
             Dim sWhereSQL = " AND cobranza.cliente = '" + Replace(Cliente, "'", "''") + "'"
             Dim command As SqlCommand
             Dim rp As New ReportesCLOUD
-            Dim domainName As String
+            Dim sConsulta As String
             Dim pathPDF As String = ""
             Dim TituloEdocta As String = ""
 
@@ -184,12 +184,12 @@ Public Class MainClass
 
 
             TituloEdocta = "Estado de cuenta al día " & Now.Date.ToString("dd/MM/yyyy")
-            domainName = "SELECT * FROM EdoCuentaDatos "
+            sConsulta = "SELECT * FROM EdoCuentaDatos "
             rp.LoadReport(AppPath + "\mrt\Cobranza.mrt")
             rp.limpiaDatos()
             rp.descativaSalvar()
 
-            Dim Msg = rp.ReportQuery("cobranza", domainName.ToString(), ConnectionString)
+            Dim Msg = rp.ReportQuery("cobranza", sConsulta, ConnectionString)
             rp.SincronizaDatos()
 
 
@@ -417,7 +417,7 @@ Public Class MainClass
     ''' </summary>
     Public Sub logErrorFile(sData As String)
 
-        sData = sData + Chr(13) + Chr(10)
+        sData = sData + vbCrLf
         Dim ErrorFile As String = String.Format("{0}\Temp\LogEnviaEstadoCuenta{1:yyyyMMdd}.txt", AppPath, Now)
         Try
             File.AppendAllText(ErrorFile, Now.ToString + " --- " + sData)
