@@ -178,11 +178,11 @@ Public Class MainClass
     Public Sub log(ByVal sData As String)
         sData = sData & vbNewLine
         ' One log file per day under AppPath\Temp, stamped yyyyMMdd.
-        Dim fecha As Object = String.Format("{0}\Temp\WR_ComprasVScxp{1:yyyyMMdd}.txt", AppPath, Now)
+        Dim archivoLog As Object = String.Format("{0}\Temp\WR_ComprasVScxp{1:yyyyMMdd}.txt", AppPath, Now)
         ' A failed file write is ignored so logging never stops the report; the console still gets
         ' the line.
         Try
-            File.AppendAllText(fecha, Now.ToString & " --- " & sData)
+            File.AppendAllText(archivoLog, Now.ToString & " --- " & sData)
         Catch
             'no podemos escribir en el log
         End Try
