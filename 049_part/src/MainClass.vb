@@ -17,8 +17,7 @@ Public Class MainClass
     Private Sub BtnFileSearch_Click(sender As Object, e As EventArgs) Handles btnFileSearch.Click
 
         openFileDialog1.Filter = "Coma separated values|*.CSV"
-        Dim lResult = openFileDialog1.ShowDialog()
-        If lResult = Windows.Forms.DialogResult.OK Then
+        If openFileDialog1.ShowDialog() = Windows.Forms.DialogResult.OK Then
             Me.txtFile.Text = Me.OpenFileDialog1.FileName
         End If
 
@@ -95,11 +94,10 @@ Public Class MainClass
         sql.SQLExec("CREATE INDEX  listasporaplicar_x1 ON listasporaplicar (aplicado)")
         sql.SQLExec("CREATE UNIQUE INDEX  listasporaplicar_x2 ON listasporaplicar (id)")
 
-        Dim lineaStr As String = sLine
         ' Plain comma split with no quote handling, so a comma inside a field shifts later
         ' columns. A row with fewer than 15 fields throws, and the Catch in BtnAceptar_Click logs
         ' it and ends the import.
-        Dim lineaAr() As String = lineaStr.Split(",")
+        Dim lineaAr() As String = sLine.Split(",")
 
 
         sql.Reset()
