@@ -53,7 +53,7 @@ Public Class MainClass
             Me.MyParameters = CLng(Me.MyParameters).ToString()
             Dim rw1 As Object = Me.sql.SQLTable("SELECT * FROM partvta WHERE id_salida = " + Me.MyParameters, Me.ConnectionString)
 
-            Dim co As Decimal
+            Dim desc As Decimal
             Dim prec As Decimal
             ' If no row matches, the boxes stay empty.
             If rw1.Rows.Count > 0 Then
@@ -62,11 +62,11 @@ Public Class MainClass
                 ' The row stores the price without tax, but the box shows it with tax. For
                 ' example, precio 100 and impuesto 16 show as 116.00.
                 prec = rw1.Rows(0)("precio") * (1 + rw1.Rows(0)("impuesto") / 100)
-                co = rw1.Rows(0)("descuento")
+                desc = rw1.Rows(0)("descuento")
 
                 Me.txtPrecio.Text = prec.ToString("##,##0.00")
                 Me.txtCantidad.Text = rw1.Rows(0)("cantidad")
-                Me.txtDescuento.Text = co.ToString("##,##0.00")
+                Me.txtDescuento.Text = desc.ToString("##,##0.00")
 
             End If
 
