@@ -67,67 +67,67 @@ Public Class MainClass
 
         Dim sdata As String = txtData(sel)
 
-        Dim qq As New cReporte
+        Dim reporte As New cReporte
 
 
         Dim t3 As DataTable = sql.SQLTable("SELECT * FROM econfig")
         If t3.Rows.Count = 0 Then
-            qq.Titulo = "FenriBex POS 20"
+            reporte.Titulo = "FenriBex POS 20"
         Else
-            qq.Titulo = t3.Rows(0)("empresa")
+            reporte.Titulo = t3.Rows(0)("empresa")
         End If
-        qq.Titulo2 = "Catalogo general de Clientes "
+        reporte.Titulo2 = "Catalogo general de Clientes "
         total = sel.Compute("COUNT(Cliente)", String.Empty)
         If Not total.Equals(DBNull.Value) Then
-            qq.AddStat("Clientes", total.ToString, "")
+            reporte.AddStat("Clientes", total.ToString, "")
         Else
-            qq.AddStat("Clientes", "0", "")
+            reporte.AddStat("Clientes", "0", "")
         End If
-        qq.sDivEnc = ""
-        qq.iDivEncAncho = 0
-        qq.sDivPie = ""
-        qq.iDivPieAncho = 0
-        qq.txtDatos = sdata
-        qq.bChart = False
-        qq.bIs3D = True
-        qq.iChartAnchoDiv = 360
-        qq.iChartAncho = 350
-        qq.iChartAlto = 350
-        qq.sType = "PieChart"
-        qq.sLegend = "none"
-        qq.iChartColX = "0,1"
-        qq.bChartFilter1 = False
-        qq.iChartfilterColIndex1 = 1
-        qq.iChartfilterLabelIndex1 = "Existencia:"
-        qq.bChartFilter2 = False
-        qq.iChartfilterColIndex2 = 1
-        qq.iChartfilterLabelIndex2 = ""
+        reporte.sDivEnc = ""
+        reporte.iDivEncAncho = 0
+        reporte.sDivPie = ""
+        reporte.iDivPieAncho = 0
+        reporte.txtDatos = sdata
+        reporte.bChart = False
+        reporte.bIs3D = True
+        reporte.iChartAnchoDiv = 360
+        reporte.iChartAncho = 350
+        reporte.iChartAlto = 350
+        reporte.sType = "PieChart"
+        reporte.sLegend = "none"
+        reporte.iChartColX = "0,1"
+        reporte.bChartFilter1 = False
+        reporte.iChartfilterColIndex1 = 1
+        reporte.iChartfilterLabelIndex1 = "Existencia:"
+        reporte.bChartFilter2 = False
+        reporte.iChartfilterColIndex2 = 1
+        reporte.iChartfilterLabelIndex2 = ""
 
-        qq.bTable = True
-        qq.iTableAncho = 600
-        qq.bTableFilter1 = True
-        qq.bTableAllowMultiple1 = True
-        qq.iTablefilterColIndex1 = 0
-        qq.iTablefilterLabelIndex1 = "Cliente:"
-        qq.bTableFilter2 = True
-        qq.bTableAllowMultiple2 = True
+        reporte.bTable = True
+        reporte.iTableAncho = 600
+        reporte.bTableFilter1 = True
+        reporte.bTableAllowMultiple1 = True
+        reporte.iTablefilterColIndex1 = 0
+        reporte.iTablefilterLabelIndex1 = "Cliente:"
+        reporte.bTableFilter2 = True
+        reporte.bTableAllowMultiple2 = True
         ' Table filter indices follow the SELECT column order: 0 Cliente, 4 Zona, 5 T. de Cliente,
         ' 6 Vendedor, 7 Cobrador. Reordering the SELECT columns means updating these.
-        qq.iTablefilterColIndex2 = 4
-        qq.iTablefilterLabelIndex2 = "Zona   :"
-        qq.bTableFilter3 = True
-        qq.bTableAllowMultiple3 = True
-        qq.iTablefilterColIndex3 = 5
-        qq.iTablefilterLabelIndex3 = "Tipo   :"
-        qq.bTableFilter4 = True
-        qq.bTableAllowMultiple4 = True
-        qq.iTablefilterColIndex4 = 6
-        qq.iTablefilterLabelIndex4 = "Vendedor:"
-        qq.bTableFilter5 = True
-        qq.bTableAllowMultiple5 = True
-        qq.iTablefilterColIndex5 = 7
-        qq.iTablefilterLabelIndex5 = "Cobrador:"
-        Dim shtml As String = qq.GeneraReporte()
+        reporte.iTablefilterColIndex2 = 4
+        reporte.iTablefilterLabelIndex2 = "Zona   :"
+        reporte.bTableFilter3 = True
+        reporte.bTableAllowMultiple3 = True
+        reporte.iTablefilterColIndex3 = 5
+        reporte.iTablefilterLabelIndex3 = "Tipo   :"
+        reporte.bTableFilter4 = True
+        reporte.bTableAllowMultiple4 = True
+        reporte.iTablefilterColIndex4 = 6
+        reporte.iTablefilterLabelIndex4 = "Vendedor:"
+        reporte.bTableFilter5 = True
+        reporte.bTableAllowMultiple5 = True
+        reporte.iTablefilterColIndex5 = 7
+        reporte.iTablefilterLabelIndex5 = "Cobrador:"
+        Dim shtml As String = reporte.GeneraReporte()
         Try
             ' The blob name includes areadenegocio, so each business area writes its own file.
             Call enviaHTML("WR_VENTAS_CLIENTES" & t.Rows(0)("areadenegocio") & ".html", shtml)
@@ -147,7 +147,7 @@ Public Class MainClass
 
         rta = sq.SetDescriptionCloudBlob("" & strName, "" & strHTML, "Catálogo de clientes")
 
-        Call log("SetBlob: " & rta.ToString)
+        Call log("SetBlob: " & rta)
     End Sub
 
     Sub log(ByVal sData As String)
@@ -194,7 +194,7 @@ Public Class MainClass
                         sRow &= "'" & Replace(dRow(ocol.ColumnName).ToString, "'", "\'").ToString.Substring(0, 10) & "'"
                     Else
                         If dRow(ocol.ColumnName).ToString <> "" Then
-                            sRow &= "'" & Replace(Replace(Replace(Replace(dRow(ocol.ColumnName).ToString, "\", "\\"), "'", "\'"), vbCr, "\r"), vbLf, "\n").ToString & "'"
+                            sRow &= "'" & Replace(Replace(Replace(Replace(dRow(ocol.ColumnName).ToString, "\", "\\"), "'", "\'"), vbCr, "\r"), vbLf, "\n") & "'"
                         Else
                             sRow &= "'" & dRow(ocol.ColumnName).ToString & "'"
                         End If
