@@ -205,7 +205,7 @@ public class MainClass {
         Console.WriteLine(strHTML);
         string s = sq.SetDescriptionCloudBlob("" + strName, "" + strHTML, "Ventas por mes");
 
-        log("SetBlob: " + s.ToString());
+        log("SetBlob: " + s);
 
     }
 
@@ -260,10 +260,10 @@ public class MainClass {
 				if (col.DataType.ToString() == "System.Double" || col.DataType.ToString() == "System.Decimal" || col.DataType.ToString() == "System.Integer")
 					sCell += row[col.ColumnName];
 				else if (col.DataType.ToString() == "System.DateTime")
-					sCell = sCell + "'" + row[col.ColumnName].ToString().Replace("'", "\\'").ToString().Substring(0, 10) + "'";
+					sCell = sCell + "'" + row[col.ColumnName].ToString().Replace("'", "\\'").Substring(0, 10) + "'";
 				else {
 						if (row[col.ColumnName].ToString() != "") 	
-						sCell = sCell + "'" + row[col.ColumnName].ToString().Replace("'", "\\'").ToString() + "'";
+						sCell = sCell + "'" + row[col.ColumnName].ToString().Replace("'", "\\'") + "'";
 					else {
 						sCell = sCell + "'" + row[col.ColumnName].ToString() + "'";
 					}
