@@ -161,8 +161,7 @@ Public Class MainClass
             sql.AddField("usufecha", Now)
             sql.AddField("usuhora", Now.ToString("HH:mm:ss"))
 
-            Dim err = sql.Exec()
-            Return err
+            Return sql.Exec()
         Catch c As Exception
             Return "Error:" & c.ToString
         End Try
