@@ -157,7 +157,7 @@ Public Class MainClass
 
         'publica reporte web
         Dim s = sq.SetDescriptionCloudBlob("" & strName, "" & strHTML, "Cobranza por vendedor")
-        log("SetBlob: " & s.ToString)
+        log("SetBlob: " & s)
 
 
     End Sub
@@ -215,7 +215,7 @@ Public Class MainClass
                         If Not row.Item(column.ColumnName).ToString = "" Then
                             ' \, single quotes and line breaks are escaped because each value
                             ' sits inside a single-quoted literal.
-                            sData = sData & "'" & Replace(Replace(Replace(Replace(row.Item(column.ColumnName).ToString, "\", "\\"), "'", "\'"), vbCr, "\r"), vbLf, "\n").ToString & "'"
+                            sData = sData & "'" & Replace(Replace(Replace(Replace(row.Item(column.ColumnName).ToString, "\", "\\"), "'", "\'"), vbCr, "\r"), vbLf, "\n") & "'"
                         Else
                             sData = sData & "'" & row.Item(column.ColumnName).ToString & "'"
                         End If
