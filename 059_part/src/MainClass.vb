@@ -346,7 +346,7 @@ Inherits Form
     Private Function cNull(ByVal dato As String) As String
 
         Try
-            Return dato.ToString.Trim
+            Return dato.Trim
         Catch
             Return ""
         End Try
