@@ -174,7 +174,7 @@ Public Class MainClass
 
         '----------------------------
         Dim res As String = sq.SetDescriptionCloudBlob("" & strName, "" & strHTML, "Ventas por concepto de pago 8 días")
-        log("SetBlob: " & res.ToString())
+        log("SetBlob: " & res)
         '----------
     End Sub
 
@@ -237,7 +237,7 @@ Public Class MainClass
                         If rowD(dcX.ColumnName).ToString <> "" Then
                             ' Single quotes are escaped so the value stays inside its quoted
                             ' script string.
-                            rowVals = rowVals + "'" + Replace(rowD(dcX.ColumnName).ToString, "'", "\'").ToString + "'"
+                            rowVals = rowVals + "'" + Replace(rowD(dcX.ColumnName).ToString, "'", "\'") + "'"
                         Else
                             rowVals = rowVals + "'" + rowD(dcX.ColumnName).ToString + "'"
                         End If
@@ -259,8 +259,8 @@ Public Class MainClass
                 rowVals = rowVals + ","
             End If
 
-            ' Substring(1) drops the "[" set at 217, so each row starts with the "[" added for the
-            ' first column. The result reads ([['Fecha','Concepto','Total'],[...],[...]]);
+            ' Substring(1) drops the "[" that opens rowVals, so each row starts with the "[" added
+            ' for the first column. The result reads ([['Fecha','Concepto','Total'],[...],[...]]);
             Query = Query + rowVals.Substring(1) + vbCrLf
 
         Next
