@@ -24,7 +24,7 @@ Public Class MainClass
     Private Sub frmMantUsuarios_Load(sender As Object, e As EventArgs) Handles MyBase.Load
         picLogo.Image = Image.FromFile(AppPath & "/imagenes/logodark.jpg")
         btnOut.Image = Image.FromFile(AppPath & "/imagenes/cancelsmall2.png")
-        ' The connection and user must be set before Push, because Val2B filters by cUid.
+        ' The connection and user must be set before Push, because ReporteAsignado filters by cUid.
         sql.SetConnection(ConnectionString)
         cUid = cNull(ObtieneParametro("Usuario"))
         txtUsuario.Text = cUid & " - " & cNull(ObtieneParametro("Nombre"))
@@ -131,8 +131,7 @@ Public Class MainClass
         ' Only column widths change; fonts are left as they are.
         For Each col As DataGridViewColumn In dataGridView.Columns
             ' Bellow section adjust the width of DataGrid-Columns
-            Dim ow As Integer = CInt(col.Width + ((WidthPercentage * col.Width) / 100))
-            col.Width = ow
+            col.Width = CInt(col.Width + ((WidthPercentage * col.Width) / 100))
         Next
     End Sub
 
@@ -217,7 +216,7 @@ Public Class MainClass
             Dim fila As String()
             For Each dr As DataRow In dt.Rows
                 ' Runs one query per report row to decide the starting tick.
-                Dim isExistente As Boolean = Val2B(cNull(dr("formato")))
+                Dim isExistente As Boolean = ReporteAsignado(cNull(dr("formato")))
                 fila = New String() {isExistente, cNull(dr("grupo")), cNull(dr("formato")), cNull(dr("descrip"))}
                 dgv.Rows.Add(fila)
                 ' ct follows the index of the row just added, so this assumes the grid is empty
@@ -237,7 +236,7 @@ Public Class MainClass
         End Try
     End Sub
 
-    Private Function Val2B(dato As Object) As Boolean
+    Private Function ReporteAsignado(dato As Object) As Boolean
         Try
             ' An empty format returns False without querying.
             If cNull(dato) = "" Then
