@@ -166,7 +166,7 @@ public partial class MainClass : Form
 
         try
         {
-            cNullRet = dato.ToString().Trim();
+            cNullRet = dato.Trim();
         }
         catch (Exception ex)
         {
@@ -295,14 +295,14 @@ public partial class MainClass : Form
             // some call happens on their ten-day mark.
             string strPath_Log = string.Format(@"{0}\Temp\{1}{2:yyyyMMdd}.txt", AppPath, LogPath, withBlock.AddDays(-10d)); // Para borrar archivos de hace mas de 10 días
 
-            if (System.IO.File.Exists(Conversions.ToString(strPath_Log)))
-                System.IO.File.Delete(Conversions.ToString(strPath_Log));
+            if (System.IO.File.Exists(strPath_Log))
+                System.IO.File.Delete(strPath_Log);
             strPath_Log = string.Format(@"{0}\Temp\{1}{2:yyyyMMdd}.txt", AppPath, LogPath, withBlock);
 
             try
             {
                 // Write failures are swallowed, so logging never interrupts the dialog.
-                System.IO.File.AppendAllText(Conversions.ToString(strPath_Log), withBlock.ToString() + " --- " + sData);
+                System.IO.File.AppendAllText(strPath_Log, withBlock.ToString() + " --- " + sData);
             }
             catch (Exception ex)
             {
