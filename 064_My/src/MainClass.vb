@@ -78,10 +78,9 @@ Public Class MainClass
     End Sub
     Public Function insertaRegistroPorprocesar(ByVal sLine As String) As String
         Dim oFunctions As New GlobalFunctions
-        Dim vrs As String = sLine
         ' The fields are split on commas outside quoted fields. Indexes 0 to 12 must all
         ' exist, or the IndexOutOfRange exception reaches the Catch in BtnAceptar_Click.
-        Dim split() As String = SplitCsvLine(vrs)
+        Dim split() As String = SplitCsvLine(sLine)
         ' Quotes are doubled so the client type can be placed inside a SQL string literal.
         Dim DT2 As DataTable = sql.SQLTable("SELECT tipo FROM tipos WHERE tipo = '" & split(12).Trim.ToUpper.Replace("'", "''") & "'")
         ' The sql object is shared by all statements, so it is reset before each new insert or
