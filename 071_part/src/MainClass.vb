@@ -299,12 +299,12 @@ Public Class MainClass
         End If
 
 
-        Dim c As Data.DataTable
+        Dim dtCfdDatos As Data.DataTable
 
-        c = sql.SQLTable("SELECT * FROM cfd_datos")
+        dtCfdDatos = sql.SQLTable("SELECT * FROM cfd_datos")
         Dim loginporazure As Boolean
-        If c.Rows.Count > 0 AndAlso useCydaRo Then
-            If Val2(c.Rows(0)("loginporazure")) = 1 Then
+        If dtCfdDatos.Rows.Count > 0 AndAlso useCydaRo Then
+            If Val2(dtCfdDatos.Rows(0)("loginporazure")) = 1 Then
                 loginporazure = True
             End If
 
@@ -318,17 +318,17 @@ Public Class MainClass
             End If
         End If
 
-        Dim p As Data.DataTable
-        Dim q As Data.DataTable
-        p = sql.SQLTable("SELECT * FROM estaciones WHERE estacion = '" & txtEstacion.Text.Trim.ToUpper.Replace("'", "''") & "'")
-        If p.Rows.Count = 0 Then
+        Dim dtEstacion As Data.DataTable
+        Dim dtConteo As Data.DataTable
+        dtEstacion = sql.SQLTable("SELECT * FROM estaciones WHERE estacion = '" & txtEstacion.Text.Trim.ToUpper.Replace("'", "''") & "'")
+        If dtEstacion.Rows.Count = 0 Then
             gf.sendMessage(txtMensajes, txtUsuario.Text.Trim.ToUpper, "La estación de trabajo no existe", AppPathTemp, Color.Red)
             Exit Sub
         End If
 
 
-        q = sql.SQLTable("SELECT COUNT(*) FROM usuarios")
-        If q.Rows(0)(0) = 0 Then
+        dtConteo = sql.SQLTable("SELECT COUNT(*) FROM usuarios")
+        If dtConteo.Rows(0)(0) = 0 Then
             sql.Reset()
             sql.CreateInsert("usuarios")
             sql.AddField("usuario", "SUP    ")
@@ -341,24 +341,24 @@ Public Class MainClass
             sql.AddField("cydaro", "")
             sql.Exec()
         End If
-        Dim a As Data.DataTable
+        Dim dtUsuario As Data.DataTable
 
-        a = sql.SQLTable("SELECT * FROM usuarios WHERE usuario = '" & txtUsuario.Text.Trim.ToUpper.Replace("'", "''") & "'")
+        dtUsuario = sql.SQLTable("SELECT * FROM usuarios WHERE usuario = '" & txtUsuario.Text.Trim.ToUpper.Replace("'", "''") & "'")
 
-        If a.Rows.Count = 0 Then
+        If dtUsuario.Rows.Count = 0 Then
             gf.sendMessage(txtMensajes, txtUsuario.Text.Trim.ToUpper, "Datos incorrectos de la cuenta", AppPathTemp, Color.Red)
             Exit Sub
         End If
 
 
-        If txtPassword.Text.Trim.ToUpper() <> Decrypta(a.Rows(0)("clave"), 777) Then
+        If txtPassword.Text.Trim.ToUpper() <> Decrypta(dtUsuario.Rows(0)("clave"), 777) Then
             gf.sendMessage(txtMensajes, txtUsuario.Text.Trim.ToUpper, "Datos incorrectos de la cuenta (password)", AppPathTemp, Color.Red)
             Exit Sub
         End If
 
 
         gf.sendMessage(txtMensajes, txtUsuario.Text.Trim.ToUpper, "Cuenta Ok.", AppPathTemp, Color.YellowGreen)
-        ReturnValue = "Ok." & ">>" & txtUsuario.Text.Trim.ToUpper & ">>" & a.Rows(0)("area") & ">>" & txtEstacion.Text.Trim.ToUpper
+        ReturnValue = "Ok." & ">>" & txtUsuario.Text.Trim.ToUpper & ">>" & dtUsuario.Rows(0)("area") & ">>" & txtEstacion.Text.Trim.ToUpper
 
         Me.Close()
     End Sub
