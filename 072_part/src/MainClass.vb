@@ -281,7 +281,7 @@ Public Class MainClass
                     SQL.AddField("ID", TraeSiguiente("Derecho", ConnectionString))
                     SQL.AddField("LLAVE", dt2.Rows(intI).Item("llave"))
                     SQL.AddField("TEXTO", Me.cNull(dt2.Rows(intI).Item("texto")))
-                    If Me.cNull(Me.cNull(dt2.Rows(intI).Item("llave"))) <> "Business" Then
+                    If Me.cNull(dt2.Rows(intI).Item("llave")) <> "Business" Then
                         SQL.AddField("PARENT", Me.cNull(dt2.Rows(intI).Item("parent")))
                     End If
                     SQL.AddField("TIPO", Me.cNull(dt2.Rows(intI).Item("tipo")))
@@ -330,18 +330,18 @@ Public Class MainClass
 
     Public Function ObtieneParametro(ByVal strParametro As String) As String
         Dim MyValue As String
-        Dim MyFound As Boolean
+        Dim seguir As Boolean
         Dim Pos1 As Integer, Pos2 As Integer
         Dim Palabra As String
         Dim sTemp As String
 
         sTemp = MyParameters
-        MyFound = True
+        seguir = True
 
         If MyParameters = "" Then
             MyValue = ""
         Else
-            While MyFound
+            While seguir
 
                 Pos2 = sTemp.IndexOf("?")
                 Pos1 = sTemp.IndexOf("=")
@@ -350,7 +350,7 @@ Public Class MainClass
                     Palabra = Mid(sTemp, Pos2 + 2, Pos1 - 1)
 
                     If UCase(Palabra) = UCase(strParametro) Then
-                        MyFound = False
+                        seguir = False
                         Pos2 = Pos1 + 2
                         sTemp = Mid(sTemp, Pos2)
                         Pos1 = sTemp.IndexOf("?")
@@ -367,14 +367,14 @@ Public Class MainClass
                         If Pos2 >= 0 And Pos1 >= 0 Then
                             sTemp = Mid(sTemp, Pos2 + 1)
                         Else
-                            MyFound = False
+                            seguir = False
                             sTemp = ""
                         End If
 
                     End If
 
                 Else
-                    MyFound = False
+                    seguir = False
                     sTemp = ""
                 End If
 
