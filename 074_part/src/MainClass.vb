@@ -99,8 +99,8 @@ Public Class MainClass
 
 
         ' max_length is in bytes, so it is halved only for nchar and nvarchar: nvarchar(50) has 100
-        ' bytes and gives 50. For (MAX) it is -1, which the CASE turns into 0, which 233 and 277
-        ' read as MAX.
+        ' bytes and gives 50. For (MAX) it is -1, which the CASE turns into 0, which TipoDeCampo
+        ' reads as MAX.
         sSQL = "select c.name, t.name As 'type', (CASE WHEN c.max_length = -1 THEN 0 WHEN t.name IN ('nchar', 'nvarchar') THEN c.max_length / 2 ELSE c.max_length END) As length from sys.columns c INNER JOIN sys.types t ON t.user_type_id = c.user_type_id" & vbTab & "WHERE object_NAME(c.object_id) = '" & tablaOrigen & "'"
         Dim tablaDestino As DataTable
         Dim tabla As DataTable = sqlFuente.SQLTable(sSQL)
@@ -193,7 +193,7 @@ Public Class MainClass
 
                     ' When the key is an identity, its column is left out of the field list of an UPDATE.
                     If autoIncremental And llavePrimariaTipo = "INTEGER" And yaExisteEnDestino.Rows.Count > 0 Then
-                        If columnaFuente.ColumnName.ToString.Trim.ToLower = llavePrimaria.Trim.ToLower Then
+                        If columnaFuente.ColumnName.Trim.ToLower = llavePrimaria.Trim.ToLower Then
                             'Ignorar si es un campo autoincremental
                             Continue For
                         End If
@@ -318,7 +318,7 @@ Public Class MainClass
         Dim total_rows As Integer = tEstructuraOrigen.Rows.Count
         Dim iErr As String = ""
         For Each campo As DataRow In tEstructuraOrigen.Rows
-            ' The last column gets no comma so the column list closes cleanly at 302.
+            ' The last column gets no comma so the column list closes cleanly at the " )" below.
             Dim coma As Object = ","
 
             contador += 1
@@ -338,7 +338,7 @@ Public Class MainClass
                         sSQL.AppendLine("[" & campo("name") & "] " & tipoCampo & " PRIMARY KEY" & coma)
                     Else
                         ' With a composite key, both columns are only made NOT NULL here. The key
-                        ' itself is added at 311, after the table exists.
+                        ' itself is added by the ALTER TABLE below, after the table exists.
                         sSQL.AppendLine("[" & campo("name") & "] " & tipoCampo & " NOT NULL" & coma)
                     End If
                 End If
