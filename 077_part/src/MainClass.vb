@@ -243,12 +243,12 @@ Public Class MainClass
                 If oColumn.DataType.ToString <> "System.Double" And oColumn.DataType.ToString <> "System.Decimal" And oColumn.DataType.ToString <> "System.Int32" Then
                     If oColumn.DataType.ToString = "System.DateTime" Then
                         ' A date keeps only the first 10 characters of its ToString text.
-                        sLine &= "'" & Replace(oRow(oColumn.ColumnName).ToString(), "'", "\'").ToString.Substring(0, 10) & "'"
+                        sLine &= "'" & Replace(oRow(oColumn.ColumnName).ToString(), "'", "\'").Substring(0, 10) & "'"
                     Else
                         If oRow(oColumn.ColumnName).ToString() <> "" Then
                             ' Single quotes are escaped with a backslash so they cannot close the
                             ' quoted value.
-                            sLine &= "'" & Replace(oRow(oColumn.ColumnName).ToString(), "'", "\'").ToString() & "'"
+                            sLine &= "'" & Replace(oRow(oColumn.ColumnName).ToString(), "'", "\'") & "'"
                         Else
                             sLine &= "'" & oRow(oColumn.ColumnName).ToString() & "'"
                         End If
