@@ -121,7 +121,7 @@ Public Class MainClass
     End Sub
 
     Private Sub DataGridView1_KeyDown(sender As Object, e As KeyEventArgs) Handles DataGridView1.KeyDown
-        If e.KeyValue = 13 Then
+        If e.KeyValue = Keys.Enter Then
             ' returnControl reads SelectedRows(0), so Enter does nothing when no row is selected.
             If DataGridView1.SelectedRows.Count = 0 Then
                 Exit Sub
