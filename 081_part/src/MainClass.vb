@@ -447,16 +447,13 @@ Public Class MainClass
     End Function
 
     Public Function PadR(ByVal cadena As String, ByVal longitud As Integer) As String
-        Dim sRetorno As String
 
         ' Longer strings come back whole, never truncated.
         If Len(cadena) >= longitud Then
             Return cadena
         End If
 
-        sRetorno = cadena.PadRight(longitud)
-
-        Return sRetorno
+        Return cadena.PadRight(longitud)
 
     End Function
 
