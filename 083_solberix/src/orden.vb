@@ -87,8 +87,7 @@ Public Function insert(ALMACEN as Integer, COSTO as Decimal, DATOS as String, DE
 		sql.AddField("usuhora", USUHORA)
 	' The string from Exec is returned unchanged. insertOrUpdate passes on whatever insert or
 	' update returns.
-	Dim r as String = sql.Exec()
-	Return r
+	Return sql.Exec()
 End Function
 
 ''' <summary>
@@ -161,8 +160,7 @@ Public Function update(ALMACEN as Integer, COSTO as Decimal, DATOS as String, DE
 		sql.AddField("usuario", USUARIO)
 		sql.AddField("usufecha", USUFECHA)
 		sql.AddField("usuhora", USUHORA)
-	Dim r as String = sql.Exec()
-	Return r
+	Return sql.Exec()
 End Function
 
 ''' <summary>
