@@ -224,7 +224,7 @@ Public Class MainClass
         sDatos = sDatos & "],"
 
         Dim iTotRows As Integer = 0
-        For Each rowTablacfd_datos As DataRow In rstDatos.Rows
+        For Each rowDatos As DataRow In rstDatos.Rows
             iTotRows = iTotRows + 1
             Dim sRec As String = "["
             Dim iTotFields As Integer = 0
@@ -238,17 +238,17 @@ Public Class MainClass
                 ' Double and Decimal values are written unquoted; every other type is written as a
                 ' quoted string.
                 If column.DataType.ToString = "System.Double" Or column.DataType.ToString = "System.Decimal" Or column.DataType.ToString = "System.Integer" Then
-                    sRec = sRec & rowTablacfd_datos.Item(column.ColumnName).ToString
+                    sRec = sRec & rowDatos.Item(column.ColumnName).ToString
                 Else
                     If column.DataType.ToString = "System.DateTime" Then
-                        sRec = sRec & "'" & Replace(rowTablacfd_datos.Item(column.ColumnName).ToString, "'", "\'").ToString.Substring(0, 10) & "'"
+                        sRec = sRec & "'" & Replace(rowDatos.Item(column.ColumnName).ToString, "'", "\'").Substring(0, 10) & "'"
                     Else
                         ' \, single quotes and line breaks are backslash-escaped to keep the
                         ' string literal intact. Empty and null values are written as ''.
-                        If Not rowTablacfd_datos.Item(column.ColumnName).ToString = "" Then
-                            sRec = sRec & "'" & Replace(Replace(Replace(Replace(rowTablacfd_datos.Item(column.ColumnName).ToString, "\", "\\"), "'", "\'"), vbCr, "\r"), vbLf, "\n").ToString & "'"
+                        If Not rowDatos.Item(column.ColumnName).ToString = "" Then
+                            sRec = sRec & "'" & Replace(Replace(Replace(Replace(rowDatos.Item(column.ColumnName).ToString, "\", "\\"), "'", "\'"), vbCr, "\r"), vbLf, "\n") & "'"
                         Else
-                            sRec = sRec & "'" & rowTablacfd_datos.Item(column.ColumnName).ToString & "'"
+                            sRec = sRec & "'" & rowDatos.Item(column.ColumnName).ToString & "'"
                         End If
                     End If
                 End If
