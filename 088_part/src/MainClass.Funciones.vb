@@ -8,7 +8,7 @@ Partial Public Class MainClass : Inherits System.Windows.Forms.Form
     Private Function cNull(ByVal dato As String) As String
 
         Try
-            cNull = dato.ToString.Trim
+            cNull = dato.Trim
         Catch
             cNull = ""
         End Try

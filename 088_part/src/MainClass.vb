@@ -233,7 +233,7 @@ Partial Public Class MainClass
             ' bills.
             dt = sql.SQLTable("SELECT COUNT(comensal) AS 'cuantos' FROM r_cuentasPorComensal WHERE mesa = '" & Mesa & "'")
             If gf.Val2(dt.Rows(0)("cuantos")) > 0 Then
-               Dim Mes As MsgBoxResult = MessageBox.Show("Se eliminarán las cuentas impresas anteriormente" & Chr(13) & Chr(10) & "Desea continuar", "Pregunta", MessageBoxButtons.YesNo, MessageBoxIcon.Question)
+               Dim Mes As MsgBoxResult = MessageBox.Show("Se eliminarán las cuentas impresas anteriormente" & vbCrLf & "Desea continuar", "Pregunta", MessageBoxButtons.YesNo, MessageBoxIcon.Question)
                If Mes = Windows.Forms.DialogResult.Yes Then
                   sql.SQLExec("DELETE FROM r_cuentasPorComensal WHERE mesa = '" & Mesa & "'")
                Else
@@ -368,7 +368,7 @@ Partial Public Class MainClass
                ' 1.
                CreaVenta("", 1, 1)
                cambiaEstado("LIMPIA")
-               Dim Mes As MsgBoxResult = MessageBox.Show("Cuenta cerrada" & Chr(13) & Chr(10) & "Desea cobrar en este momento la venta", "Pregunta", MessageBoxButtons.YesNo, MessageBoxIcon.Question)
+               Dim Mes As MsgBoxResult = MessageBox.Show("Cuenta cerrada" & vbCrLf & "Desea cobrar en este momento la venta", "Pregunta", MessageBoxButtons.YesNo, MessageBoxIcon.Question)
                If Mes = Windows.Forms.DialogResult.Yes Then
                   imprimeCuenta()
                   sql.SQLExec("UPDATE r_mesas SET activa = 0, mesero = '' WHERE mesa = '" & Mesa & "'")
@@ -378,7 +378,7 @@ Partial Public Class MainClass
          ElseIf cuantos = 1 Then
             CreaVenta("", 1, 1)
             cambiaEstado("LIMPIA")
-            Dim Mes As MsgBoxResult = MessageBox.Show("Cuenta cerrada" & Chr(13) & Chr(10) & "Desea cobrar en este momento la venta", "Pregunta", MessageBoxButtons.YesNo, MessageBoxIcon.Question)
+            Dim Mes As MsgBoxResult = MessageBox.Show("Cuenta cerrada" & vbCrLf & "Desea cobrar en este momento la venta", "Pregunta", MessageBoxButtons.YesNo, MessageBoxIcon.Question)
             If Mes = Windows.Forms.DialogResult.Yes Then
                imprimeCuenta()
                ' The table is freed only when the sale is charged now. Otherwise it keeps its
