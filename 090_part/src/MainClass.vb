@@ -159,7 +159,7 @@ Public Class MainClass
     End Sub
 
     Private Sub txtFormato_KeyDown(sender As Object, e As KeyEventArgs) Handles txtFormato.KeyDown
-        If e.KeyCode = Keys.Enter Or e.KeyValue = 13 Then
+        If e.KeyCode = Keys.Enter Or e.KeyValue = Keys.Enter Then
             If Not cExisteFormato("formatosdelta", "formato", txtFormato.Text.Trim()) Then
                 MyMessage("El formato no existe")
                 Return
@@ -345,7 +345,7 @@ Public Class MainClass
     Private Sub txtOpcion_KeyDown(sender As Object, e As KeyEventArgs) Handles txtOpcion.KeyDown
         ' Accepts only F1, F6 to F9 (117 to 120), A to V (65 to 86) and X to Z (88 to 90). W (87)
         ' is left out. Any other key clears the shortcut.
-        If e.KeyCode = Keys.F1 Or (e.KeyCode >= 117 And e.KeyCode <= 120) Or (e.KeyCode >= 65 And e.KeyCode <= 86) Or (e.KeyCode >= 88 And e.KeyCode <= 90) Then
+        If e.KeyCode = Keys.F1 Or (e.KeyCode >= Keys.F6 And e.KeyCode <= Keys.F9) Or (e.KeyCode >= Keys.A And e.KeyCode <= Keys.V) Or (e.KeyCode >= Keys.X And e.KeyCode <= Keys.Z) Then
             ' Stores the numeric key code rather than the character, so "A" is saved as 65 in
             ' nControl.
             txtControl.Text = e.KeyValue
