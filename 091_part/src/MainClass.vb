@@ -772,7 +772,7 @@ Partial Public Class MainClass
             myCantidad = Convert.ToDecimal(mtable.Rows(i).Item("cantidad").ToString)
             myPrecioSinI = Convert.ToDecimal(mtable.Rows(i).Item("precio").ToString)
             myImpuesto = Convert.ToDecimal(mtable.Rows(i).Item("impuesto").ToString)
-            myPrecio = Convert.ToDecimal(myPrecioSinI * (1 + (myImpuesto / 100)))
+            myPrecio = myPrecioSinI * (1 + (myImpuesto / 100))
             myDescuento = Convert.ToDecimal(mtable.Rows(i).Item("descuento").ToString)
             id = Convert.ToInt32(mtable.Rows(i).Item("id_salida").ToString)
             AddRow(myArticulo, myObserv, myCantidad, myPrecio, myPrecio * myCantidad * (1 - (myDescuento / 100)), myDescuento, myImpuesto, id)
