@@ -98,7 +98,7 @@ Partial Public Class MainClass
     ''' </summary>
     Private Function cNull(ByVal dato As String) As String
         Try
-            Return dato.ToString.Trim
+            Return dato.Trim
         Catch
             Return ""
         End Try
