@@ -18,7 +18,7 @@ Public Class MainClass
     Public cNombre As String = ""
     Public cRuta As String = ""
     Public Estacion As String
-    Public Automatico As String = ""
+    Public RespaldoManual As String = ""
 
 
     Sub Main()
@@ -40,10 +40,10 @@ Public Class MainClass
             logErrorFile(Now.ToString("dddd"))
             logErrorFile(Now.ToString("hh:mm:ss"))
             logErrorFile("Cadena de conexión: " & CadenaSinClave(ConnectionString))
-            Automatico = ObtieneParametro("respaldoManual")
+            RespaldoManual = ObtieneParametro("respaldoManual")
             ' Any non-empty respaldoManual value forces a backup at once. It skips the schedule
             ' and the once-per-day check.
-            If Automatico <> "" Then
+            If RespaldoManual <> "" Then
                 Console.WriteLine("Ejecucion manual")
                 cNombre = "Resp_Manual_" + Now.ToString("yyyyMMddhhmmss") + ".bak"
                 VerificaRespaldo(False, cRuta, cNombre)
