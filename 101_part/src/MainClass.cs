@@ -104,8 +104,7 @@ using System.ComponentModel;
                 }
 
                 /*EN ESTA LINEA EJECUTAMOS LA SENTENCIA SQL QUE SE PASO POR PARAMETRO*/
-                dynamic dtDatosFormulario = SQLCloudNew.SQLSelectAsDataTable(strSQL);
-                DataGridView1.DataSource = (dtDatosFormulario);
+                DataGridView1.DataSource = SQLCloudNew.SQLSelectAsDataTable(strSQL);
 #endregion
             } else
             {
@@ -146,8 +145,8 @@ using System.ComponentModel;
 
         private void DataGridView1_KeyDown(System.Object sender, System.Windows.Forms.KeyEventArgs e)
         {
-            // 13 is Enter. Returns nothing and stays open when no row is selected.
-            if (e.KeyValue == 13)
+            // Returns nothing and stays open when no row is selected.
+            if (e.KeyCode == Keys.Enter)
             {
                 if (DataGridView1.SelectedRows.Count == 0)
                 {
