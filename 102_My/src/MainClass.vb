@@ -240,9 +240,9 @@ Public Class MainClass
         sData = sData & vbNewLine
         ' Only the file dated exactly ten days back is deleted. Older files remain if no log line
         ' was written on that day.
-        Dim sRutaSinFecha = String.Format("{0}\Temp\Concentrador_Promociones{1:yyyyMMdd}.txt", AppPath, Now.AddDays(-10))
-        If System.IO.File.Exists(sRutaSinFecha) Then
-            System.IO.File.Delete(sRutaSinFecha)
+        Dim sRutaAnterior = String.Format("{0}\Temp\Concentrador_Promociones{1:yyyyMMdd}.txt", AppPath, Now.AddDays(-10))
+        If System.IO.File.Exists(sRutaAnterior) Then
+            System.IO.File.Delete(sRutaAnterior)
         End If
         Dim sRuta = String.Format("{0}\Temp\Concentrador_Promociones{1:yyyyMMdd}.txt", AppPath, Now)
         ' Failures to write the file are ignored. The console still gets the line.
