@@ -253,12 +253,12 @@ Public Class MainClass
 		sData = sData & vbCrLf
 		' Only the file from exactly ten days ago is deleted. A run on day 20 removes day 10's
 		' log.
-		Dim yesterdayOne As String = String.Format("{0}\Temp\Concentrador_Formato{1:yyyyMMdd}.txt", AppPath, Now.AddDays(-10))
-		If IO.File.Exists(yesterdayOne) Then IO.File.Delete(yesterdayOne)
-		Dim sBuffer As String = String.Format("{0}\Temp\Concentrador_Formato{1:yyyyMMdd}.txt", AppPath, Now)
+		Dim sLogAnterior As String = String.Format("{0}\Temp\Concentrador_Formato{1:yyyyMMdd}.txt", AppPath, Now.AddDays(-10))
+		If IO.File.Exists(sLogAnterior) Then IO.File.Delete(sLogAnterior)
+		Dim sLogActual As String = String.Format("{0}\Temp\Concentrador_Formato{1:yyyyMMdd}.txt", AppPath, Now)
 		' Write errors are ignored, and the console line is still printed.
 		Try
-			IO.File.AppendAllText(sBuffer, Now.ToString() & " --- " & sData)
+			IO.File.AppendAllText(sLogActual, Now.ToString() & " --- " & sData)
 		Catch
 		End Try
 		Console.Write(Now.ToString() & " --- " & sData)
