@@ -64,8 +64,8 @@ Public Class MainClass
                 Me.Controls("btnClasificacion" & ctrCla).Visible = False
             Next
 
-            For str As Integer = 1 To 6
-                Me.Controls("btnSubClasif" & str).Visible = False
+            For ctrSubClasif As Integer = 1 To 6
+                Me.Controls("btnSubClasif" & ctrSubClasif).Visible = False
             Next
 
             For ctrSubPlat = 1 To 10
@@ -463,11 +463,11 @@ Public Class MainClass
     End Sub
 
     ''' <summary>
-    ''' Returns "" when dato is Nothing, because the ToString call throws and the catch handles it.
+    ''' Returns "" when dato is Nothing, because the Trim call throws and the catch handles it.
     ''' </summary>
     Private Function cNull(ByVal dato As String) As String
         Try
-            cNull = dato.ToString.Trim
+            cNull = dato.Trim
         Catch
             cNull = ""
         End Try
