@@ -243,9 +243,8 @@ public class MainClass : Form
 		catch (Exception ex)
 		{
 			ProjectData.SetProjectError(ex);
-			Exception ex2 = ex;
 			// A failed schema update is only logged, and the dialog still opens.
-			logFile("Error al actualizar la base de datos: " + ex2.ToString());
+			logFile("Error al actualizar la base de datos: " + ex.ToString());
 			ProjectData.ClearProjectError();
 		}
 	}
@@ -277,8 +276,7 @@ public class MainClass : Form
 		catch (Exception ex)
 		{
 			ProjectData.SetProjectError(ex);
-			Exception ex2 = ex;
-			logFile("Error al traer los datos: " + ex2.ToString());
+			logFile("Error al traer los datos: " + ex.ToString());
 			ProjectData.ClearProjectError();
 		}
 	}
@@ -286,13 +284,12 @@ public class MainClass : Form
 	private void txtEstacion_KeyDown(object sender, KeyEventArgs e)
 	{
 		// Enter loads the typed station and moves focus to the first option.
-		if (e.KeyCode == Keys.Return | e.KeyValue == 13)
+		if (e.KeyCode == Keys.Return | e.KeyValue == (int)Keys.Return)
 		{
 			LlenaEstacion(Strings.Trim(txtEstacion.Text));
 			chkFreeCommerce.Focus();
 		}
-		Keys keyData = e.KeyData;
-		if (keyData == Keys.Down && !txtEstacion.ReadOnly)
+		if (e.KeyData == Keys.Down && !txtEstacion.ReadOnly)
 		{
 			// "%" is stripped and quotes are doubled, so the typed text is used only as a plain
 			// substring match.
@@ -334,8 +331,7 @@ public class MainClass : Form
 		catch (Exception ex)
 		{
 			ProjectData.SetProjectError(ex);
-			Exception ex2 = ex;
-			logFile("Error al llenar la estacion: " + ex2.ToString());
+			logFile("Error al llenar la estacion: " + ex.ToString());
 			ProjectData.ClearProjectError();
 		}
 	}
@@ -361,8 +357,7 @@ public class MainClass : Form
 		catch (Exception ex)
 		{
 			ProjectData.SetProjectError(ex);
-			Exception ex2 = ex;
-			logFile("Error al validar si existe el dato: " + ex2.ToString());
+			logFile("Error al validar si existe el dato: " + ex.ToString());
 			result = false;
 			ProjectData.ClearProjectError();
 		}
@@ -441,8 +436,7 @@ public class MainClass : Form
 		catch (Exception ex)
 		{
 			ProjectData.SetProjectError(ex);
-			Exception ex2 = ex;
-			logFile("Error al guardar: " + ex2.ToString());
+			logFile("Error al guardar: " + ex.ToString());
 			ProjectData.ClearProjectError();
 		}
 	}
@@ -554,10 +548,9 @@ public class MainClass : Form
 		catch (Exception ex)
 		{
 			ProjectData.SetProjectError(ex);
-			Exception ex2 = ex;
 			// Failures come back as text starting with "Error:". The search handler checks for
 			// this prefix.
-			result = "Error: " + ex2.Message + "\r\n\r\nVerifique que cuenta con la versión correcta de SQLCloud";
+			result = "Error: " + ex.Message + "\r\n\r\nVerifique que cuenta con la versión correcta de SQLCloud";
 			ProjectData.ClearProjectError();
 		}
 
