@@ -321,14 +321,14 @@ Partial Public Class MainClass
     End Sub
 
     Private Sub seccionLlenado(ByVal secc As String, ByVal colorOpc As String)
-        Dim i As DataTable = SeccionTable(secc)
+        Dim dtSeccion As DataTable = SeccionTable(secc)
         Dim maxMesa As Integer
         Dim minMesa As Integer
         Dim numMesasTotal As Integer = 35
 
         ' A section with no row makes Rows(0) throw, and btn3_Click logs it.
-        minMesa = i.Rows(0)("mesainicial")
-        maxMesa = i.Rows(0)("mesafinal")
+        minMesa = dtSeccion.Rows(0)("mesainicial")
+        maxMesa = dtSeccion.Rows(0)("mesafinal")
 
         ' A section with fewer than 35 tables is shown from its first table, and larger sections
         ' keep the current page. Example: mesainicial 10 and mesafinal 20 give 11 tables, so mov
@@ -355,7 +355,7 @@ Partial Public Class MainClass
         Next
         btn3.Text = "Sección: " & secc
         txtBox.BackColor = Color.FromArgb(colorOpc)
-        If i.Rows(0)("Fumar") Then
+        If dtSeccion.Rows(0)("Fumar") Then
 
             txtBox.Text = "SECCION: " & secc.Trim & " - " & "SE PUEDE FUMAR"
 
@@ -472,12 +472,12 @@ Partial Public Class MainClass
         Return num.ToString.PadLeft(length, "0")
     End Function
     ''' <summary>
-    ''' Nothing makes ToString throw, which returns "".
+    ''' Nothing makes Trim throw, which returns "".
     ''' </summary>
     Private Function cNull(ByVal dato As String) As String
 
         Try
-            Return dato.ToString.Trim
+            Return dato.Trim
         Catch
 
             Return ""
