@@ -1858,7 +1858,7 @@ public class MainClass : Form
         string function;
         try
         {
-            function = dato.ToString().Trim();
+            function = dato.Trim();
         }
         catch (Exception ex)
         {
@@ -1899,7 +1899,7 @@ public class MainClass : Form
         try
         {
             DataTable dtMyExec;
-            SQLCloudTools SQLCloud = new SQLCloudTools();
+            SQLCloudTools sqlCloudTools = new SQLCloudTools();
 
             dtMyExec = gf.SQLTable("SELECT codigo, usufecha, referencias FROM formatosdelta WHERE formato = '" + sqlTexto(Procedimiento) + "'", scriptsConnectionString);
 
@@ -1918,8 +1918,8 @@ public class MainClass : Form
                     Referencias = "" + Strings.Replace(dtMyExec.Rows[0]["referencias"].ToString(), "{app}", AppPath, 1, -1, CompareMethod.Binary);
                 }
 
-                Console.WriteLine(SQLCloud.RunAssembly(dtMyExec.Rows[0]["codigo"].ToString(), Procedimiento, Conversions.ToDate(dtMyExec.Rows[0]["usufecha"].ToString()), Referencias, Uid, Estacion, AppPath, ConnectionString, CompileOnMemory, MyParameters, null, "", scriptsConnectionString));
-                function = SQLCloud.getReturnValue();
+                Console.WriteLine(sqlCloudTools.RunAssembly(dtMyExec.Rows[0]["codigo"].ToString(), Procedimiento, Conversions.ToDate(dtMyExec.Rows[0]["usufecha"].ToString()), Referencias, Uid, Estacion, AppPath, ConnectionString, CompileOnMemory, MyParameters, null, "", scriptsConnectionString));
+                function = sqlCloudTools.getReturnValue();
             }
         }
         catch (Exception ex)
@@ -1943,7 +1943,7 @@ public class MainClass : Form
         var logFullPath = string.Format(@"{0}\Log CATEGORIASMENU{1:yyyyMMdd}.txt", AppPath, DateAndTime.Now);
         try
         {
-            System.IO.File.AppendAllText(Conversions.ToString(logFullPath), DateAndTime.Now.ToString() + " --- " + sData);
+            System.IO.File.AppendAllText(logFullPath, DateAndTime.Now.ToString() + " --- " + sData);
         }
         catch (Exception ex)
         {
