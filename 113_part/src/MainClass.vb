@@ -154,7 +154,7 @@ Public Class MainClass
 
     Private Sub txtBarra_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles txtBarra.KeyDown
 
-        If (e.KeyCode = Keys.Enter) Or (e.KeyValue = 13) Then
+        If (e.KeyCode = Keys.Enter) Or (e.KeyValue = Keys.Enter) Then
             txtDescripcion.Focus()
         End If
 
@@ -188,17 +188,13 @@ Public Class MainClass
     End Sub
 
     Private Sub txtDescripcion_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles txtDescripcion.KeyDown
-        If (e.KeyCode = Keys.Enter) Or (e.KeyValue = 13) Then
+        If (e.KeyCode = Keys.Enter) Or (e.KeyValue = Keys.Enter) Then
             chkActiva.Focus()
         End If
     End Sub
 
     Private Sub btnBuscar_Click(sender As Object, e As EventArgs) Handles btnBuscar.Click
-        Dim e1 As KeyEventArgs
-
-        e1 = New KeyEventArgs(Keys.Down)
-
-        Me.txtBarra_KeyDown(sender, e1)
+        Me.txtBarra_KeyDown(sender, New KeyEventArgs(Keys.Down))
 
     End Sub
 
