@@ -24,8 +24,7 @@ Public ReturnValue as string=""
                 SerialPort1.WriteLine("P")
                 ' ReadExisting returns at once, so a reply is normally seen on a later pass, after
                 ' the 40 ms pause.
-                Dim chr1 = SerialPort1.ReadExisting
-                lsBuf = chr1
+                lsBuf = SerialPort1.ReadExisting
                 Thread.Sleep("40")
                 ' Stops on the first non-empty read, which may hold only part of the reply.
                 If lsBuf <> "" Then
@@ -34,7 +33,7 @@ Public ReturnValue as string=""
             Next
             ' Stays empty if all 100 polls got nothing.
             ReturnValue=lsBuf
-           Console.WriteLine(lsBuf.ToString())
+           Console.WriteLine(lsBuf)
             SerialPort1.Close()
         Catch ex As Exception
            Console.WriteLine(ex.ToString())
