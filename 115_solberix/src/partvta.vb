@@ -123,8 +123,7 @@ Public Class partvta
         sql.AddField("importeservicio", CDbl(importeServicio))
         sql.AddField("kit", kit)
         sql.AddField("seriedocumento", serieDocumento)
-        Dim result As String = sql.Exec()
-        Return result
+        Return sql.Exec()
     End Function
 
 
@@ -204,8 +203,7 @@ Public Class partvta
         sql.AddField("importeservicio", CDbl(importeServicio))
         sql.AddField("kit", kit)
         sql.AddField("seriedocumento", serieDocumento)
-        Dim result As String = sql.Exec()
-        Return result
+        Return sql.Exec()
     End Function
 
     ''' <summary>

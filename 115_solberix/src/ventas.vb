@@ -272,9 +272,7 @@ Public Class ventas
         Me.sql.AddField("seriedocumento", serieDocumento)
         Me.sql.AddField("donativo", CDbl(donativo))
         Me.sql.AddField("propina", CDbl(propina))
-        Dim ret As String
-        ret = Me.sql.Exec
-        Return ret
+        Return Me.sql.Exec
     End Function
 
     ''' <summary>
