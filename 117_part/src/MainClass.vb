@@ -353,25 +353,25 @@ Public Class MainClass
         Try
 
             Dim miCloudTools As New SQLCloudTools
-            Dim mirow As DataTable
+            Dim dtScript As DataTable
 
             ' *******************************************************
             ' Validar
-            mirow = gf.SQLTable("SELECT codigo, usufecha, referencias FROM formatosdelta WHERE formato = '" & Replace(Procedimiento, "'", "''") & "'", scriptsConnectionString)
+            dtScript = gf.SQLTable("SELECT codigo, usufecha, referencias FROM formatosdelta WHERE formato = '" & Replace(Procedimiento, "'", "''") & "'", scriptsConnectionString)
 
-            If mirow Is Nothing OrElse mirow.Rows.Count = 0 Then Return ""
+            If dtScript Is Nothing OrElse dtScript.Rows.Count = 0 Then Return ""
 
             ' *******************************************************
             ' Existe el script 
             If Referencias <> "" Then
                 ' "{app}" in the stored references becomes AppPath. Caller references come first,
                 ' joined with ";".
-                Referencias = Referencias & ";" & Replace(mirow.Rows(0)("referencias").ToString(), "{app}", AppPath)
+                Referencias = Referencias & ";" & Replace(dtScript.Rows(0)("referencias").ToString(), "{app}", AppPath)
             Else
-                Referencias = "" & Replace(mirow.Rows(0)("referencias").ToString(), "{app}", AppPath)
+                Referencias = "" & Replace(dtScript.Rows(0)("referencias").ToString(), "{app}", AppPath)
             End If
 
-            Console.WriteLine(miCloudTools.RunAssembly(mirow.Rows(0)("codigo").ToString(), Procedimiento, CDate(mirow.Rows(0)("usufecha").ToString()), Referencias, Uid, Estacion, AppPath, ConnectionString, CompileOnMemory, MyParameters, Nothing, "", scriptsConnectionString))
+            Console.WriteLine(miCloudTools.RunAssembly(dtScript.Rows(0)("codigo").ToString(), Procedimiento, CDate(dtScript.Rows(0)("usufecha").ToString()), Referencias, Uid, Estacion, AppPath, ConnectionString, CompileOnMemory, MyParameters, Nothing, "", scriptsConnectionString))
 
             ' The result comes from getReturnValue. RunAssembly's own output only goes to the
             ' console.
