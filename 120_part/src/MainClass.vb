@@ -308,8 +308,7 @@ Public Class MainClass
     End Function
 
     Sub FillGrid(ByVal Data As String)
-        Dim Result = sql.SQLTable("" + Data, ConnectionString)
-        DataGrid.DataSource = Result
+        DataGrid.DataSource = sql.SQLTable("" + Data, ConnectionString)
     End Sub
 
     Sub Desing()
@@ -340,14 +339,14 @@ Public Class MainClass
     End Function
 
     ''' <summary>
-    ''' Returns the trimmed text, or "" when dato is Nothing and ToString throws.
+    ''' Returns the trimmed text, or "" when dato is Nothing and Trim throws.
     ''' </summary>
     Private Function cNull(ByVal dato As String) As String
         'Esta funcion se asegura de devolver un valor si se pasa un null
         ' para mantener compatibilidad con mySQL
 
         Try
-            cNull = dato.ToString.Trim
+            cNull = dato.Trim
         Catch
             cNull = ""
         End Try
