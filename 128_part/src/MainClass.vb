@@ -79,7 +79,7 @@ Public Class MainClass
     Private Function cNull(ByVal dato As String) As String
         Try
             ' A Nothing argument throws here and yields "".
-            Return dato.ToString.Trim
+            Return dato.Trim
         Catch
             Return ""
         End Try
