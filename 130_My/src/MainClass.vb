@@ -154,8 +154,7 @@ Partial Public Class MainClass
 
     Private Sub DataGridView1_KeyDown(sender As Object, e As KeyEventArgs) Handles DataGridView1.KeyDown
 
-        ' 13 is the Enter key code.
-        If e.KeyValue = 13 Then
+        If e.KeyValue = Keys.Enter Then
             If DataGridView1.SelectedRows.Count = 0 Then Return
 
             ReturnValue = DataGridView1.Rows(DataGridView1.SelectedRows(0).Index).Cells(0).Value
