@@ -1360,17 +1360,17 @@ Public Class MainClass
 	''' </summary>
 	Sub logFile(sData As String)
 		sData += vbNewLine
-		Dim cArchivoAnterior As String = "C:"
+		Dim cUnidad As String = "C:"
 
 		' Every call deletes the log dated exactly ten days back. A file older than that is only
 		' removed if the job ran on the matching day.
-		Dim cFileName As String = String.Format("{0}\Temp\zalbezo_ConcentradorProds{1:yyyyMMdd}.txt", cArchivoAnterior, Now.AddDays(-10))
+		Dim cFileName As String = String.Format("{0}\Temp\zalbezo_ConcentradorProds{1:yyyyMMdd}.txt", cUnidad, Now.AddDays(-10))
 
 
 		If IO.File.Exists(cFileName) Then
 			IO.File.Delete(cFileName)
 		End If
-		cFileName = String.Format("{0}\Temp\zalbezo_ConcentradorProds{1:yyyyMMdd}.txt", cArchivoAnterior, Now)
+		cFileName = String.Format("{0}\Temp\zalbezo_ConcentradorProds{1:yyyyMMdd}.txt", cUnidad, Now)
 		' Write failures are swallowed, so logging never interrupts a sync. The console line below
 		' is still written.
 		Try
