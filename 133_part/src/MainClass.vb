@@ -89,7 +89,7 @@ Public Class MainClass
 
             ' Status 0 means saved and unchanged, 1 means edited; any other nonzero value is
             ' treated as a new connection when saving.
-            cnx.status = 0
+            cnx.status = STATUS_ROW.STATUS_NORMAL
             ' Keyed by the raw Nombre, which is also the text placed in the grid cell, so every
             ' lookup by cell value matches. A duplicate nombre makes Add throw, which ends
             ' startProcess before ShowDialog and lands in Main's catch.
@@ -222,7 +222,7 @@ Public Class MainClass
 
         Dim cn As connectionData = connections.Item(dgv.CurrentRow.Cells.Item(0).Value)
         cn.dataConnection = rtbData.Text
-        cn.status = 1
+        cn.status = STATUS_ROW.STATUS_MODIFIED
         dgv.CurrentRow.DefaultCellStyle.BackColor = Color.Bisque
 
         gf.sendMessage(txtMensajes, Uid, "Conexión modificada: " + dgv.CurrentRow.Cells.Item(0).Value, AppPathTemp, Color.Yellow)
@@ -243,7 +243,7 @@ Public Class MainClass
 
         Dim cn As connectionData = connections.Item(dgv.CurrentRow.Cells.Item(0).Value)
         cn.scriptConnection = rtbScripts.Text
-        cn.status = 1
+        cn.status = STATUS_ROW.STATUS_MODIFIED
         dgv.CurrentRow.DefaultCellStyle.BackColor = Color.Bisque
 
         gf.sendMessage(txtMensajes, Uid, "Conexión modificada: " + dgv.CurrentRow.Cells.Item(0).Value, AppPathTemp, Color.Yellow)
@@ -254,7 +254,7 @@ Public Class MainClass
 
         For Each kvp As KeyValuePair(Of String, connectionData) In connections
             ' Any nonzero status, edited or new, counts as unsaved work.
-            If Not kvp.Value.status = 0 Then
+            If Not kvp.Value.status = STATUS_ROW.STATUS_NORMAL Then
                 mustAsk = True
             End If
         Next
@@ -274,7 +274,7 @@ Public Class MainClass
     Private Sub btnConfirm_Click(sender As Object, e As EventArgs) Handles btnConfirm.Click
         Dim mustAskForChanges As Boolean = False
         For Each kvp As KeyValuePair(Of String, connectionData) In connections
-            If Not kvp.Value.status = 0 Then
+            If Not kvp.Value.status = STATUS_ROW.STATUS_NORMAL Then
                 mustAskForChanges = True
             End If
         Next
@@ -290,7 +290,7 @@ Public Class MainClass
         Dim allSuccess As Boolean = True
 
         For Each kvp As KeyValuePair(Of String, connectionData) In connections
-            If Not kvp.Value.status = 0 Then
+            If Not kvp.Value.status = STATUS_ROW.STATUS_NORMAL Then
                 ' Each pending connection builds its own statement on the shared sqlite object, so
                 ' it is reset first.
                 sqlite.Reset()
@@ -319,14 +319,14 @@ Public Class MainClass
                 Else
                     dgv.Rows(kvp.Value.Id).DefaultCellStyle.BackColor = Color.White
 
-                    If kvp.Value.status = 1 Then
+                    If kvp.Value.status = STATUS_ROW.STATUS_MODIFIED Then
                         gf.sendMessage(txtMensajes, Uid, "Configuración actualizada: " & kvp.Value.name, AppPathTemp, Color.Green)
                     Else
                         gf.sendMessage(txtMensajes, Uid, "Nueva configuración:" & kvp.Value.name, AppPathTemp, Color.Green)
                     End If
 
                     ' Only a successful save clears the pending status.
-                    kvp.Value.status = 0
+                    kvp.Value.status = STATUS_ROW.STATUS_NORMAL
                 End If
 
             End If
