@@ -32,8 +32,7 @@ Public Class cobrad
         sql.AddField("usuario", Usuario)
         sql.AddField("usufecha", usuFecha)
         sql.AddField("usuhora", usuHora)
-        Dim ok As String = sql.Exec()
-        Return ok
+        Return sql.Exec()
     End Function
     Public Function update(Cobrador As String, Comision As Decimal, Nombre As String, Usuario As String, usuFecha As Date, usuHora As String) As String
         Me.Cobrador = Cobrador
@@ -52,8 +51,7 @@ Public Class cobrad
         sql.AddField("usuario", Usuario)
         sql.AddField("usufecha", usuFecha)
         sql.AddField("usuhora", usuHora)
-        Dim ok As String = sql.Exec()
-        Return ok
+        Return sql.Exec()
     End Function
     Public Function insertOrUpdate(Cobrador As String, Comision As Decimal, Nombre As String, Usuario As String, usuFecha As Date, usuHora As String) As String
         ' These are set before the lookup, so they hold the new values whichever branch runs and

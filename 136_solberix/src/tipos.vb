@@ -29,8 +29,7 @@ Public Class tipos
         sql.AddField("usuario", Usuario)
         sql.AddField("usufecha", usuFecha)
         sql.AddField("usuhora", usuHora)
-        Dim ok As String = sql.Exec()
-        Return ok
+        Return sql.Exec()
     End Function
     Public Function update(Descrip As String, Tipo As String, Usuario As String, usuFecha As Date, usuHora As String) As String
         Me.Descrip = Descrip
@@ -47,8 +46,7 @@ Public Class tipos
         sql.AddField("usuario", Usuario)
         sql.AddField("usufecha", usuFecha)
         sql.AddField("usuhora", usuHora)
-        Dim ok As String = sql.Exec()
-        Return ok
+        Return sql.Exec()
     End Function
     Public Function insertOrUpdate(Descrip As String, Tipo As String, Usuario As String, usuFecha As Date, usuHora As String) As String
         Me.Descrip = Descrip

@@ -39,8 +39,7 @@ Public Class vends
         sql.AddField("foraneo", foraneo)
         sql.AddField("usufecha", usuFecha)
         sql.AddField("usuhora", usuHora)
-        Dim ok As String = sql.Exec()
-        Return ok
+        Return sql.Exec()
     End Function
     Public Function update(Activo As Integer, Comision As Decimal, Nombre As String, Usuario As String, Vend As String, foraneo As Integer, usuFecha As Date, usuHora As String) As String
         Me.Activo = Activo
@@ -63,8 +62,7 @@ Public Class vends
         sql.AddField("foraneo", foraneo)
         sql.AddField("usufecha", usuFecha)
         sql.AddField("usuhora", usuHora)
-        Dim ok As String = sql.Exec()
-        Return ok
+        Return sql.Exec()
     End Function
     Public Function insertOrUpdate(Activo As Integer, Comision As Decimal, Nombre As String, Usuario As String, Vend As String, foraneo As Integer, usuFecha As Date, usuHora As String) As String
         Me.Activo = Activo

@@ -28,8 +28,7 @@ Public Class zonas
         sql.AddField("zona", Zona)
         sql.AddField("usufecha", usuFecha)
         sql.AddField("usuhora", usuHora)
-        Dim ok As String = sql.Exec()
-        Return ok
+        Return sql.Exec()
     End Function
     Public Function update(Descrip As String, Usuario As String, Zona As String, usuFecha As Date, usuHora As String) As String
         Me.Descrip = Descrip
@@ -46,8 +45,7 @@ Public Class zonas
         sql.AddField("zona", Zona)
         sql.AddField("usufecha", usuFecha)
         sql.AddField("usuhora", usuHora)
-        Dim ok As String = sql.Exec()
-        Return ok
+        Return sql.Exec()
     End Function
     Public Function insertOrUpdate(Descrip As String, Usuario As String, Zona As String, usuFecha As Date, usuHora As String) As String
         Me.Descrip = Descrip
