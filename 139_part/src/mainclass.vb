@@ -234,9 +234,7 @@ Public sEmpresa, sPorPantalla, sImpresora, sVenta, sDesglosarImpuesto, sTotalCon
     ''' </summary>
     Function Val2(ByVal dato As String) As Decimal
         Try
-            Dim nvalor As Decimal
-            nvalor = Convert.ToDecimal(dato.ToString.Trim)
-            Return nvalor
+            Return Convert.ToDecimal(dato.Trim)
         Catch ex As Exception
             Console.WriteLine(ex.ToString())
             Return 0
