@@ -386,7 +386,7 @@ Public Class MainClass
                 sql.AddField("opcion1", Me.Controls("btnC" + n.ToString + "01").Text)
                 sql.AddField("opcion2", Me.Controls("btnC" + n.ToString + "02").Text)
                 sql.AddField("opcion3", Me.Controls("btnC" + n.ToString + "03").Text)
-                Dim fff As String = sql.Exec()
+                sql.Exec()
 
             Next
 
@@ -549,18 +549,15 @@ Public Class MainClass
     Private Sub btnSeleccionarImpresora_Click(sender As Object, e As EventArgs) Handles btnSeleccionarImpresora.Click
 
         ' The script's result goes into the box unchanged, including "" or an "Error: " text.
-        Dim reteval As String = EjecutaNetScript("RES_IMPRESORAS", "", Uid, Estacion, True, "")
-
-
-        txtImpresora.Text = reteval
+        txtImpresora.Text = EjecutaNetScript("RES_IMPRESORAS", "", Uid, Estacion, True, "")
     End Sub
 
     ''' <summary>
-    ''' Nothing becomes "" because the failed ToString is caught; any other text is trimmed.
+    ''' Nothing becomes "" because the failed Trim is caught; any other text is trimmed.
     ''' </summary>
     Private Function cNull(dato As String) As String
         Try
-            cNull = dato.ToString.Trim
+            cNull = dato.Trim
         Catch
             cNull = ""
         End Try
@@ -644,7 +641,7 @@ Public Class MainClass
     End Sub
 
     Private Sub MyMessage(mensaje As String)
-        Dim nId As String = EjecutaNetScript("MENSAJE", "", Uid, Estacion, True, "?Mensaje=" + mensaje + "?Imagen=1?Titulo=FenriBex POS")
+        EjecutaNetScript("MENSAJE", "", Uid, Estacion, True, "?Mensaje=" + mensaje + "?Imagen=1?Titulo=FenriBex POS")
     End Sub
 
 
