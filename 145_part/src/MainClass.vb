@@ -27,7 +27,7 @@ Public Class MainClass
         Dim ds As DataTable
         Dim df As DataTable
         Dim dp As DataTable
-        Dim dummy
+        Dim resultado
         Dim X, K
         Dim Series As String
         Series = ""
@@ -67,15 +67,15 @@ Public Class MainClass
         End While
         '
         Reporte.limpiaDatos()
-        dummy = Reporte.ReportQuery("encabezado", "SELECT * FROM ventas INNER JOIN clients ON clients.cliente = ventas.cliente WHERE venta = " & ds.Rows(0).Item("venta").ToString.Trim, ConnectionString)
-        dummy = Reporte.ReportQuery("clientes", "SELECT * FROM ventas INNER JOIN clients ON clients.cliente = ventas.cliente WHERE venta = " & ds.Rows(0).Item("venta").ToString.Trim, ConnectionString)
-        dummy = Reporte.ReportQuery("partidas", "SELECT partvta.* FROM partvta INNER JOIN ventas ON ventas.venta = partvta.venta WHERE ventas.venta = " & ds.Rows(0).Item("venta").ToString.Trim, ConnectionString)
-        dummy = Reporte.ReportQuery("lotes", "SELECT * FROM lotes WHERE articulo = '" & Replace(sArticulo, "'", "''") & "' AND entrada = 0 AND documento = 'REMISION'", ConnectionString)
-        dummy = Reporte.ReportQuery("DatosEmpresa", "SELECT direccion1, telefonos, cp, web, email FROM econfig", ConnectionString)
+        resultado = Reporte.ReportQuery("encabezado", "SELECT * FROM ventas INNER JOIN clients ON clients.cliente = ventas.cliente WHERE venta = " & ds.Rows(0).Item("venta").ToString.Trim, ConnectionString)
+        resultado = Reporte.ReportQuery("clientes", "SELECT * FROM ventas INNER JOIN clients ON clients.cliente = ventas.cliente WHERE venta = " & ds.Rows(0).Item("venta").ToString.Trim, ConnectionString)
+        resultado = Reporte.ReportQuery("partidas", "SELECT partvta.* FROM partvta INNER JOIN ventas ON ventas.venta = partvta.venta WHERE ventas.venta = " & ds.Rows(0).Item("venta").ToString.Trim, ConnectionString)
+        resultado = Reporte.ReportQuery("lotes", "SELECT * FROM lotes WHERE articulo = '" & Replace(sArticulo, "'", "''") & "' AND entrada = 0 AND documento = 'REMISION'", ConnectionString)
+        resultado = Reporte.ReportQuery("DatosEmpresa", "SELECT direccion1, telefonos, cp, web, email FROM econfig", ConnectionString)
         '
         Reporte.SincronizaDatos()
         '
-        If dummy = "Ok." Then
+        If resultado = "Ok." Then
             Reporte.AddVariable("Empresa", sEmpresa)
             Reporte.AddVariable("Usuario", sUsuario)
             Reporte.AddVariable("Series", Series)
@@ -103,7 +103,7 @@ Public Class MainClass
                 Reporte.ExportToPDF(AppPath & "\" & "REMISION_" & sIdDocumento & ".pdf")
             End If
         Else
-            EjecutaNetScript("MENSAJE", "", sUsuario, sEstacion, True, "?Mensaje=Error, no se puede mostrar el reporte" & vbNewLine & vbNewLine & dummy & "?Imagen=4?Titulo=FenriBex POS")
+            EjecutaNetScript("MENSAJE", "", sUsuario, sEstacion, True, "?Mensaje=Error, no se puede mostrar el reporte" & vbNewLine & vbNewLine & resultado & "?Imagen=4?Titulo=FenriBex POS")
         End If
     End Sub
     ''' <summary>
