@@ -170,8 +170,7 @@ Public Class cobdet
         sql.AddField("statusazure", statusazure)
         sql.AddField("uuid", uuid)
         sql.AddField("verificadoazure", verificadoazure)
-        Dim res = sql.Exec
-        Return res
+        Return sql.Exec
 
     End Function
     ''' <summary>

@@ -167,8 +167,7 @@ Public Class cobranza
 		sql.AddField("statusazure",statusazure)
 		sql.AddField("uuid",uuid)
 		sql.AddField("verificadoazure",verificadoazure)
-		Dim value As String = sql.Exec()
-		Return value
+		Return sql.Exec()
 	End Function
 	''' <summary>
 	''' Checks whether a record with this COBRANZA exists, then updates it or inserts a new one.
