@@ -301,9 +301,7 @@ Partial Public Class MainClass
 
         ' Insertar traspaso
         Dim oTraspasos As New Traspasos
-        Dim resultado As String = oTraspasos.insertOrUpdateTraspaso(sc, xml.ToString())
-
-        Return resultado
+        Return oTraspasos.insertOrUpdateTraspaso(sc, xml.ToString())
 
     End Function
 
