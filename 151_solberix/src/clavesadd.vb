@@ -52,8 +52,7 @@ Public Class clavesadd
         sql.AddField("usufecha", usuFecha)
         sql.AddField("usuhora", usuHora)
 
-        Dim result As String = sql.Exec()
-        Return result
+        Return sql.Exec()
 
     End Function
 
@@ -84,8 +83,7 @@ Public Class clavesadd
         sql.AddField("usufecha", usuFecha)
         sql.AddField("usuhora", usuHora)
 
-        Dim result As String = sql.Exec()
-        Return result
+        Return sql.Exec()
 
     End Function
 

@@ -22,8 +22,7 @@ Public Class fabricantes
         sql.AddField("fabricante", fabricante)
         sql.AddField("nombre", nombre)
 
-        Dim result As String = sql.Exec()
-        Return result
+        Return sql.Exec()
 
     End Function
 
@@ -38,8 +37,7 @@ Public Class fabricantes
         sql.AddField("fabricante", fabricante)
         sql.AddField("nombre", nombre)
 
-        Dim result As String = sql.Exec()
-        Return result
+        Return sql.Exec()
 
     End Function
 

@@ -33,8 +33,7 @@ Public Class lineas
         sql.AddField("usufecha", usuFecha)
         sql.AddField("usuhora", usuHora)
 
-        Dim result As String = sql.Exec()
-        Return result
+        Return sql.Exec()
 
     End Function
 
@@ -55,8 +54,7 @@ Public Class lineas
         sql.AddField("usufecha", usuFecha)
         sql.AddField("usuhora", usuHora)
 
-        Dim result As String = sql.Exec()
-        Return result
+        Return sql.Exec()
 
     End Function
 

@@ -32,8 +32,7 @@ Public Class marcas
         sql.AddField("usufecha", usuFecha)
         sql.AddField("usuhora", usuHora)
 
-        Dim result As String = sql.Exec()
-        Return result
+        Return sql.Exec()
 
     End Function
 
@@ -54,8 +53,7 @@ Public Class marcas
         sql.AddField("usufecha", usuFecha)
         sql.AddField("usuhora", usuHora)
 
-        Dim result As String = sql.Exec()
-        Return result
+        Return sql.Exec()
 
     End Function
 

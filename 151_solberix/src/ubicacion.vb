@@ -36,8 +36,7 @@ Public Class ubicacion
         sql.AddField("usufecha", Usufecha)
         sql.AddField("descrip", descrip)
 
-        Dim result As String = sql.Exec()
-        Return result
+        Return sql.Exec()
 
     End Function
 
@@ -58,8 +57,7 @@ Public Class ubicacion
         sql.AddField("usufecha", Usufecha)
         sql.AddField("descrip", descrip)
 
-        Dim result As String = sql.Exec()
-        Return result
+        Return sql.Exec()
 
     End Function
 
