@@ -275,11 +275,11 @@ Public Class MainClass
     Public Function ObtieneParametro(strParametro As String) As String
 
         'Devuelve el parámetro delta dado
-        Dim ccc As Integer
-        Dim ddd As Integer
-        Dim xxx As String
+        Dim nPos2 As Integer
+        Dim nPos1 As Integer
+        Dim st As String
         Dim BUsca As Boolean
-        xxx = MyParameters
+        st = MyParameters
         BUsca = True
         ObtieneParametro = ""
         ' Returns "" when there are no parameters or the name is not found.
@@ -287,39 +287,39 @@ Public Class MainClass
             Exit Function
         End If
         While BUsca
-            ddd = xxx.IndexOf("?")
-            ccc = xxx.IndexOf("=")
-            If ddd >= 0 And ccc >= 0 Then
+            nPos1 = st.IndexOf("?")
+            nPos2 = st.IndexOf("=")
+            If nPos1 >= 0 And nPos2 >= 0 Then
                 ' Parameters have the form "?Name=value?Name2=value2". For
-                ' "?R_IDPLATILLOCOMANDA=15?X=1", ddd=0 and ccc=20, so Mid(xxx, 2, 19) gives the
+                ' "?R_IDPLATILLOCOMANDA=15?X=1", nPos1=0 and nPos2=20, so Mid(st, 2, 19) gives the
                 ' name. The value "15" is cut at the next "?". Names are compared without regard
                 ' to case.
-                Dim p = Mid(xxx, ddd + 2, ccc - 1)
+                Dim p = Mid(st, nPos1 + 2, nPos2 - 1)
                 If UCase(p) = UCase(strParametro) Then
                     BUsca = False
-                    ddd = ccc + 2
-                    xxx = Mid(xxx, ddd)
-                    ccc = xxx.IndexOf("?")
-                    If ccc >= 0 Then
-                        xxx = Mid(xxx, 1, ccc)
+                    nPos1 = nPos2 + 2
+                    st = Mid(st, nPos1)
+                    nPos2 = st.IndexOf("?")
+                    If nPos2 >= 0 Then
+                        st = Mid(st, 1, nPos2)
                     End If
                 Else
-                    xxx = Mid(xxx, ccc + 2)
-                    ddd = xxx.IndexOf("?")
-                    ccc = xxx.IndexOf("=")
-                    If ddd >= 0 And ccc >= 0 Then
-                        xxx = Mid(xxx, ddd + 1)
+                    st = Mid(st, nPos2 + 2)
+                    nPos1 = st.IndexOf("?")
+                    nPos2 = st.IndexOf("=")
+                    If nPos1 >= 0 And nPos2 >= 0 Then
+                        st = Mid(st, nPos1 + 1)
                     Else
                         BUsca = False
-                        xxx = ""
+                        st = ""
                     End If
                 End If
             Else
                 BUsca = False
-                xxx = ""
+                st = ""
             End If
         End While
-        ObtieneParametro = xxx
+        ObtieneParametro = st
     End Function
 
     Public Function Val3(s As Object) As Integer
