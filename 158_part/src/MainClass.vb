@@ -201,7 +201,7 @@ Public Class MainClass
 
   Private Function cNull(ByVal dato As String) As String
     Try
-      cNull = dato.ToString.Trim
+      cNull = dato.Trim
     Catch
       cNull = ""
     End Try
