@@ -411,7 +411,7 @@ Public Class MainClass
   
   Private Function cNull(dato As String) As String    
     Try
-      Return dato.ToString().Trim()
+      Return dato.Trim()
     Catch
       Return ""
     End Try  
