@@ -147,15 +147,15 @@ namespace FreeCommerce.Models.Dao
 
             // When several rows match, the last one read wins. When none match, the result is 0.
             DataTable dt = sql.SQLTable("SELECT valor FROM impuestos WHERE impuesto = '" + Esc(key) + "'");
-            double vv = 0;
+            double valor = 0;
             foreach (DataRow row in dt.Rows)
             {
-                vv = gf.val2(row[0]);
+                valor = gf.val2(row[0]);
             }
 
             dt.Dispose();
 
-            return vv;
+            return valor;
         }
 
 
