@@ -151,7 +151,7 @@ Public Class MainClass
 
     Private Sub txtUsuario_KeyDown(sender As Object, e As KeyEventArgs) Handles txtUsuario.KeyDown
         Try
-            If e.KeyCode = Keys.Enter Or e.KeyValue = 13 Then
+            If e.KeyCode = Keys.Enter Or e.KeyValue = Keys.Enter Then
                 LlenaUsuario(cNull(txtUsuario.Text))
                 Exit Sub
             End If
@@ -511,8 +511,7 @@ Public Class MainClass
             Console.WriteLine(SQLCloudTools.RunAssembly(R1.Rows(0)("codigo").ToString, Procedimiento, CDate(R1.Rows(0)("usufecha").ToString), Referencias, Uid, Estacion, AppPAth, ConnectionString, CompileOnMemory, MyParameters, Nothing, "", scriptsConnectionString))
             Return SQLCloudTools.getReturnValue
         Catch ex As Exception
-            Dim MyStringTry As String = "Error: " & ex.Message & vbNewLine & vbNewLine & "Verifique que cuenta con la versión correcta de SQLCloud"
-            Return MyStringTry
+            Return "Error: " & ex.Message & vbNewLine & vbNewLine & "Verifique que cuenta con la versión correcta de SQLCloud"
         End Try
     End Function
 
