@@ -122,7 +122,7 @@ Public Class MainClass
 
         Try
             ' A Nothing argument throws here and yields "".
-            cNull = dato.ToString.Trim
+            cNull = dato.Trim
         Catch
             cNull = ""
         End Try
