@@ -208,8 +208,7 @@ Partial Public Class MainClass
                 ttxComensal.Text = ""
 
             Case "btnImpresora"
-                Dim sDatos As String = EjecutaNetScript("RES_IMPRESORAS", "", Uid, Estacion, True, "", Nothing)
-                txtImpresora.Text = sDatos
+                txtImpresora.Text = EjecutaNetScript("RES_IMPRESORAS", "", Uid, Estacion, True, "", Nothing)
 
             Case "btnUnir"
                 ' A blank or non-numeric table number is treated as 0 and is rejected.
