@@ -476,7 +476,7 @@ Public Class MainClass
     End Function
 
     Public Sub logErrorFile(sData As String)
-        sData += Chr(13) & Chr(10)
+        sData += vbCrLf
         ' One file per day, named with the current date in yyyyMMdd form under AppPath. Write
         ' failures are ignored, but the text still goes to the console.
         Dim VarFileName = String.Format("{0}\Log RESERVAR{1:yyyyMMdd}.txt", AppPath, Now)
