@@ -446,7 +446,7 @@ Public Class MainClass
                                     ByVal Estacion As String, ByVal CompileOnMemory As Boolean, ByVal MyParameters As String, Optional ByVal NetObject As Object = Nothing) As String
         Dim dtFormato As DataTable
         Try
-            Dim bf As New SQLCloudTools
+            Dim cloudTools As New SQLCloudTools
 
             ' Single quotes are doubled so a procedure name containing a quote stays inside the
             ' string literal.
@@ -467,9 +467,9 @@ Public Class MainClass
 
             ' The RunAssembly result only goes to the console. The function returns
             ' getReturnValue.
-            Console.WriteLine(bf.RunAssembly(dtFormato.Rows(0)("codigo").ToString, Procedimiento, CDate(dtFormato.Rows(0)("usufecha").ToString), Referencias, _
+            Console.WriteLine(cloudTools.RunAssembly(dtFormato.Rows(0)("codigo").ToString, Procedimiento, CDate(dtFormato.Rows(0)("usufecha").ToString), Referencias, _
                           Uid, Estacion, AppPath, ConnectionString, CompileOnMemory, MyParameters, Nothing, "", scriptsConnectionString))
-            EjecutaNetScript = bf.getReturnValue()
+            EjecutaNetScript = cloudTools.getReturnValue()
         Catch ex As Exception
             ' Exceptions are turned into a message string, so callers must check the text rather
             ' than catch.
