@@ -64,7 +64,7 @@ Public Class cloudData
         ETag = "*"
         Try
             Table.Execute(TableOperation.Delete(Me))
-        Catch ex As StorageException When ex.RequestInformation.HttpStatusCode = 404
+        Catch ex As StorageException When ex.RequestInformation.HttpStatusCode = System.Net.HttpStatusCode.NotFound
             ' The storage client retries a delete whose answer it lost; the retry finds the row gone.
         End Try
     End Sub

@@ -87,7 +87,6 @@ Public Class Facturas
     ''' </summary>
     Private Function obtenerTodasLasFacturas() As String
 
-        Dim HugeUpdates As New List(Of Facturas)
         Dim storageAccount As CloudStorageAccount = CloudStorageAccount.DevelopmentStorageAccount
         Dim tableClient = storageAccount.CreateCloudTableClient()
         Dim Table As CloudTable = tableClient.GetTableReference("FacturasNew")

@@ -127,7 +127,6 @@ Public Class Facturas33
 
     Private Function obtenerTodasLasFacturas() As String
 
-        Dim clientes As New List(Of Facturas33)
         Dim storageAccountLocal As CloudStorageAccount = CloudStorageAccount.DevelopmentStorageAccount
         Dim TableLocal As CloudTable = storageAccountLocal.CreateCloudTableClient().GetTableReference("Facturas33")
         Dim token As TableContinuationToken = Nothing

@@ -126,7 +126,6 @@ Public Class Facturasporfecha : Inherits TableEntity
     End Sub
 
     Private Function obtenerTodasLasFacturas() As String
-        Dim listaFacturas As List(Of Facturasporfecha) = New List(Of Facturasporfecha)()
         Dim storageAccount As CloudStorageAccount = CloudStorageAccount.DevelopmentStorageAccount
         Dim tableClient As CloudTableClient = storageAccount.CreateCloudTableClient()
         Dim tabla As CloudTable = tableClient.GetTableReference("facturasporfecha")

@@ -55,8 +55,7 @@ Partial Public Class SQLCloud
                 End If
                 objSmtp.UseDefaultCredentials = False
                 If userName.Trim.Length > 0 Then
-                    Dim useAuth As New System.Net.NetworkCredential(userName, password)
-                    objSmtp.Credentials = useAuth
+                    objSmtp.Credentials = New System.Net.NetworkCredential(userName, password)
                 Else
                     objSmtp.UseDefaultCredentials = True
                 End If
@@ -292,13 +291,11 @@ Partial Public Class SQLCloud
         End Function
         Public Function CreaDataTable(sSQL As String, strConn As String) As DataTable
             Dim da As SqlClient.SqlDataAdapter
-            Dim myDataTable As DataTable
             Dim myDataSet As DataSet
             da = New SqlClient.SqlDataAdapter(sSQL, strConn) 'open adapter with new command text
             myDataSet = New DataSet
             da.Fill(myDataSet)
-            myDataTable = myDataSet.Tables(0)
-            Return myDataTable
+            Return myDataSet.Tables(0)
         End Function
 
         Public Function getUpgrades(filtro As String) As String
@@ -450,9 +447,7 @@ Partial Public Class SQLCloud
 
             Dim container_sub As CloudBlobContainer = blobClient.GetContainerReference(ContainerName)
 
-            Dim blbs As IEnumerable(Of IListBlobItem) = container_sub.ListBlobs()
-
-            Return blbs
+            Return container_sub.ListBlobs()
 
         End Function
 

@@ -274,8 +274,7 @@ Partial Public Class SQLCloud
     Public Function restorePedido(ByVal xmlData As String) As pedido
         Dim STR As XmlSerializer = New XmlSerializer(GetType(pedido))
         Dim TR As IO.StringReader = New IO.StringReader(xmlData)
-        Dim resultado As pedido = DirectCast(STR.Deserialize(TR), pedido)
-        Return resultado
+        Return DirectCast(STR.Deserialize(TR), pedido)
     End Function
 
     Function obtieneFacturaFromRowKey(ByVal RowKey As String) As CFDI.CFDI40
@@ -295,9 +294,9 @@ Partial Public Class SQLCloud
 
 
         Try
-            Dim cfdi32 As New SQLCloudTools
-            Dim xmlCFDI As String = cfdi32.obtieneString("cfdis-" + rfcFacturacion.Trim.ToLower, rfcFacturacion.Trim.ToLower + "-" + UUID + ".xml")
-            Dim AddendaCFDI As String = cfdi32.obtieneString("cfdis-" + rfcFacturacion.Trim.ToLower, rfcFacturacion.Trim.ToLower + "-" + UUID + "-Addenda.xml")
+            Dim sct As New SQLCloudTools
+            Dim xmlCFDI As String = sct.obtieneString("cfdis-" + rfcFacturacion.Trim.ToLower, rfcFacturacion.Trim.ToLower + "-" + UUID + ".xml")
+            Dim AddendaCFDI As String = sct.obtieneString("cfdis-" + rfcFacturacion.Trim.ToLower, rfcFacturacion.Trim.ToLower + "-" + UUID + "-Addenda.xml")
 
             Dim comprobante As New CFDI.CFDI40
             Dim res As String = comprobante.restauraString(xmlCFDI)
@@ -336,9 +335,9 @@ Partial Public Class SQLCloud
 
 
         Try
-            Dim cfdi32 As New SQLCloudTools
-            Dim xmlCFDI As String = cfdi32.obtieneString("cfdis-" + rfc.Trim.ToLower, rfc.Trim.ToLower + "-" + UUID + ".xml")
-            Dim AddendaCFDI As String = cfdi32.obtieneString("cfdis-" + rfc.Trim.ToLower, rfc.Trim.ToLower + "-" + UUID + "-Addenda.xml")
+            Dim sct As New SQLCloudTools
+            Dim xmlCFDI As String = sct.obtieneString("cfdis-" + rfc.Trim.ToLower, rfc.Trim.ToLower + "-" + UUID + ".xml")
+            Dim AddendaCFDI As String = sct.obtieneString("cfdis-" + rfc.Trim.ToLower, rfc.Trim.ToLower + "-" + UUID + "-Addenda.xml")
 
             Dim comprobante As New CFDI.CFDI40
             Dim res As String = comprobante.restauraString(xmlCFDI)
@@ -377,9 +376,9 @@ Partial Public Class SQLCloud
 
 
         Try
-            Dim cfdi32 As New SQLCloudTools
-            Dim xmlCFDI As String = cfdi32.obtieneString("cfdis-" + emisor.Trim.ToLower, emisor.Trim.ToLower + "-" + UUID + ".xml")
-            Dim AddendaCFDI As String = cfdi32.obtieneString("cfdis-" + emisor.Trim.ToLower, emisor.Trim.ToLower + "-" + UUID + "-Addenda.xml")
+            Dim sct As New SQLCloudTools
+            Dim xmlCFDI As String = sct.obtieneString("cfdis-" + emisor.Trim.ToLower, emisor.Trim.ToLower + "-" + UUID + ".xml")
+            Dim AddendaCFDI As String = sct.obtieneString("cfdis-" + emisor.Trim.ToLower, emisor.Trim.ToLower + "-" + UUID + "-Addenda.xml")
 
             Dim comprobante As New CFDI.CFDI40
             Dim res As String = comprobante.restauraString(xmlCFDI)
@@ -490,7 +489,7 @@ Partial Public Class SQLCloud
 
     Function insertPOSString(ByVal guid As String, ByVal xmlVenta As String) As String
         Dim p As New POS
-        Return p.insertarPOSString("ventas-" + getAccount.Trim.ToLower, getAccount.ToLower.Trim.Replace("&", "0-0") + "-" + guid.ToString.Trim.ToLower + "33.xml", xmlVenta)
+        Return p.insertarPOSString("ventas-" + getAccount.Trim.ToLower, getAccount.ToLower.Trim.Replace("&", "0-0") + "-" + guid.Trim.ToLower + "33.xml", xmlVenta)
     End Function
 
     Function getPOSString(ByVal guid As String) As String
@@ -501,12 +500,12 @@ Partial Public Class SQLCloud
         End If
 
         Dim Pos As New POS
-        Return Pos.obtienePOSString("ventas-" + getAccount.Trim.ToLower, getAccount.ToLower.Trim.Replace("&", "0-0") + "-" + guid.ToString.Trim.ToLower + "33.xml")
+        Return Pos.obtienePOSString("ventas-" + getAccount.Trim.ToLower, getAccount.ToLower.Trim.Replace("&", "0-0") + "-" + guid.Trim.ToLower + "33.xml")
     End Function
 
     Function getGlobalPOSString(ByVal account As String, ByVal guid As String) As String
         Dim Pos As New POS
-        Return Pos.obtienePOSString("ventas-" + account.Trim.ToLower, account.ToLower.Trim.Replace("&", "0-0") + "-" + guid.ToString.Trim.ToLower + "33.xml")
+        Return Pos.obtienePOSString("ventas-" + account.Trim.ToLower, account.ToLower.Trim.Replace("&", "0-0") + "-" + guid.Trim.ToLower + "33.xml")
     End Function
 
     Function obtenerFacturaMedianteGUIDDeVenta(ByVal guid As String) As String
@@ -518,11 +517,11 @@ Partial Public Class SQLCloud
 
         End If
 
-        Dim pedidos As New ventasfacturadas
+        Dim ventas As New ventasfacturadas
         Dim rfc_facturacion As String = rfcFacturacion()
 
         Console.WriteLine("PartitionKey eq '" & rfc_facturacion & "' and RowKey eq '" + guid + "'")
-        Dim data As String = pedidos.obtenerventas("PartitionKey eq '" & rfc_facturacion & "' and RowKey eq '" + guid.Replace("'", "''") + "'", "")
+        Dim data As String = ventas.obtenerventas("PartitionKey eq '" & rfc_facturacion & "' and RowKey eq '" + guid.Replace("'", "''") + "'", "")
 
         If data.IndexOf("Error:") >= 0 Then
 

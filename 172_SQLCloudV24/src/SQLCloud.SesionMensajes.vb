@@ -80,7 +80,7 @@ Partial Public Class SQLCloud
         Try
             TablaDeCuenta(rfc, "mensajes").Execute(TableOperation.Delete(New DynamicTableEntity(rfc, guidMensaje) With {.ETag = "*"}))
             Return "Ok."
-        Catch ex As StorageException When ex.RequestInformation.HttpStatusCode = 404
+        Catch ex As StorageException When ex.RequestInformation.HttpStatusCode = System.Net.HttpStatusCode.NotFound
             ' The storage client retries a delete whose answer it lost; the retry finds the row gone.
             Return "Ok."
         Catch ex As Exception

@@ -57,8 +57,7 @@ Public Class SQLCloudTools
         For Each sFile In oArr
             If sFile.ToLower.IndexOf(oArgArr(0).Trim.ToLower) > 0 Then
                 If File.Exists(sFile) Then
-                    Dim myAssembly As Assembly = Assembly.LoadFile(sFile)
-                    Return myAssembly
+                    Return Assembly.LoadFile(sFile)
                 End If
             End If
         Next
@@ -68,31 +67,26 @@ Public Class SQLCloudTools
         Dim runtimeDir As String = Runtime.InteropServices.RuntimeEnvironment.GetRuntimeDirectory()
         Dim filePath As String = AppPath & "\SourceScript\" & oArgArr(0) & ".dll"
         If File.Exists(filePath) Then
-            Dim myAssembly2 As Assembly = Assembly.LoadFile(filePath)
-            Return myAssembly2
+            Return Assembly.LoadFile(filePath)
         End If
         'Buscar en la carpeta donde residen los COM
         filePath = AppPath & "\SQLCloudV20\" & oArgArr(0) & ".dll"
         If File.Exists(filePath) Then
-            Dim myAssembly2 As Assembly = Assembly.LoadFile(filePath)
-            Return myAssembly2
+            Return Assembly.LoadFile(filePath)
         End If
         'BuscarsQLCLOUD
         filePath = AppPath & "\SQLCloud\" & oArgArr(0) & ".dll"
         If File.Exists(filePath) Then
-            Dim myAssembly2 As Assembly = Assembly.LoadFile(filePath)
-            Return myAssembly2
+            Return Assembly.LoadFile(filePath)
         End If
         'Buscar en la carpeta donde referenciar plugins
         filePath = AppPath & "\plugins\" & oArgArr(0) & ".dll"
         If File.Exists(filePath) Then
-            Dim myAssembly2 As Assembly = Assembly.LoadFile(filePath)
-            Return myAssembly2
+            Return Assembly.LoadFile(filePath)
         End If
         'Si esta en Windows(\Windows)
         If File.Exists(Path.GetDirectoryName(runtimeDir) & "\" & oArgArr(0) & ".dll") Then
-            Dim myAssembly2 As Assembly = Assembly.LoadFile(Path.GetDirectoryName(runtimeDir) & "\" & oArgArr(0) & ".dll")
-            Return myAssembly2
+            Return Assembly.LoadFile(Path.GetDirectoryName(runtimeDir) & "\" & oArgArr(0) & ".dll")
         End If
         Return Nothing
     End Function

@@ -135,7 +135,6 @@ Public Class UUIDS
     End Sub
 
     Private Function obtenerTodasLasUUIDS() As String
-        Dim lista As New List(Of UUIDS)
         Dim storageAccount As CloudStorageAccount = CloudStorageAccount.DevelopmentStorageAccount
         Dim cliente As CloudTable = storageAccount.CreateCloudTableClient().GetTableReference("UUIDS")
         Dim Token As TableContinuationToken = Nothing

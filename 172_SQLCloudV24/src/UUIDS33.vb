@@ -161,8 +161,6 @@ Public Class UUIDS33
     End Sub
 
     Private Function obtenerTodasLasUUIDS() As String
-        Dim canDelegover As New List(Of UUIDS33)()
-
         Dim storageAccount As CloudStorageAccount = CloudStorageAccount.DevelopmentStorageAccount
 
         Dim tClient As CloudTableClient = storageAccount.CreateCloudTableClient()

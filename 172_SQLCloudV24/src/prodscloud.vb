@@ -345,8 +345,7 @@ Public Class prodscloud
             CloudStorageAccount = CloudStorageAccount.Parse("DefaultEndpointsProtocol=https;AccountName=" + AccountName + ";AccountKey=" + AccountKey)
             Dim blobClient As CloudBlobClient = CloudStorageAccount.CreateCloudBlobClient()
             Dim containerpru As CloudBlobContainer = blobClient.GetContainerReference(ContainerName)
-            Dim blobs As IEnumerable(Of IListBlobItem) = containerpru.ListBlobs(Nothing, False)
-            Return blobs
+            Return containerpru.ListBlobs(Nothing, False)
         End Function
 
     End Class
