@@ -233,7 +233,7 @@ Public Class MainClass
 
 
             If resultConversion.ResultCode <> Constants.ResultCode.DP_SUCCESS Then
-                If resultConversion.ResultCode <> 96075878 Then
+                If resultConversion.ResultCode <> Constants.ResultCode.DP_TOO_SMALL_AREA Then
                     Reset = True
                 End If
                 Throw New Exception("" & resultConversion.ResultCode.ToString())

@@ -7,7 +7,7 @@ Namespace DPUruNet
         Public Enum ResultCode
             DP_SUCCESS = 0
             DP_DEVICE_FAILURE
-            DP_TOO_SMALL_AREA
+            DP_TOO_SMALL_AREA = 96075878
         End Enum
 
         Public Enum CapturePriority
