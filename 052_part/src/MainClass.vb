@@ -191,7 +191,7 @@ Public Class MainClass
                     If ocol.DataType.ToString = "System.DateTime" Then
                         ' Single quotes are escaped because every text value is wrapped in single
                         ' quotes. Dates keep only their first 10 characters.
-                        sRow &= "'" & Replace(dRow(ocol.ColumnName).ToString, "'", "\'").ToString.Substring(0, 10) & "'"
+                        sRow &= "'" & Replace(dRow(ocol.ColumnName).ToString, "'", "\'").Substring(0, 10) & "'"
                     Else
                         If dRow(ocol.ColumnName).ToString <> "" Then
                             sRow &= "'" & Replace(Replace(Replace(Replace(dRow(ocol.ColumnName).ToString, "\", "\\"), "'", "\'"), vbCr, "\r"), vbLf, "\n") & "'"

@@ -210,7 +210,7 @@ Public Class MainClass
                 If Not column.DataType.ToString = "System.Double" And Not column.DataType.ToString = "System.Decimal" And Not column.DataType.ToString = "System.Integer" Then
                     If column.DataType.ToString = "System.DateTime" Then
                         ' Keeps the first 10 characters of the date's text form.
-                        sData = sData & "'" & Replace(row.Item(column.ColumnName).ToString, "'", "\'").ToString.Substring(0, 10) & "'"
+                        sData = sData & "'" & Replace(row.Item(column.ColumnName).ToString, "'", "\'").Substring(0, 10) & "'"
                     Else
                         If Not row.Item(column.ColumnName).ToString = "" Then
                             ' \, single quotes and line breaks are escaped because each value

@@ -180,10 +180,10 @@ Public Class MainClass
                     If oColumn.DataType.ToString = "System.DateTime" Then
                         ' Keeps the first 10 characters of the culture-formatted date to drop the
                         ' time part, which assumes the date part is exactly 10 characters long.
-                        sRow += "'" & Replace(oRow.Item(oColumn.ColumnName).ToString, "'", "\'").ToString.Substring(0, 10) & "'"
+                        sRow += "'" & Replace(oRow.Item(oColumn.ColumnName).ToString, "'", "\'").Substring(0, 10) & "'"
                     Else
                         If oRow(oColumn.ColumnName).ToString <> "" Then
-                            sRow += "'" & Replace(Replace(Replace(Replace(oRow.Item(oColumn.ColumnName).ToString, "\", "\\"), "'", "\'"), vbCr, "\r"), vbLf, "\n").ToString & "'"
+                            sRow += "'" & Replace(Replace(Replace(Replace(oRow.Item(oColumn.ColumnName).ToString, "\", "\\"), "'", "\'"), vbCr, "\r"), vbLf, "\n") & "'"
                         Else
                             sRow += "'" & oRow(oColumn.ColumnName).ToString & "'"
                         End If

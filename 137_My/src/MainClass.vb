@@ -230,10 +230,10 @@ Public Class MainClass
                 If c.DataType.ToString <> "System.Double" And c.DataType.ToString <> "System.Decimal" And c.DataType.ToString <> "System.Int32" Then
                     If c.DataType.ToString = "System.DateTime" Then
                         ' Keeps only the first 10 characters of the date text.
-                        fila = fila & "'" & Replace(r(c.ColumnName).ToString, "'", "\'").ToString.Substring(0, 10) & "'"
+                        fila = fila & "'" & Replace(r(c.ColumnName).ToString, "'", "\'").Substring(0, 10) & "'"
                     Else
                         If r(c.ColumnName).ToString <> "" Then
-                            fila = fila & "'" & Replace(Replace(Replace(Replace(r(c.ColumnName).ToString, "\", "\\"), "'", "\'"), vbCr, "\r"), vbLf, "\n").ToString & "'"
+                            fila = fila & "'" & Replace(Replace(Replace(Replace(r(c.ColumnName).ToString, "\", "\\"), "'", "\'"), vbCr, "\r"), vbLf, "\n") & "'"
                         Else
                             fila = fila & "'" & r(c.ColumnName).ToString & "'"
                         End If

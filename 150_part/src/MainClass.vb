@@ -208,10 +208,10 @@ Public Class MainClass
                 If column.DataType.ToString <> "System.Double" And column.DataType.ToString <> "System.Decimal" And column.DataType.ToString <> "System.Int32" Then
                     If column.DataType.ToString = "System.DateTime" Then
                         ' Only the first 10 characters of a DateTime's text are kept.
-                        cad1 &= "'" & Replace(row(column.ColumnName).ToString, "'", "\'").ToString.Substring(0, 10) & "'"
+                        cad1 &= "'" & Replace(row(column.ColumnName).ToString, "'", "\'").Substring(0, 10) & "'"
                     Else
                         If row(column.ColumnName).ToString <> "" Then
-                            cad1 &= "'" & Replace(Replace(Replace(Replace(row(column.ColumnName).ToString, "\", "\\"), "'", "\'"), vbCr, "\r"), vbLf, "\n").ToString & "'"
+                            cad1 &= "'" & Replace(Replace(Replace(Replace(row(column.ColumnName).ToString, "\", "\\"), "'", "\'"), vbCr, "\r"), vbLf, "\n") & "'"
                         Else
                             cad1 &= "'" & row(column.ColumnName).ToString & "'"
                         End If

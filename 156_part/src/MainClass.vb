@@ -192,10 +192,10 @@ Public Class MainClass
                 If col.DataType.ToString <> "System.Double" And col.DataType.ToString <> "System.Decimal" And col.DataType.ToString <> "System.Int32" Then
                     If col.DataType.ToString = "System.DateTime" Then
                         ' Only the first 10 characters of a date's text are kept.
-                        renglon = renglon & "'" & Replace(row(col.ColumnName).ToString, "'", "\'").ToString.Substring(0, 10) & "'"
+                        renglon = renglon & "'" & Replace(row(col.ColumnName).ToString, "'", "\'").Substring(0, 10) & "'"
                     Else
                         If row(col.ColumnName).ToString <> "" Then
-                            renglon = renglon & "'" & Replace(row(col.ColumnName).ToString, "'", "\'").ToString & "'"
+                            renglon = renglon & "'" & Replace(row(col.ColumnName).ToString, "'", "\'") & "'"
                         Else
                             renglon = renglon & "'" & row(col.ColumnName).ToString & "'"
                         End If
