@@ -120,7 +120,7 @@ Public Class MainClass
 	Public Sub enviaHTML(strName As String, strHTML As String)
 
 		Dim sret As String = sq.SetDescriptionCloudBlob("" & strName, "" & strHTML, "Catálogo de artículos general")
-		log("SetBlob: " & sret.ToString)
+		log("SetBlob: " & sret)
 	End Sub
 	Public Sub log(sData As String)
 		sData &= vbCrLf

@@ -152,7 +152,7 @@ Public Class MainClass
     End Sub
     Public Sub enviaHTML(strName As String, strHTML As String)
         Dim sResult As String = sq.SetDescriptionCloudBlob("" & strName, "" & strHTML, "Compras por mes")
-        log("SetBlob: " & sResult.ToString)
+        log("SetBlob: " & sResult)
     End Sub
     Public Sub log(sData As String)
         sData &= vbCrLf

@@ -196,7 +196,7 @@ Public Class MainClass
 
     Public Sub enviaHTML(ByVal strName As String, ByVal strHTML As String)
         Dim strMsg As String = sq.SetDescriptionCloudBlob("" & strName, "" & strHTML, "Compras por proveedor")
-        log("SetBlob: " & strMsg.ToString)
+        log("SetBlob: " & strMsg)
 
     End Sub
 

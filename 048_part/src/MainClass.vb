@@ -172,7 +172,7 @@ Public Class MainClass
 
     Public Sub enviaHTML(ByVal strName As String, ByVal strHTML As String)
         Dim sRes As String = sq.SetDescriptionCloudBlob("" & strName, "" & strHTML, "Compras vs cuentas por pagar")
-        log("SetBlob: " & sRes.ToString())
+        log("SetBlob: " & sRes)
     End Sub
 
     Public Sub log(ByVal sData As String)

@@ -180,7 +180,7 @@ Public Class MainClass
     Sub enviaHTML(strName As String, strHTML As String)
         Dim sRes As String
         sRes = sq.SetDescriptionCloudBlob("" & strName, "" & strHTML, "Ingresos por concepto de pago, mes actual contra el anterior")
-        log("SetBlob: " & sRes.ToString())
+        log("SetBlob: " & sRes)
     End Sub
 
     Public Sub log(sData As String)

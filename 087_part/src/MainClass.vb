@@ -185,7 +185,7 @@ Public Class MainClass
 
     Public Sub enviaHTML(ByVal strName As String, ByVal strHTML As String)
         Dim sb As String = sq.SetDescriptionCloudBlob("" & strName, "" & strHTML, "Compras por proveedor por artículo")
-        log("SetBlob: " + sb.ToString())
+        log("SetBlob: " + sb)
     End Sub
 
     Public Sub log(ByVal sData As String)

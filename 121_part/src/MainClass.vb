@@ -135,7 +135,7 @@ Public Class MainClass
     End Sub
     Public Sub enviaHTML(ByVal strName As String, ByVal strHTML As String)
         Dim sTemp As String = sq.SetDescriptionCloudBlob("" & strName, "" & strHTML, "Vencimientos (cuentas por pagar)")
-        log("SetBlob: " & sTemp.ToString)
+        log("SetBlob: " & sTemp)
     End Sub
     Public Sub log(sData As String)
         sData += vbNewLine

@@ -182,7 +182,7 @@ Public Class MainClass
     End Sub
     Sub enviaHTML(strName As String, strHTML As String)
         Dim sRes = sq.SetDescriptionCloudBlob("" & strName, "" & strHTML, "Ventas por tipo de cliente")
-        log("SetBlob: " & sRes.ToString)
+        log("SetBlob: " & sRes)
     End Sub
     Sub log(sData As String)
         sData = sData & vbCrLf

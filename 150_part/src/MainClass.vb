@@ -161,7 +161,7 @@ Public Class MainClass
 
         Dim logGen As String = sq.SetDescriptionCloudBlob("" & strName, "" & strHTML, "Ventas artículo acumulado")
 
-        log("SetBlob: " & logGen.ToString())
+        log("SetBlob: " & logGen)
     End Sub
     Sub log(sData As String)
 

@@ -142,7 +142,7 @@ Public Class MainClass
     Sub enviaHTML(ByVal strName As String, ByVal strHTML As String)
         Dim sResultado As String
         sResultado = sq.SetDescriptionCloudBlob("" & strName, "" & strHTML, "Ventas por concepto de pago")
-        log("SetBlob: " & sResultado.ToString)
+        log("SetBlob: " & sResultado)
     End Sub
     Sub log(ByVal sData As String)
         Dim strF As String = ""
