@@ -89,7 +89,7 @@ Partial Public Class MainClass
     Private Sub txtReceptor_KeyDown(sender As Object, e As KeyEventArgs) Handles txtReceptor.KeyDown
         ' Enter only moves focus to the send button and does not send, since no AcceptButton is
         ' set.
-        If e.KeyCode = Keys.Return Or e.KeyValue = Keys.Return Then
+        If e.KeyCode = Keys.Return Then
             btnAceptar.Focus()
         End If
     End Sub

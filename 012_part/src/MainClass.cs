@@ -694,7 +694,7 @@ public class MainClass : Form
 	private void txtFormato_KeyDown(object sender, KeyEventArgs e)
 	{
 		// Enter is accepted by key code or by key value 13.
-		if (e.KeyCode == Keys.Return | e.KeyValue == (int)Keys.Return) {
+		if (e.KeyCode == Keys.Return) {
 			LlenaFormato(cNull(txtFormato.Text));
 			btnAgregar.Focus();
 		} else if ((e.KeyData) == (Keys.Down)) {

@@ -48,7 +48,7 @@ Partial Public Class MainClass
     End Sub
 
     Private Sub txtImpuestoFinal_KeyDown(sender As Object, e As System.Windows.Forms.KeyEventArgs) Handles txtImpuestoFinal.KeyDown
-        If e.KeyCode = Keys.Enter Or e.KeyValue = Keys.Enter Then
+        If e.KeyCode = Keys.Enter Then
             If txtImpuestoFinal.Text <> "" Then
                 LlenaDatosDeImpuesto(Trim(txtImpuestoFinal.Text))
                 txtImpuesto.Focus()
@@ -101,13 +101,13 @@ Partial Public Class MainClass
     End Sub
 
     Private Sub txtImpuesto_KeyDown(sender As Object, e As System.Windows.Forms.KeyEventArgs) Handles txtImpuesto.KeyDown
-        If e.KeyCode = Keys.Enter Or e.KeyValue = Keys.Enter Then
+        If e.KeyCode = Keys.Enter Then
             txtTasa.Focus()
         End If
     End Sub
 
     Private Sub txtTasa_KeyDown(sender As Object, e As System.Windows.Forms.KeyEventArgs) Handles txtTasa.KeyDown
-        If e.KeyCode = Keys.Enter Or e.KeyValue = Keys.Enter Then
+        If e.KeyCode = Keys.Enter Then
             rbnFederal.Focus()
         End If
     End Sub

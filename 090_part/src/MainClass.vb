@@ -159,7 +159,7 @@ Public Class MainClass
     End Sub
 
     Private Sub txtFormato_KeyDown(sender As Object, e As KeyEventArgs) Handles txtFormato.KeyDown
-        If e.KeyCode = Keys.Enter Or e.KeyValue = Keys.Enter Then
+        If e.KeyCode = Keys.Enter Then
             If Not cExisteFormato("formatosdelta", "formato", txtFormato.Text.Trim()) Then
                 MyMessage("El formato no existe")
                 Return

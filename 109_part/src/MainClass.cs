@@ -284,7 +284,7 @@ public class MainClass : Form
 	private void txtEstacion_KeyDown(object sender, KeyEventArgs e)
 	{
 		// Enter loads the typed station and moves focus to the first option.
-		if (e.KeyCode == Keys.Return | e.KeyValue == (int)Keys.Return)
+		if (e.KeyCode == Keys.Return)
 		{
 			LlenaEstacion(Strings.Trim(txtEstacion.Text));
 			chkFreeCommerce.Focus();

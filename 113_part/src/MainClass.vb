@@ -154,7 +154,7 @@ Public Class MainClass
 
     Private Sub txtBarra_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles txtBarra.KeyDown
 
-        If (e.KeyCode = Keys.Enter) Or (e.KeyValue = Keys.Enter) Then
+        If e.KeyCode = Keys.Enter Then
             txtDescripcion.Focus()
         End If
 
@@ -188,7 +188,7 @@ Public Class MainClass
     End Sub
 
     Private Sub txtDescripcion_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles txtDescripcion.KeyDown
-        If (e.KeyCode = Keys.Enter) Or (e.KeyValue = Keys.Enter) Then
+        If e.KeyCode = Keys.Enter Then
             chkActiva.Focus()
         End If
     End Sub

@@ -137,7 +137,7 @@ Public Class MainClass
 
 
     private sub txtBarra_KeyDown(sender As Object, e As KeyEventArgs) Handles txtBarra.KeyDown
-        If e.KeyCode = Keys.Enter Or e.KeyValue = Keys.Enter Then
+        If e.KeyCode = Keys.Enter Then
             If txtOpcion.Enabled Then
                 txtOpcion.Focus()
             Else
@@ -168,7 +168,7 @@ Public Class MainClass
     End Sub
 
     private sub txtOpcion_KeyDown(sender As Object, e As KeyEventArgs) Handles txtOpcion.KeyDown
-        If e.KeyCode = Keys.Enter Or e.KeyValue = Keys.Enter Then txtDescripcionOpcion.Focus()
+        If e.KeyCode = Keys.Enter Then txtDescripcionOpcion.Focus()
         ' In ALTA, Enter still moves focus because that check runs before this exit, but no lookup
         ' is offered.
         If sOperacion = "ALTA" Then Exit sub
@@ -194,11 +194,11 @@ Public Class MainClass
     End Sub
 
     private sub txtDescripcionOpcion_KeyDown(sender As Object, e As KeyEventArgs) Handles txtDescripcionOpcion.KeyDown
-        If e.KeyCode = Keys.Enter Or e.KeyValue = Keys.Enter Then btnImagen.Focus()
+        If e.KeyCode = Keys.Enter Then btnImagen.Focus()
     End sub
 
     private sub txtImagen_KeyDown(sender As Object, e As KeyEventArgs) Handles txtImagen.KeyDown
-        If e.KeyCode = Keys.Enter Or e.KeyValue = Keys.Enter Then chkActiva.Focus()
+        If e.KeyCode = Keys.Enter Then chkActiva.Focus()
     End Sub
 
     private sub txtTipoObjeto_KeyDown(sender As Object, e As KeyEventArgs) Handles txtTipoObjeto.KeyDown

@@ -57,7 +57,7 @@ Partial Public Class MainClass
     Private Sub txtConcepto_KeyDown(sender As Object, e As KeyEventArgs) Handles txtConcepto.KeyDown
 
         ' 13 is the Enter key code.
-        If e.KeyCode = Keys.Enter Or e.KeyValue = Keys.Enter Then
+        If e.KeyCode = Keys.Enter Then
             LlenaTiposDeMovimientos(Trim(txtConcepto.Text))
             txtSucursal.Focus()
         Else
@@ -84,7 +84,7 @@ Partial Public Class MainClass
         End If
     End Sub
     Private Sub txtCant2_KeyDown(sender As Object, e As KeyEventArgs) Handles txtCant2.KeyDown
-        If e.KeyCode = Keys.Enter Or e.KeyValue = Keys.Enter Then
+        If e.KeyCode = Keys.Enter Then
             txtPrecio.Focus()
         Else
         End If
@@ -100,7 +100,7 @@ Partial Public Class MainClass
         txtConcepto_KeyDown(sender, evt)
     End Sub
     Private Sub txtSucursal_KeyDown(sender As Object, e As KeyEventArgs) Handles txtSucursal.KeyDown
-        If e.KeyCode = Keys.Enter Or e.KeyValue = Keys.Enter Then
+        If e.KeyCode = Keys.Enter Then
             LlenaDatosDeSucursal(Trim(txtSucursal.Text))
             txtAlmacenO.Focus()
         Else
@@ -174,7 +174,7 @@ Partial Public Class MainClass
         txtSucursal_KeyDown(sender, evt)
     End Sub
     Private Sub txtArticulo_KeyDown(sender As Object, e As KeyEventArgs) Handles txtArticulo.KeyDown
-        If e.KeyCode = Keys.Enter Or e.KeyValue = Keys.Enter Then
+        If e.KeyCode = Keys.Enter Then
             LlenaDatosDelArticulo(Trim(txtArticulo.Text))
             txtCantidad.Focus()
         Else
@@ -196,7 +196,7 @@ Partial Public Class MainClass
         End If
     End Sub
     Private Sub txtPresentacion_KeyDown(sender As Object, e As KeyEventArgs) Handles txtPresentacion.KeyDown
-        If e.KeyCode = Keys.Enter Or e.KeyValue = Keys.Enter Then
+        If e.KeyCode = Keys.Enter Then
             LlenaDatosDelArticulo2(Trim(txtPresentacion.Text))
             txtPRDescrip.Focus()
         Else
@@ -297,7 +297,7 @@ Partial Public Class MainClass
         txtArticulo.SelectAll()
     End Sub
     Private Sub txtDescripcion_KeyDown(sender As Object, e As KeyEventArgs) Handles txtDescripcion.KeyDown
-        If e.KeyCode = Keys.Enter Or e.KeyValue = Keys.Enter Then
+        If e.KeyCode = Keys.Enter Then
             txtCantidad.Focus()
         Else
         End If
@@ -306,7 +306,7 @@ Partial Public Class MainClass
         txtDescripcion.SelectAll()
     End Sub
     Private Sub txtCantidad_KeyDown(sender As Object, e As KeyEventArgs) Handles txtCantidad.KeyDown
-        If e.KeyCode = Keys.Enter Or e.KeyValue = Keys.Enter Then
+        If e.KeyCode = Keys.Enter Then
             txtPrecio.Focus()
         Else
         End If
@@ -315,7 +315,7 @@ Partial Public Class MainClass
         txtCantidad.SelectAll()
     End Sub
     Private Sub txtPrecio_KeyDown(sender As Object, e As KeyEventArgs) Handles txtPrecio.KeyDown
-        If e.KeyCode = Keys.Enter Or e.KeyValue = Keys.Enter Then
+        If e.KeyCode = Keys.Enter Then
             txtImpPartida.Focus()
         Else
         End If
@@ -324,7 +324,7 @@ Partial Public Class MainClass
         txtPrecio.SelectAll()
     End Sub
     Private Sub txtImpPartida_KeyDown(sender As Object, e As KeyEventArgs) Handles txtImpPartida.KeyDown
-        If e.KeyCode = Keys.Enter Or e.KeyValue = Keys.Enter Then
+        If e.KeyCode = Keys.Enter Then
             btnAddPartida.Focus()
         Else
         End If

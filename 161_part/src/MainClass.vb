@@ -117,7 +117,7 @@ Partial Public Class MainClass
     Private Sub txtUsuario_KeyDown(sender As Object, e As KeyEventArgs) Handles txtUsuario.KeyDown
         Try
             'PRESIONA ENTER
-            If e.KeyCode = Keys.Enter Or e.KeyValue = Keys.Enter Then
+            If e.KeyCode = Keys.Enter Then
                 llenaCampos(Trim(txtUsuario.Text))
                 'PRESIONA BAJAR
             ElseIf e.KeyData = Keys.Down Then

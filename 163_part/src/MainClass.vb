@@ -151,7 +151,7 @@ Public Class MainClass
 
     Private Sub txtUsuario_KeyDown(sender As Object, e As KeyEventArgs) Handles txtUsuario.KeyDown
         Try
-            If e.KeyCode = Keys.Enter Or e.KeyValue = Keys.Enter Then
+            If e.KeyCode = Keys.Enter Then
                 LlenaUsuario(cNull(txtUsuario.Text))
                 Exit Sub
             End If
