@@ -110,6 +110,26 @@ Public Class CloudTests
         Assert.Contains("RowKey='2999-01-01_prueba.db'", sq.getUpgrades("2998"))
         Assert.Equal("Ok.2999-01-01_prueba.db", sq.getUpgrade("2999-01-01_prueba.db", Path.GetTempPath))
         Assert.Equal("contenido", IO.File.ReadAllText(Path.Combine(Path.GetTempPath, "2999-01-01_prueba.db")))
+        ' Upgrades and invoices are read with the account's key: their containers stay private.
+        Assert.Equal(Blob.BlobContainerPublicAccessType.Off, c.GetPermissions().PublicAccess)
+        Dim cfdis = CloudStorageAccount.Parse(Ajustes("AzureStorageConnectionString")).CreateCloudBlobClient().GetContainerReference("cfdis-cloudtest")
+        cfdis.CreateIfNotExists()
+        cfdis.GetBlockBlobReference("cloudtest-1.xml").UploadText("<cfdi/>")
+        Assert.Equal("<cfdi/>", New SQLCloudTools().obtieneString("cfdis-cloudtest", "cloudtest-1.xml"))
+        Assert.Equal(Blob.BlobContainerPublicAccessType.Off, cfdis.GetPermissions().PublicAccess)
+    End Sub
+
+    <Fact>
+    Public Sub An_invoice_listing_goes_on_from_the_token_it_wrote()
+        For Each k In {"A", "B"}
+            Tabla("FacturasNew").Execute(TableOperation.InsertOrReplace(New DynamicTableEntity("PAGINA51", k)))
+        Next
+        ' The token after row A, as the listing writes it in its tocken attribute: a line break, then Base64 of its XML.
+        Dim primera = Tabla("FacturasNew").ExecuteQuerySegmented(New TableQuery().Where("PartitionKey eq 'PAGINA51'").Take(1), Nothing)
+        Dim tocken = vbCrLf & Convert.ToBase64String(Text.Encoding.UTF8.GetBytes(Facturas.SerializeToken(primera.ContinuationToken)))
+        Dim pagina = New Facturas(Cuenta, "x").obtenerFacturasCompleto("PartitionKey eq 'PAGINA51'", tocken)
+        Assert.Contains(" RowKey='B'", pagina)
+        Assert.DoesNotContain(" RowKey='A'", pagina)
     End Sub
 
     <Fact>

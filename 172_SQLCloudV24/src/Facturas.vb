@@ -125,9 +125,8 @@ Public Class Facturas
 
 
     ''' <summary>
-    ''' Returns one segment only, as XML. The token it emits is Base64 of UTF-8 XML, but
-    ''' DeserializeToken parses raw XML, so a caller must decode it before passing it back as
-    ''' ContinuationString.
+    ''' Returns one segment only, as XML. The token it emits is Base64 of UTF-8 XML, and the
+    ''' same text passed back as ContinuationString gives the next segment.
     ''' </summary>
     Public Function obtenerFacturasCompleto(filtro As String, ContinuationString As String) As String
 
@@ -144,7 +143,7 @@ Public Class Facturas
         Dim continuationToken As New TableContinuationToken()
         ' In VB a Nothing string compares equal to "", so Nothing also starts from the first page.
         If ContinuationString <> "" Then
-            continuationToken = Facturas.DeserializeToken(ContinuationString)
+            continuationToken = Facturas.DeserializeToken(System.Text.Encoding.UTF8.GetString(Convert.FromBase64String(ContinuationString)))
         End If
         Dim segment As TableQuerySegment(Of Facturas)
         ' A query without a filter reads every row of the table.
@@ -213,7 +212,7 @@ Public Class Facturas
         salida &= "<facturas>" & vbCrLf
         Dim continuationToken As New TableContinuationToken()
         If ContinuationString <> "" Then
-            continuationToken = Facturas.DeserializeToken(ContinuationString)
+            continuationToken = Facturas.DeserializeToken(System.Text.Encoding.UTF8.GetString(Convert.FromBase64String(ContinuationString)))
         End If
         Dim segment As TableQuerySegment(Of Facturas)
         If String.IsNullOrEmpty(filtro) Then
@@ -266,7 +265,7 @@ Public Class Facturas
         salida &= "<cancelaciones>" & vbCrLf
         Dim continuationToken As New TableContinuationToken()
         If ContinuationString <> "" Then
-            continuationToken = Facturas.DeserializeToken(ContinuationString)
+            continuationToken = Facturas.DeserializeToken(System.Text.Encoding.UTF8.GetString(Convert.FromBase64String(ContinuationString)))
         End If
         Dim segment As TableQuerySegment(Of Facturas)
 

@@ -163,10 +163,9 @@ Public Class Facturas33
 
     End Function
     ''' <summary>
-    ''' Returns one page. An empty filtro queries the whole table. ContinuationString must be the
-    ''' token XML as made by SerializeToken, not the Base64 text this method writes out, so callers
-    ''' decode it first. Nothing compares equal to "" in Visual Basic, so it also means the first
-    ''' page.
+    ''' Returns one page. An empty filtro queries the whole table. ContinuationString is the
+    ''' Base64 text this method writes out for the next page. Nothing compares equal to "" in
+    ''' Visual Basic, so it also means the first page.
     ''' </summary>
     Public Function obtenerFacturasCompleto(filtro As String, ContinuationString As String) As String
         Dim tableClient As CloudTableClient = storageAccount.CreateCloudTableClient()
@@ -184,7 +183,7 @@ Public Class Facturas33
         xml += "<facturas>" + vbCrLf
         Dim token As TableContinuationToken = Nothing
         If ContinuationString <> "" Then
-            token = DeserializeToken(ContinuationString)
+            token = DeserializeToken(System.Text.Encoding.UTF8.GetString(Convert.FromBase64String(ContinuationString)))
         End If
         Dim tabla As TableQuerySegment(Of Facturas33)
         If String.IsNullOrEmpty(filtro) Then
@@ -247,7 +246,7 @@ Public Class Facturas33
         xml += "<facturas>" + vbCrLf
         Dim token As TableContinuationToken = Nothing
         If ContinuationString <> "" Then
-            token = DeserializeToken(ContinuationString)
+            token = DeserializeToken(System.Text.Encoding.UTF8.GetString(Convert.FromBase64String(ContinuationString)))
         End If
         Dim tabla As TableQuerySegment(Of Facturas33)
         If String.IsNullOrEmpty(filtro) Then
@@ -292,7 +291,7 @@ Public Class Facturas33
         xml += "<cancelaciones>" + vbCrLf
         Dim token As New TableContinuationToken
         If ContinuationString <> "" Then
-            token = DeserializeToken(ContinuationString)
+            token = DeserializeToken(System.Text.Encoding.UTF8.GetString(Convert.FromBase64String(ContinuationString)))
         End If
         Dim tabla As TableQuerySegment(Of Facturas33) = Table.ExecuteQuerySegmented(Of Facturas33)(rangeQuery, token, Nothing, Nothing)
         token = tabla.ContinuationToken
