@@ -28,7 +28,7 @@ Public Class storageTool
     Public Sub New(account As String, ContainerName As String)
         Blob = CloudStorageAccount.Parse(gf.keyString(account, "<KEY_PLACEHOLDER>", "mycfdi")).CreateCloudBlobClient().GetContainerReference(ContainerName)
         Blob.CreateIfNotExists()
-        Blob.SetPermissions(New BlobContainerPermissions With {.PublicAccess = BlobContainerPublicAccessType.Blob})
+        Blob.SetPermissions(New BlobContainerPermissions With {.PublicAccess = BlobContainerPublicAccessType.Off})
     End Sub
 
     Public Function downloadString(fileName As String) As String

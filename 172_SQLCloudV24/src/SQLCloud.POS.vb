@@ -370,7 +370,7 @@ Partial Public Class SQLCloud
             Blob = blobClient.GetContainerReference(ContainerName.ToLower())
             Blob.CreateIfNotExists()
             Dim bPermissions As New BlobContainerPermissions()
-            bPermissions.PublicAccess = BlobContainerPublicAccessType.Blob
+            bPermissions.PublicAccess = BlobContainerPublicAccessType.Off
             Blob.SetPermissions(bPermissions)
 
 
