@@ -80,9 +80,11 @@ Public Class MainClass
         For Each r As Data.DataRow In dt.Rows
             Dim p = New prodscloud(sq)
             Dim msgLog = p.eliminaSku(r("guid"))
-            ' The queue rows for this guid are removed right after eliminaSku, whatever msgLog
-            ' holds; only the console line records the outcome.
-            sql.SQLExec("DELETE FROM mensajesparalanube WHERE guid = '" & textoSql(r("guid")) & "'")
+            ' Only an "Ok." result clears the queue rows for this guid, so a failed deletion stays
+            ' queued for the next run.
+            If msgLog = "Ok." Then
+                sql.SQLExec("DELETE FROM mensajesparalanube WHERE guid = '" & textoSql(r("guid")) & "'")
+            End If
             Console.WriteLine("Elimina sku: " & r("guid") & "-->" & msgLog)
         Next
     End Sub
