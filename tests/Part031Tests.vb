@@ -65,8 +65,10 @@ Public Class Part031Tests
     <Fact>
     Public Sub A_push_request_goes_to_the_type_22_service_and_a_non_numeric_amount_is_an_error()
         Dim c = Nuevo("MyCODIInterop")
-        Dim ok As String = c.mensajeDeCobro("5500000031", "Pago", "2026-12-15", "10.00", "1", "7", "", "", "40", "000000000000000031", "ANA", System.Guid.NewGuid.ToString)
+        Dim guid = System.Guid.NewGuid.ToString
+        Dim ok As String = c.mensajeDeCobro("5500000031", "Pago", "2026-12-15", "12.50", "1", "7", "", "", "40", "000000000000000031", "ANA", guid)
         Assert.Contains("""servicio"":""mensajeDeCobro22"",""tipoDePago"":22", ok)
+        Assert.Equal(12.5, Registro("000000000000000031", guid).Properties("monto").DoubleValue)
         Dim mal As String = c.mensajeDeCobro("5500000031", "Pago", "2026-12-15", "diez", "1", "7", "", "", "40", "000000000000000031", "ANA", System.Guid.NewGuid.ToString)
         Assert.StartsWith("Error: ", mal)
         Assert.Contains("""monto"":""diez""", CStr(c.sjSon))
@@ -85,12 +87,13 @@ Public Class Part031Tests
     End Sub
 
     <Fact>
-    Public Sub createQR_draws_each_module_as_many_pixels_wide_as_the_text_is_long()
+    Public Sub createQR_draws_a_JSON_payload_of_a_few_hundred_characters_at_a_sane_size()
         Dim archivo = Path.Combine(Path.GetTempPath(), "p031.jpg")
-        Assert.Equal("Ok.", Nuevo("MyCODIInterop").createQR(archivo, "HOLA031"))
+        Dim json = "{""servicio"":""mensajeDeCobroQR"",""datos"":""" & New String("x"c, 260) & """}"
+        Assert.Equal("Ok.", Nuevo("MyCODIInterop").createQR(archivo, json))
         Try
             Using img = Drawing.Image.FromFile(archivo)
-                Assert.Equal(0, img.Width Mod 7)
+                Assert.InRange(img.Width, 1, 999)
                 Assert.Equal(Drawing.Imaging.ImageFormat.Jpeg.Guid, img.RawFormat.Guid)
             End Using
         Finally

@@ -24,7 +24,8 @@ End Class
 Public Class coditable
     Inherits TableEntity
     Property numeroDeReferencia As String = ""
-    Property monto As Decimal = 0
+    ' Table storage keeps no Decimal property, so the amount is held as a Double.
+    Property monto As Double = 0
     Property fechaHoraGeneracion As String = ""
     Property fechaHoraConfirmacion As String = ""
     Public Property Mensaje As String
@@ -54,6 +55,7 @@ Public Class coditable
         Me.PartitionKey = cuentaBenefeciario
         Me.RowKey = sGuid
         Me.numeroDeReferencia = numeroDeReferencia
+        Me.monto = monto
         ' Fixed-width UTC text in invariant culture, so string order matches time order whatever
         ' the thread culture is.
         Me.fechaHoraGeneracion = Now.ToUniversalTime().ToString("yyyy-MM-ddTHH:mm:ss.fffffffZ", System.Globalization.CultureInfo.InvariantCulture)

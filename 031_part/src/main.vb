@@ -101,10 +101,11 @@ Public Class MyCODIInterop
 
         Try
             Dim encoder As QRCodeEncoder = New QRCodeEncoder
-            encoder.QRCodeEncodeMode = QRCodeEncoder.ENCODE_MODE.ALPHA_NUMERIC
-            ' The module scale equals the data length, so a 120-character payload draws each
-            ' module 120 pixels wide.
-            encoder.QRCodeScale = sData.Length
+            encoder.QRCodeEncodeMode = QRCodeEncoder.ENCODE_MODE.BYTE
+            ' Byte mode takes any text (lowercase, JSON punctuation); version 0 picks the smallest
+            ' symbol that holds it, and each module is drawn 4 pixels wide.
+            encoder.QRCodeVersion = 0
+            encoder.QRCodeScale = 4
             Dim img As Bitmap = encoder.Encode(sData, System.Text.Encoding.UTF8)
             img.Save(fileName, ImageFormat.Jpeg)
             Return "Ok."
@@ -123,7 +124,7 @@ Public Class MyCODI
             Return "Error: Error on Access key"
         End If
         ' The row is written before the POST, so it stays recorded even if the POST then fails.
-        oCUOT = New coditable(cuentaBeneficiario, sGuid, numeroDeReferencia, 10)
+        oCUOT = New coditable(cuentaBeneficiario, sGuid, numeroDeReferencia, monto)
         Try
             '   Revisar tabla
             oCUOT.insertOrUpdate()
@@ -150,7 +151,7 @@ Public Class MyCODI
         If sKey <> "ACCESS_KEY_PLACEHOLDER" Then
             Return "Error: Error on Access key"
         End If
-        oCUOT = New coditable(numeroCelular, sGuid, numeroDeReferencia, 10)
+        oCUOT = New coditable(numeroCelular, sGuid, numeroDeReferencia, 0)
         Try
             '   Revisar tabla
             oCUOT.insertOrUpdate()
@@ -173,7 +174,7 @@ Public Class MyCODI
         If sKey <> "ACCESS_KEY_PLACEHOLDER" Then
             Return "Error: Error on Access key"
         End If
-        oCUOT = New coditable(cuentaBeneficiario2, sGuid, numeroDeReferencia, 10)
+        oCUOT = New coditable(cuentaBeneficiario2, sGuid, numeroDeReferencia, 0)
         Try
             '   Revisar tabla
             oCUOT.insertOrUpdate()
