@@ -81,6 +81,27 @@ Public Class Part117Tests
     End Sub
 
     <Fact>
+    Public Sub An_amount_the_server_rejects_is_shown_and_the_form_stays_open()
+        Dim mensajes As New List(Of String), abierta As Boolean, cultura = Threading.Thread.CurrentThread.CurrentCulture
+        Try
+            Run("?TodasFechas=Si?ProveedorInicial=P117A?ProveedorFinal=P117A", Sub(w, g)
+                                                                                   ' A comma-decimal culture formats 1500 as "1.500,00", which money rejects.
+                                                                                   Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("es-ES")
+                                                                                   g.CurrentCell = g(5, 0)
+                                                                                   g.CurrentCell.Value = "1500"
+                                                                                   CType(w.Controls("btnAceptar"), Button).PerformClick()
+                                                                                   abierta = w.Visible
+                                                                                   w.Close()
+                                                                               End Sub, mensajes)
+        Finally
+            Threading.Thread.CurrentThread.CurrentCulture = cultura
+        End Try
+        Assert.True(abierta)
+        Assert.Equal(1, mensajes.Count)
+        Assert.Equal(250, CDbl(Db("SELECT montoEstimado FROM visitaDeProveedores WHERE proveedor = 'P117A'").Rows(0)(0)))
+    End Sub
+
+    <Fact>
     Public Sub The_suppliers_range_filters_and_an_empty_list_is_not_saved()
         Dim vistas As String() = Nothing, mensajes As New List(Of String), abierta As Boolean
         Run("?TodasFechas=Si?ProveedorInicial=P117A?ProveedorFinal=P117A", Sub(w, g)

@@ -249,6 +249,11 @@ Public Class MainClass
 
                 miSQLBuilder.CreateQuery()
                 resultado = gf.ExecSQL(miSQLBuilder.SQL, ConnectionString)
+                ' A rejected UPDATE is shown and the form stays open, so nothing closes as saved.
+                If resultado <> "Ok." Then
+                    MessageBox.Show("Error: " & resultado)
+                    Exit Sub
+                End If
 
             Next
 
