@@ -21,6 +21,7 @@ Public Class Part005Tests
     Private Shared Function Script(upg As String) As Object
         File.Delete(upg)
         Dim m As Object = Activator.CreateInstance(Reflection.Assembly.LoadFile(Path.Combine(AppPath, "SourceScript", "005_part.dll")).GetType("MainClass"))
+        m.ConnectionString = ConnectionString
         m.scriptsConnectionString = ConnectionString
         m.sqlite.SetConnection("Data Source=" & upg & ";Version=3;BinaryGUID=False;")
         m.creaTabla()
@@ -47,6 +48,18 @@ Public Class Part005Tests
         Next
         Assert.DoesNotContain(filas, Function(r) r("name") = "P005PROC")
         Assert.Equal({"AUTOFACTURA", "forma", "0"}, {filas.Last()("name"), filas.Last()("type"), filas.Last()("autostart")})
+    End Sub
+
+    <Fact>
+    Public Sub The_continuationstring_step_creates_its_table_on_SQL_Server()
+        Dim upg = Path.Combine(Path.GetTempPath, "p005sql.upg")
+        Script(upg).insertSQLInstructions()
+        Try
+            Db(CStr(Act(upg, "WHERE name = 'continuationstring'").Rows(0)("code")))
+            Assert.Equal(0, Db("SELECT COUNT(*) FROM continuationstring").Rows(0)(0))
+        Finally
+            Db("IF OBJECT_ID('continuationstring') IS NOT NULL DROP TABLE continuationstring")
+        End Try
     End Sub
 
     <Fact>

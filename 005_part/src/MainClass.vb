@@ -455,7 +455,7 @@ Public Class MainClass
         sqlite.CreateInsert("act")
         sqlite.AddField("name", "continuationstring")
         sqlite.AddField("description", "Las llaves para extraer mas de 1000 registros de las tablas de azure")
-        sqlite.AddField("code", "CREATE TABLE [dbo].[continuationstring]( [facturas] [nvarchar](MAX), [compras] [nvarchar](MAX), CONSTRAINT [PK_ventasdescargadas] PRIMARY KEY CLUSTERED ( [cguid] ASC )WITH (PAD_INDEX = OFF, STATISTICS_NORECOMPUTE = OFF, IGNORE_DUP_KEY = OFF, ALLOW_ROW_LOCKS = ON, ALLOW_PAGE_LOCKS = ON) ON [PRIMARY] ) ON [PRIMARY] ")
+        sqlite.AddField("code", "CREATE TABLE [dbo].[continuationstring]( [cguid] [nchar](36), [facturas] [nvarchar](MAX), [compras] [nvarchar](MAX), CONSTRAINT [PK_ventasdescargadas] PRIMARY KEY CLUSTERED ( [cguid] ASC )WITH (PAD_INDEX = OFF, STATISTICS_NORECOMPUTE = OFF, IGNORE_DUP_KEY = OFF, ALLOW_ROW_LOCKS = ON, ALLOW_PAGE_LOCKS = ON) ON [PRIMARY] ) ON [PRIMARY] ")
         sqlite.AddField("referen", "")
         sqlite.AddField("type", "SQLServer")
         sqlite.AddField("result", "")
