@@ -109,6 +109,24 @@ Public Class Part007Tests
     End Sub
 
     <Fact>
+    Public Sub With_twenty_options_an_option_moves_up_past_the_row_above_not_past_row_20_something()
+        For n = 3 To 20
+            Db("INSERT INTO opcionesBarra (usuario, barra, barraTemporal, descripcion, orden, ordenTemporal, activa, imagen) VALUES ('T007', 'VENTAS', 'VENTAS', @p0, @p1, @p1, 1, '')", "Op" & n.ToString("00"), n)
+        Next
+        Dim tercera = CInt(Db("SELECT id FROM opcionesBarra WHERE usuario = 'T007' AND orden = 3").Rows(0)(0))
+        Run(Sub(w)
+                For i = 1 To 19 ' the first option goes down to row 21, the last of VENTAS
+                    Clic(w, "btnBajarOpc" & Opcion(0))
+                Next
+                Clic(w, "btnSubirOpc" & tercera) ' row 3 takes the place of row 2
+                Clic(w, "btnAceptar")
+            End Sub)
+        Dim orden = Db("SELECT descripcion FROM opcionesBarra WHERE usuario = 'T007' ORDER BY orden").Rows.Cast(Of DataRow).Select(Function(r) CStr(r(0))).ToArray
+        Assert.Equal({"Op03", "Cortes", "Op04"}, orden.Take(3).ToArray)
+        Assert.Equal("Punto de venta", orden.Last())
+    End Sub
+
+    <Fact>
     Public Sub A_bar_that_still_has_options_is_not_deleted()
         Run(Sub(w)
                 Clic(w, "btnDelBarraVENTAS")

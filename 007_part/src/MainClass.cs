@@ -773,9 +773,8 @@ public class MainClass : System.Windows.Forms.Form
 	
 	
 	/// <summary>
-	/// Returns the up button whose Tag contains "?OrdenGlobal=" followed by iOrdenGbl - 1, or null.
-	/// The match is a substring test, so looking for 1 also matches a tag holding 10 or 11. The
-	/// first button found in control order wins.
+	/// Returns the up button whose Tag holds global number iOrdenGbl - 1, or null. Every tag has
+	/// "?Padre=" after that number, so the search takes in the "?" and 1 does not match 10.
 	/// </summary>
 	public object ObtieneControlAnterior(int iOrdenGbl)
 	{
@@ -786,7 +785,7 @@ public class MainClass : System.Windows.Forms.Form
 			oControl = oControl_loopVariable;
 			if (Strings.Mid(oControl.Name, 1, 11) == "btnSubirOpc" || Strings.Mid(oControl.Name, 1, 13) == "btnSubirBarra")
 			{
-				if (Operators.ConditionalCompareObjectGreaterEqual(NewLateBinding.LateGet(oControl.Tag, null, "IndexOf", new object[]{"?OrdenGlobal=" + Conversions.ToString(iOrdenGbl - 1)}, null, null, null), 0, false))
+				if (Operators.ConditionalCompareObjectGreaterEqual(NewLateBinding.LateGet(oControl.Tag, null, "IndexOf", new object[]{"?OrdenGlobal=" + Conversions.ToString(iOrdenGbl - 1) + "?"}, null, null, null), 0, false))
 					return oControl;
 			}
 		}
@@ -983,7 +982,7 @@ public class MainClass : System.Windows.Forms.Form
 	
 	/// <summary>
 	/// Works like ObtieneControlAnterior but looks for down buttons with global number iOrdenGbl +
-	/// 1. It has the same substring matching, so looking for 1 can also match 10.
+	/// 1.
 	/// </summary>
 	public object ObtieneControlSiguiente(int iOrdenGbl)
 	{
@@ -994,7 +993,7 @@ public class MainClass : System.Windows.Forms.Form
 			oControl = oControl_loopVariable;
 			if (Strings.Mid(oControl.Name, 1, 11) == "btnBajarOpc" || Strings.Mid(oControl.Name, 1, 13) == "btnBajarBarra")
 			{
-				if (Operators.ConditionalCompareObjectGreaterEqual(NewLateBinding.LateGet(oControl.Tag, null, "IndexOf", new object[]{"?OrdenGlobal=" + Conversions.ToString(iOrdenGbl + 1)}, null, null, null), 0, false))
+				if (Operators.ConditionalCompareObjectGreaterEqual(NewLateBinding.LateGet(oControl.Tag, null, "IndexOf", new object[]{"?OrdenGlobal=" + Conversions.ToString(iOrdenGbl + 1) + "?"}, null, null, null), 0, false))
 					return oControl;
 			}
 		}
