@@ -80,14 +80,17 @@ Public Class Part054Tests
         Assert.StartsWith(Clave & "-->", d.fechaActualizacion)
     End Sub
 
-    <Fact>
-    Public Sub Behind_the_check_an_upgrade_whose_step_fails_keeps_the_last_key_and_leaves_the_device_unstamped()
+    <Theory>
+    <InlineData("'file', 'aG9sYQ==', '', '{app}\P054-no-existe\P054.txt'")>
+    <InlineData("'SQLServer', 'INSERT INTO p054_no_existe (x) VALUES (1)', '', ''")>
+    Public Sub Behind_the_check_an_upgrade_whose_step_fails_keeps_the_last_key_and_leaves_the_device_unstamped(paso As String)
         Dim paquete = Path.Combine(Path.GetTempPath(), Clave)
         File.Delete(paquete)
         Dim lite As New SQLiteTools
         lite.SetConnection("Data Source=" & paquete & ";Version=3;")
         lite.SQLExec("CREATE TABLE act (id INTEGER, type TEXT, code TEXT, name TEXT, description TEXT, frm TEXT, catalogo TEXT, referen TEXT);
-            INSERT INTO act VALUES (1, 'file', 'aG9sYQ==', '', '{app}\P054-no-existe\P054.txt', '', '', '')")
+            INSERT INTO act VALUES (1, " & paso & ", '', '', '');
+            INSERT INTO act VALUES (2, 'forma', '<forma/>', 'P054FORMA', 'Forma 54', 'frm54', '', '')")
         Publica(paquete)
 
         Dim s = Script()
@@ -100,6 +103,7 @@ Public Class Part054Tests
         s.descargaUpgrades()
 
         Assert.Equal("P054-2098", Db("SELECT upgrades FROM azuretables").Rows(0)(0))
+        Assert.Equal(0, Db("SELECT * FROM formasdelta WHERE forma = 'P054FORMA'").Rows.Count) ' the steps after it don't run
         d.obtenerdispositivo()
         Assert.Equal("", d.fechaActualizacion)
     End Sub

@@ -99,7 +99,8 @@ Public Class MainClass
         For Each r As DataRow In t.Rows
             Select Case r.Item("type")
                 Case "SQLServer"
-                    sql.SQLExec(r.Item("code"))
+                    err = sql.SQLExec(r.Item("code"))
+                    If err <> "Ok." Then logErrorFile(err) : Exit For
                 Case "forma"
                     err = procesaForma(r)
                     Console.WriteLine(err)
