@@ -51,12 +51,13 @@ Public Class Part164Tests
     End Sub
 
     <Fact>
-    Public Sub A_message_short_of_data_or_for_an_unknown_sale_changes_nothing_and_is_taken()
+    Public Sub A_message_short_of_data_or_for_an_unknown_sale_changes_nothing_and_stays_for_a_later_run()
         Mensaje("m1", "dev164", "factura,P164-G1,UUID-1")
         Mensaje("m2", "dev164", "ventaenlanube,P164-NO")
+        Mensaje("m3", "dev164", "aviso,P164-G1") ' a kind it doesn't know is still taken
         Assert.Equal("", RunScript("164_My"))
         Assert.Equal("||||", Venta("P164-G1"))
         Assert.Equal("||||", Venta("P164-G2"))
-        Assert.Empty(Pendientes())
+        Assert.Equal({"m1", "m2"}, Pendientes().Select(Function(m) m.RowKey))
     End Sub
 End Class

@@ -35,14 +35,15 @@ Public Class MainClass
             For Each mensaje As XmlNode In contenedor.ChildNodes
                 If mensaje.Name.Trim.ToLower = "mensaje" Then
                     Dim mensajecorto = mensaje.Attributes("mensajecorto").InnerText.Split(",")(0).Trim.ToLower
+                    Dim resultado As String = Nothing
                     If mensajecorto = "factura" Then
-                        procesaFactura(mensaje.Attributes("RFC").InnerText, mensaje.Attributes("guidMensaje").InnerText, mensaje.Attributes("Emisor").InnerText, mensaje.Attributes("Receptor").InnerText, mensaje.Attributes("mensajecorto").InnerText)
+                        resultado = procesaFactura(mensaje.Attributes("RFC").InnerText, mensaje.Attributes("guidMensaje").InnerText, mensaje.Attributes("Emisor").InnerText, mensaje.Attributes("Receptor").InnerText, mensaje.Attributes("mensajecorto").InnerText)
                     ElseIf mensajecorto = "ventaenlanube" Then
-                        procesaVenta(mensaje.Attributes("RFC").InnerText, mensaje.Attributes("guidMensaje").InnerText, mensaje.Attributes("Emisor").InnerText, mensaje.Attributes("Receptor").InnerText, mensaje.Attributes("mensajecorto").InnerText)
+                        resultado = procesaVenta(mensaje.Attributes("RFC").InnerText, mensaje.Attributes("guidMensaje").InnerText, mensaje.Attributes("Emisor").InnerText, mensaje.Attributes("Receptor").InnerText, mensaje.Attributes("mensajecorto").InnerText)
                     End If
-                    ' Every "mensaje" node is deleted once reached, whatever its type and whatever
-                    ' text procesaFactura or procesaVenta returned.
-                    sqlCloud.deleteMessage(mensaje.Attributes("RFC").InnerText, mensaje.Attributes("guidMensaje").InnerText)
+                    ' A "mensaje" node is deleted once reached unless procesaFactura or procesaVenta
+                    ' returned an error; that one stays on the server for a later run.
+                    If resultado Is Nothing Then sqlCloud.deleteMessage(mensaje.Attributes("RFC").InnerText, mensaje.Attributes("guidMensaje").InnerText)
                 End If
             Next
         Next
