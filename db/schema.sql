@@ -1787,6 +1787,12 @@ CREATE TABLE entpart (
 )
 GO
 
+-- 147_part: a kit's assembly enters the kit under a receipt of its own, header and line
+ALTER TABLE entradas ADD ocupado int NULL, tipo_doc nvarchar(100) NULL, factura int NULL, f_emision datetime NULL, f_venc datetime NULL, proveedor nvarchar(100) NULL, importe decimal(18,4) NULL, costo decimal(18,4) NULL, almacen int NULL, estado nvarchar(100) NULL, observ nvarchar(max) NULL, tipo_cam decimal(18,4) NULL, moneda nvarchar(100) NULL, datos nvarchar(max) NULL, usuario nvarchar(100) NULL, usufecha datetime NULL, usuhora nvarchar(100) NULL, sucursal nvarchar(100) NULL, ensamble int NULL
+GO
+ALTER TABLE entpart ADD entrada int NULL, tipo_doc nvarchar(100) NULL, no_referen int NULL, articulo nvarchar(100) NULL, cantidad decimal(18,4) NULL, precio decimal(18,4) NULL, observ nvarchar(100) NULL, partida int NULL, usuario nvarchar(100) NULL, usufecha datetime NULL, usuhora nvarchar(100) NULL, prCantidad decimal(18,4) NULL, prDescrip nvarchar(100) NULL, claveAdd nvarchar(100) NULL, ensamble int NULL
+GO
+
 -- 064_My: a customer's folio is text (064 adds it as NVARCHAR(50), 136 keeps a String), not 086's int
 ALTER TABLE clients ALTER COLUMN folio nvarchar(50) NULL
 GO

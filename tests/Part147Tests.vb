@@ -12,6 +12,7 @@ Public Class Part147Tests
 
     Public Sub Dispose() Implements IDisposable.Dispose
         Db("DELETE FROM salpart WHERE articulo = 'P147A'; DELETE FROM salidas WHERE sucursal = 'P147DEST'; DELETE FROM consec WHERE dato = 'P147salida'; DELETE FROM cfd_datos WHERE usuarioAzure = 'C147USER'")
+        Db("DELETE FROM prods WHERE articulo = 'P147K'; DELETE FROM comppart WHERE articulo = 'P147K'; DELETE FROM componen WHERE articulo = 'P147K'; DELETE FROM entpart WHERE articulo = 'P147K'; DELETE FROM entradas WHERE f_emision = '20010407' AND ensamble = 1; DELETE FROM salidas WHERE f_emision = '20010407' AND ensamble = 1")
     End Sub
 
     ' Any form other than the transfer's own (a message through MENSAJE) is closed as a user would.
@@ -70,5 +71,24 @@ Public Class Part147Tests
         Dim par = Db("SELECT cantidad, precio FROM salpart WHERE salida = @p0 AND articulo = 'P147A'", sal.Rows(0)(0))
         Assert.Equal(1, par.Rows.Count)
         Assert.Equal({2D, 116D}, {CDec(par.Rows(0)(0)), CDec(par.Rows(0)(1))})
+    End Sub
+
+    ' A kit whose parts are listed but whose componen row (minimo) is missing cannot be assembled: the error reaches
+    ' the caller instead of a cost of 0, which a kit of free parts would give. With its minimo it is assembled
+    ' under an exit header of its own.
+    <Fact>
+    Public Sub A_kit_is_assembled_under_its_exit_header_and_one_that_cannot_be_raises_instead_of_costing_zero()
+        Db("INSERT INTO prods (articulo, descrip, kit) VALUES ('P147K', 'P147 Kit', 1); INSERT INTO comppart (articulo, componente, cantidad) VALUES ('P147K', 'P147A', 2)")
+        Using m As Form = Activator.CreateInstance(Assembly.LoadFile(Path.Combine(AppPath, "SourceScript", "147_part.dll")).GetType("MainClass"))
+            Dim s As Object = m
+            s.ConnectionString = ConnectionString
+            s.AppPath = AppPath
+            Db("INSERT INTO componen (articulo, minimo) VALUES ('P147K', 1)")
+            s.EnsambleProducto("P147K", 3D, New Date(2001, 4, 7), "SUP")
+            Assert.Equal(1, Db("SELECT * FROM salidas WHERE f_emision = '20010407' AND ensamble = 1").Rows.Count)
+            Assert.Equal(3D, CDec(Db("SELECT prCantidad * cantidad FROM entpart WHERE articulo = 'P147K'").Rows(0)(0)))
+            Db("DELETE FROM componen WHERE articulo = 'P147K'")
+            Assert.ThrowsAny(Of Exception)(Sub() s.EnsambleProducto("P147K", 3D, New Date(2001, 4, 7), "SUP"))
+        End Using
     End Sub
 End Class

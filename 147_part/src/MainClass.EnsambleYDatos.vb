@@ -12,7 +12,7 @@ Partial Public Class MainClass
     '''<param name="Fecha">fecha de proceso</param>
     '''<param name="Usuario">usuario que autoriza</param>
     Public Function EnsambleProducto(ByVal strArticulo As String, ByVal nCantidad As Decimal, ByVal Fecha As Date, ByVal Usuario As String, Optional ByVal id_salida As Integer = 0, Optional ByVal TipoMovim As String = "", Optional ByVal iAlmacen As Integer = 1) As Decimal
-        ' Any exception is logged and yields 0, so callers cannot tell it from a zero-cost kit.
+        ' Any exception is logged and thrown on, so callers can tell it from a zero-cost kit.
         ' Rows inserted by earlier steps remain.
         Try
             Dim strComponente As String = strArticulo
@@ -34,7 +34,7 @@ Partial Public Class MainClass
 
             ' One exit header per call holds every part line below; each recursive call writes its
             ' own. The folio comes from a separate counter keyed ESTACION01salida.
-            ExecSQL("INSERT INTO salidas (salida, ocupado, tipo_doc, f_emision, importe, costo, almacen, estado, observ, ensamble, usuario, usufecha, usuhora, traspaso, almt, estraspaso, sucursal, esparasucursal, entsuc, folio, estacion, traspasoestacion, estaciontraspaso, cliente, fecharetorno, direccionembarque) VALUES (" & consecSal & ", " & 0 & ", 'DE', '" & Fecha.ToString("yyyyMMdd") & "', " & 0 & ", " & 0 & ", " & iAlmacen & ", 'CO', 'Creado automaticamente', " & 1 & ", '" & "USUDS" & "', '" & Now.ToString("yyyyMMdd") & "', '" & Now.ToString("HH:mm:ss") & "', " & 0 & ", " & 0 & ", " & 0 & ", '" & "" & "', " & 0 & ", " & 0 & ", " & TraeSiguiente("ESTACION01" & "salida") & ", '" & "ESTACION01" & "', " & 0 & ", '" & "" & "', '" & "" & "', '" & Fecha.ToString("yyyyMMdd") & "', '" & "" & "')", ConnectionString, True)
+            ExecSQL("INSERT INTO salidas (salida, ocupado, tipo_doc, f_emision, importe, costo, almacen, estado, observ, ensamble, usuario, usufecha, usuhora, traspaso, almt, estraspaso, sucursal, esparasucursal, entsuc, folio, estacion, traspasoaestacion, estaciontraspaso, cliente, fecharetorno, direccionembarque) VALUES (" & consecSal & ", " & 0 & ", 'DE', '" & Fecha.ToString("yyyyMMdd") & "', " & 0 & ", " & 0 & ", " & iAlmacen & ", 'CO', 'Creado automaticamente', " & 1 & ", '" & "USUDS" & "', '" & Now.ToString("yyyyMMdd") & "', '" & Now.ToString("HH:mm:ss") & "', " & 0 & ", " & 0 & ", " & 0 & ", '" & "" & "', " & 0 & ", " & 0 & ", " & TraeSiguiente("ESTACION01" & "salida") & ", '" & "ESTACION01" & "', " & 0 & ", '" & "" & "', '" & "" & "', '" & Fecha.ToString("yyyyMMdd") & "', '" & "" & "')", ConnectionString, True)
 
             Dim i As Integer
 
@@ -68,8 +68,7 @@ Partial Public Class MainClass
                 End If
 
                 ' The quantity taken from stock divides by componen minimo, not cantidad; for 2 /
-                ' 1 * 3, 6 units leave. A zero or empty minimo throws, and the whole call returns
-                ' 0.
+                ' 1 * 3, 6 units leave. A zero or empty minimo throws, and the whole call throws.
                 Dim nCostoParte As Decimal = 0
                 If rowComp.Rows.Count > 0 Then nCostoParte = System.Convert.ToDecimal(Val(cNull(rowComp.Rows(0)("costo").ToString)))
                 Dim nCantParte As Decimal = System.Convert.ToDecimal(Val(cNull(rowPartes.Rows(i)("cantidad").ToString))) / System.Convert.ToDecimal(Val(cNull(rowComponentes.Rows(0)("minimo").ToString))) * nCantidad
@@ -96,15 +95,15 @@ Partial Public Class MainClass
             ExecSQL("INSERT INTO entradas (entrada, ocupado, tipo_doc, factura, f_emision, f_venc, proveedor, importe, costo, almacen, estado, observ, tipo_cam, moneda, datos, usuario, usufecha, usuhora, sucursal, ensamble) VALUES (" & consecEnt & ", " & 0 & ", 'EN', " & 0 & ", '" & Fecha.ToString("yyyyMMdd") & "', '" & Fecha.ToString("yyyyMMdd") & "', '" & "" & "', " & 0 & ", " & nCostoKit & ", " & iAlmacen & ", 'CO', 'Generado automáticamente', " & 1 & ", 'MN', '" & "" & "', '" & "FenriBex" & "', '" & Now.ToString("yyyyMMdd") & "', '" & Now.ToString("HH:mm:ss") & "', '" & "" & "', 1)", ConnectionString, True)
 
             ' The unit price is total kit cost over quantity; with 60 and 3 it is 20. A zero
-            ' quantity throws and the call returns 0.
-            ExecSQL("INSERT INTO entpart (entrada, tipo_doc, no_referen, articulo, cantidad, precio, observ, partida, id_entrada, usuario, usufecha, usuhora, prcabtidad, prdescrip, claveadd, ensamble) VALUES (" & consecEnt & ", 'EN', " & consecEnt & ", '" & Replace(strArticulo, "'", "''") & "', " & nCantidad & ", " & nCostoKit / nCantidad & ", '" & Replace(cNull(rowProd.Rows(0)("descrip").ToString), "'", "''") & "', " & 0 & ", " & TraeSiguiente("entpart") & ", '" & "FenriBex" & "', '" & Now.ToString("yyyyMMdd") & "', '" & Now.ToString("HH:mm:ss") & "', " & 1 & ", '" & "" & "', '" & "" & "', 1)", ConnectionString, True)
+            ' quantity throws and the call throws.
+            ExecSQL("INSERT INTO entpart (entrada, tipo_doc, no_referen, articulo, cantidad, precio, observ, partida, id_entrada, usuario, usufecha, usuhora, prcantidad, prdescrip, claveadd, ensamble) VALUES (" & consecEnt & ", 'EN', " & consecEnt & ", '" & Replace(strArticulo, "'", "''") & "', " & nCantidad & ", " & nCostoKit / nCantidad & ", '" & Replace(cNull(rowProd.Rows(0)("descrip").ToString), "'", "''") & "', " & 0 & ", " & TraeSiguiente("entpart") & ", '" & "FenriBex" & "', '" & Now.ToString("yyyyMMdd") & "', '" & Now.ToString("HH:mm:ss") & "', " & 1 & ", '" & "" & "', '" & "" & "', 1)", ConnectionString, True)
             ' iConsecKit holds the number drawn for the last part, or 0 when the kit has no parts.
             AfectaInventario("E", False, nCostoKit / nCantidad, 0, strArticulo, nCantidad, iConsecKit, "EN", "EN", 0, Fecha, 0, 0, "", 1, iAlmacen, Usuario, "")
 
             Return nCostoKit
         Catch ex As Exception
             logErrorFile("Error en función EnsambleProducto: " & ex.ToString)
-            Return 0
+            Throw
         End Try
     End Function
 
