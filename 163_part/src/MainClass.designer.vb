@@ -154,6 +154,7 @@ Partial Class MainClass
         Me.txtPass.Name = "txtPass"
         Me.txtPass.Size = New System.Drawing.Size(291, 26)
         Me.txtPass.TabIndex = 3
+        Me.txtPass.UseSystemPasswordChar = True
         '
         'Label4
         '
