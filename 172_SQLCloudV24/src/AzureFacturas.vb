@@ -1,7 +1,7 @@
 Imports Microsoft.WindowsAzure.Storage
 Imports Microsoft.WindowsAzure.Storage.Table
 
-' XML pieces shared by the listings below: attribute escaping and the Base64 "tocken" of the next page.
+' XML pieces shared by the table listings (those below, Facturas, Facturas33, Facturasporfecha, UUIDS, UUIDS33, VentasDescarga): attribute escaping and the Base64 "tocken" of the next page.
 Friend Module AzureListados
     Friend Function AzureXmlAtributo(valor As String) As String
         Return (valor & "").Replace("&", "&amp;").Replace("<", "&lt;").Replace(">", "&gt;").Replace("""", "&quot;").Replace("'", "&apos;")

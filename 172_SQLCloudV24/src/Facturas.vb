@@ -143,7 +143,7 @@ Public Class Facturas
         Dim continuationToken As New TableContinuationToken()
         ' In VB a Nothing string compares equal to "", so Nothing also starts from the first page.
         If ContinuationString <> "" Then
-            continuationToken = Facturas.DeserializeToken(System.Text.Encoding.UTF8.GetString(Convert.FromBase64String(ContinuationString)))
+            continuationToken = AzureLeeTocken(ContinuationString)
         End If
         Dim segment As TableQuerySegment(Of Facturas)
         ' A query without a filter reads every row of the table.
@@ -212,7 +212,7 @@ Public Class Facturas
         salida &= "<facturas>" & vbCrLf
         Dim continuationToken As New TableContinuationToken()
         If ContinuationString <> "" Then
-            continuationToken = Facturas.DeserializeToken(System.Text.Encoding.UTF8.GetString(Convert.FromBase64String(ContinuationString)))
+            continuationToken = AzureLeeTocken(ContinuationString)
         End If
         Dim segment As TableQuerySegment(Of Facturas)
         If String.IsNullOrEmpty(filtro) Then
@@ -265,7 +265,7 @@ Public Class Facturas
         salida &= "<cancelaciones>" & vbCrLf
         Dim continuationToken As New TableContinuationToken()
         If ContinuationString <> "" Then
-            continuationToken = Facturas.DeserializeToken(System.Text.Encoding.UTF8.GetString(Convert.FromBase64String(ContinuationString)))
+            continuationToken = AzureLeeTocken(ContinuationString)
         End If
         Dim segment As TableQuerySegment(Of Facturas)
 

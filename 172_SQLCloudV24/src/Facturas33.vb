@@ -183,7 +183,7 @@ Public Class Facturas33
         xml += "<facturas>" + vbCrLf
         Dim token As TableContinuationToken = Nothing
         If ContinuationString <> "" Then
-            token = DeserializeToken(System.Text.Encoding.UTF8.GetString(Convert.FromBase64String(ContinuationString)))
+            token = AzureLeeTocken(ContinuationString)
         End If
         Dim tabla As TableQuerySegment(Of Facturas33)
         If String.IsNullOrEmpty(filtro) Then
@@ -246,7 +246,7 @@ Public Class Facturas33
         xml += "<facturas>" + vbCrLf
         Dim token As TableContinuationToken = Nothing
         If ContinuationString <> "" Then
-            token = DeserializeToken(System.Text.Encoding.UTF8.GetString(Convert.FromBase64String(ContinuationString)))
+            token = AzureLeeTocken(ContinuationString)
         End If
         Dim tabla As TableQuerySegment(Of Facturas33)
         If String.IsNullOrEmpty(filtro) Then
@@ -291,7 +291,7 @@ Public Class Facturas33
         xml += "<cancelaciones>" + vbCrLf
         Dim token As New TableContinuationToken
         If ContinuationString <> "" Then
-            token = DeserializeToken(System.Text.Encoding.UTF8.GetString(Convert.FromBase64String(ContinuationString)))
+            token = AzureLeeTocken(ContinuationString)
         End If
         Dim tabla As TableQuerySegment(Of Facturas33) = Table.ExecuteQuerySegmented(Of Facturas33)(rangeQuery, token, Nothing, Nothing)
         token = tabla.ContinuationToken

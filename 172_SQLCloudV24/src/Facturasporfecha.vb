@@ -174,7 +174,7 @@ Public Class Facturasporfecha : Inherits TableEntity
         ' In Visual Basic, Nothing compares equal to "", so a missing string also starts at the
         ' first page. The string is read as the XML that SerializeToken writes.
         If (ContinuationString <> "") Then
-            token = DeserializeToken(System.Text.Encoding.UTF8.GetString(Convert.FromBase64String(ContinuationString)))
+            token = AzureLeeTocken(ContinuationString)
         End If
         Dim queryResult As TableQuerySegment(Of Facturasporfecha)
         If String.IsNullOrEmpty(filtro) Then
@@ -236,7 +236,7 @@ Public Class Facturasporfecha : Inherits TableEntity
         xml += "<facturas>" & vbCrLf
         Dim token As TableContinuationToken = Nothing
         If (ContinuationString <> "") Then
-            token = DeserializeToken(System.Text.Encoding.UTF8.GetString(Convert.FromBase64String(ContinuationString)))
+            token = AzureLeeTocken(ContinuationString)
         End If
         Dim queryResult As TableQuerySegment(Of Facturasporfecha)
         If String.IsNullOrEmpty(filtro) Then
@@ -280,7 +280,7 @@ Public Class Facturasporfecha : Inherits TableEntity
         xml += "<cancelaciones>" & vbCrLf
         Dim token As TableContinuationToken = New TableContinuationToken
         If (ContinuationString <> "") Then
-            token = DeserializeToken(System.Text.Encoding.UTF8.GetString(Convert.FromBase64String(ContinuationString)))
+            token = AzureLeeTocken(ContinuationString)
         End If
         Dim queryResult As TableQuerySegment(Of Facturasporfecha)
         queryResult = tabla.ExecuteQuerySegmented(Of Facturasporfecha)(peticion, token)

@@ -172,7 +172,7 @@ Public Class UUIDS
 
         Dim Token As TableContinuationToken = Nothing
         If ContinuationString <> "" Then
-            Token = DeserializeToken(System.Text.Encoding.UTF8.GetString(Convert.FromBase64String(ContinuationString)))
+            Token = AzureLeeTocken(ContinuationString)
         End If
 
         Dim Respuesta As TableQuerySegment(Of UUIDS)
@@ -233,7 +233,7 @@ Public Class UUIDS
         xml += "<UUIDS>" & vbCrLf
         Dim Token As TableContinuationToken = Nothing
         If ContinuationString <> "" Then
-            Token = DeserializeToken(System.Text.Encoding.UTF8.GetString(Convert.FromBase64String(ContinuationString)))
+            Token = AzureLeeTocken(ContinuationString)
         End If
 
         Dim Respuesta As TableQuerySegment(Of UUIDS)
@@ -280,7 +280,7 @@ Public Class UUIDS
         xml += "<cancelaciones>" & vbCrLf
         Dim Token As New TableContinuationToken
         If ContinuationString <> "" Then
-            Token = DeserializeToken(System.Text.Encoding.UTF8.GetString(Convert.FromBase64String(ContinuationString)))
+            Token = AzureLeeTocken(ContinuationString)
         End If
         Dim Respuesta As TableQuerySegment(Of UUIDS) = Table.ExecuteQuerySegmented(Of UUIDS)(consulta, Token, Nothing, Nothing)
         Token = Respuesta.ContinuationToken

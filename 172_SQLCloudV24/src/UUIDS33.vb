@@ -212,7 +212,7 @@ Public Class UUIDS33
         Dim xmlUUIDS33 As String = ""
         Dim continuationToken As TableContinuationToken = Nothing
         If Not ContinuationString = "" Then
-            continuationToken = DeserializeToken(System.Text.Encoding.UTF8.GetString(Convert.FromBase64String(ContinuationString)))
+            continuationToken = AzureLeeTocken(ContinuationString)
         End If
 
         Dim quotes As TableQuerySegment(Of UUIDS33)
@@ -283,7 +283,7 @@ Public Class UUIDS33
         xmlUUIDS33 = xmlUUIDS33 & "<UUIDS>" & vbCrLf
         Dim continuationToken As TableContinuationToken = Nothing
         If Not ContinuationString = "" Then
-            continuationToken = DeserializeToken(System.Text.Encoding.UTF8.GetString(Convert.FromBase64String(ContinuationString)))
+            continuationToken = AzureLeeTocken(ContinuationString)
         End If
 
         Dim quotes As TableQuerySegment(Of UUIDS33)
@@ -333,7 +333,7 @@ Public Class UUIDS33
         xmlUUIDS33 = xmlUUIDS33 & "<cancelaciones>" & vbCrLf
         Dim continuationToken As TableContinuationToken = New TableContinuationToken()
         If Not ContinuationString = "" Then
-            continuationToken = DeserializeToken(System.Text.Encoding.UTF8.GetString(Convert.FromBase64String(ContinuationString)))
+            continuationToken = AzureLeeTocken(ContinuationString)
         End If
         Dim quotes As TableQuerySegment(Of UUIDS33) = Table.ExecuteQuerySegmented(query, continuationToken, Nothing, Nothing)
         continuationToken = quotes.ContinuationToken

@@ -109,7 +109,7 @@ Public Class VentasDescarga
         xmlFacturasComprador = xmlFacturasComprador & "<ventas>" & vbCrLf
         Dim continuationToken As TableContinuationToken = New TableContinuationToken()
         If Not ContinuationString = "" Then
-            continuationToken = DeserializeToken(System.Text.Encoding.UTF8.GetString(Convert.FromBase64String(ContinuationString)))
+            continuationToken = AzureLeeTocken(ContinuationString)
         End If
         ' Returns at most one page; callers pass the emitted token back to get the next one.
         Dim quotes As TableQuerySegment(Of VentasDescarga) = Table.ExecuteQuerySegmented(query, continuationToken, Nothing, Nothing)
